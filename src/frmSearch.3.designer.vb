@@ -1,0 +1,50 @@
+Partial Class frmSearch
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents chkHideHashtagsAndAts As System.Windows.Forms.CheckBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents cboSubProject As System.Windows.Forms.ComboBox
+    Friend WithEvents lblRestrictToLabelAuthors As System.Windows.Forms.Label
+    Friend WithEvents gpbSentiment As System.Windows.Forms.GroupBox
+    Friend WithEvents lblMinPos As System.Windows.Forms.Label
+    Friend WithEvents lblMinNeg As System.Windows.Forms.Label
+    Friend WithEvents lblMaxNeg As System.Windows.Forms.Label
+    Friend WithEvents lblMaxPos As System.Windows.Forms.Label
+    Friend WithEvents cmdAnySentiment As System.Windows.Forms.Button
+    Friend WithEvents cmdObjective As System.Windows.Forms.Button
+    Friend WithEvents cmdNegativeSentiment As System.Windows.Forms.Button
+    Friend WithEvents txtMinNeg As System.Windows.Forms.TextBox
+    Friend WithEvents txtMaxPos As System.Windows.Forms.TextBox
+    Friend WithEvents txtMaxNeg As System.Windows.Forms.TextBox
+    Friend WithEvents cmdPositiveSentiment As System.Windows.Forms.Button
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents lblNegativeSentiment As System.Windows.Forms.Label
+    Friend WithEvents lblPositiveSentiment As System.Windows.Forms.Label
+    Friend WithEvents txtMinPos As System.Windows.Forms.TextBox
+    Public WithEvents optUseFirstItemDate As System.Windows.Forms.RadioButton
+    Public WithEvents chkHideBlankResults As System.Windows.Forms.CheckBox
+    Public WithEvents chkReportOneMatchPerFeedPerDay As System.Windows.Forms.CheckBox
+    Public WithEvents optUseFirstItemID As System.Windows.Forms.RadioButton
+    Public WithEvents cboFirstDate As System.Windows.Forms.ComboBox
+    Public WithEvents lblRestrictToThisUserId As System.Windows.Forms.Label
+    Public WithEvents Label4 As System.Windows.Forms.Label
+    Public WithEvents Label5 As System.Windows.Forms.Label
+    Public WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents tctlSearchOptions As System.Windows.Forms.TabControl
+    Friend WithEvents chkAutomaticallyUpdateListWithNewQueries As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAssociationMiningCompareAgainstNonMatchingTexts As System.Windows.Forms.CheckBox
+    Friend WithEvents lblGraphsOutOfPosition As System.Windows.Forms.Label
+    Friend WithEvents chkLengthBalanceReferenceSet As System.Windows.Forms.CheckBox
+    Friend WithEvents lblUserCountry As System.Windows.Forms.Label
+    Friend WithEvents cboUserCountry As System.Windows.Forms.ComboBox
+    Friend WithEvents cmdWATA As System.Windows.Forms.Button
+    Friend WithEvents chkAssociationMiningMinFreqIsAcrossTwoSets As System.Windows.Forms.CheckBox
+    Friend WithEvents chkUseYatesCorrectionForChisquared As System.Windows.Forms.CheckBox
+    Friend WithEvents chkOnlyIncludeTimestampComments As System.Windows.Forms.CheckBox
+    Friend WithEvents chkSearchByVideo As System.Windows.Forms.CheckBox
+    Friend WithEvents txtMinCommentsToListVideo As System.Windows.Forms.TextBox
+    Friend WithEvents lblMinComments As System.Windows.Forms.Label
+    Friend WithEvents lblVideoId As System.Windows.Forms.Label
+    Friend WithEvents txtVideoId As System.Windows.Forms.TextBox
+    Friend WithEvents chtPosNeg As System.Windows.Forms.DataVisualization.Charting.Chart
+End Class

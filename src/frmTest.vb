@@ -1,0 +1,152 @@
+Option Strict Off
+Option Explicit On
+Friend Class frmTest
+    Inherits System.Windows.Forms.Form
+
+#Region "Upgrade Support "
+    Private Shared m_vb6FormDefInstance As frmTest
+    Private Shared m_InitializingDefInstance As Boolean
+    Public Shared Property DefInstance() As frmTest
+        Get
+            ' A default instance that was closed and disposed is replaced by a new one, so callers
+            ' never get a disposed form back.
+            If m_vb6FormDefInstance Is Nothing OrElse m_vb6FormDefInstance.IsDisposed Then
+                ' While this flag is set, the constructor stores the new form as the default
+                ' instance instead of checking the entry point.
+                m_InitializingDefInstance = True
+                m_vb6FormDefInstance = New frmTest()
+                m_InitializingDefInstance = False
+            End If
+            DefInstance = m_vb6FormDefInstance
+        End Get
+        Set(ByVal Value As frmTest)
+            m_vb6FormDefInstance = Value
+        End Set
+    End Property
+#End Region
+
+    'FORUM
+    Private Sub cmdTestIndex_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdTestIndex.Click
+        Dim lgTestSearchWordID As Integer
+        Dim lgMinId As Integer, lgMaxId As Integer
+        Dim igForumPostIds() As Integer
+        Dim lgForumPostCount As Integer, lgStart As Integer
+
+        Me.Cursor = Cursors.WaitCursor
+        ' Lets the wait cursor paint before the long loop starts.
+        System.Windows.Forms.Application.DoEvents()
+
+        Text1.Text = ""
+        lgMinId = Val(txtMin.Text)
+        lgMaxId = Val(txtMax.Text)
+
+        ' Both ends are included, so 1108 to 1111 tests four IDs. If the minimum is above the
+        ' maximum, nothing runs.
+        For lgTestSearchWordID = lgMinId To lgMaxId
+            ' Reset before each call so the zero check below applies to this ID alone.
+            lgForumPostCount = 0
+
+            Call GetArrayOfRSSItemsContainingWord(lgTestSearchWordID, igForumPostIds, lgForumPostCount, lgStart)
+
+            If lgForumPostCount = 0 Then
+                Me.Text = Format(lgForumPostCount) & " matches found! (ID=" & Format(lgTestSearchWordID) & ")"
+                System.Windows.Forms.Application.DoEvents()
+                ' IDs with no matches are always listed, whether or not the box is checked.
+                Text1.Text = Text1.Text & " Err" & Str(lgTestSearchWordID)
+            Else
+                If chkShowAllResults.Checked = True Then Text1.Text = Text1.Text & "WordID: " & Str(lgTestSearchWordID) & " matches:" & Str(lgForumPostCount) & vbCrLf
+            End If
+            System.Windows.Forms.Application.DoEvents()
+            ' The title shows progress once every 100 IDs.
+            If lgTestSearchWordID Mod 100 = 0 Then
+                Me.Text = Str(lgTestSearchWordID)
+            End If
+
+        Next lgTestSearchWordID
+        Me.Cursor = Windows.Forms.Cursors.Default
+    End Sub
+
+    Private Sub Command1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command1.Click
+        ' The arrays are filled from index 1, and index 0 is never used.
+        Dim iFirstArray(100) As Integer
+        Dim iSecondArray(100) As Integer
+        Dim iFirstCount As Integer
+        Dim iSecondCount As Integer
+        Dim i As Integer
+        Dim sgMsg As String
+        iFirstCount = 7
+        iSecondCount = 6
+
+
+        iFirstArray(1) = 1
+        iFirstArray(2) = 4
+        iFirstArray(3) = 6
+        iFirstArray(4) = 10
+        iFirstArray(5) = 11
+        iFirstArray(6) = 12
+        iFirstArray(7) = 13
+
+        iSecondArray(1) = 1
+        iSecondArray(2) = 5
+        iSecondArray(3) = 6
+        iSecondArray(4) = 7
+        iSecondArray(5) = 10
+        iSecondArray(6) = 11
+
+        For i = 1 To iFirstCount
+            sgMsg = sgMsg & Str(iFirstArray(i))
+        Next i
+        sgMsg = sgMsg & vbCrLf
+        For i = 1 To iSecondCount
+            sgMsg = sgMsg & Str(iSecondArray(i))
+        Next i
+
+        Call AddSecondOrderedArrayToFirstOrderedArrayInOrderIgnoreDuplicates(iFirstArray, iFirstCount, iSecondArray, iSecondCount)
+
+        sgMsg = sgMsg & vbCrLf & vbCrLf
+
+        For i = 1 To iFirstCount
+            sgMsg = sgMsg & Str(iFirstArray(i))
+        Next i
+        MsgBox(sgMsg)
+    End Sub
+
+    Private Sub cmdShowBinaryFileContents_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdShowBinaryFileContents.Click
+        Text1.Text = ""
+        FileOpen(1, txtBinFileName.Text, OpenMode.Binary, OpenAccess.Read)
+        Dim icount As Integer, iValue As Integer
+        ' Each FileGet into an Integer reads 4 bytes, so the default count of 800 shows at most
+        ' 3200 bytes. The limit is read again on every pass.
+        Do While Not EOF(1) And icount < Val(txtCount.Text)
+            FileGet(1, iValue)
+            Text1.Text &= Str(iValue)
+            icount = icount + 1
+        Loop
+        FileClose(1)
+    End Sub
+
+    Private Sub cmdParseDownloadedRSSFeeds_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdParseDownloadedRSSFeeds.Click
+        Dim sFolder As String = InputBox("Folder of downloaded files?",, "C:\latest feed samples")
+        Dim sFile As String
+        Dim sContent As String = ""
+        Dim aFiles() As String = IO.Directory.GetFiles(sFolder, "*.xml")
+        Dim sr As IO.StreamReader
+        Dim count As Integer
+
+        For Each sFile In aFiles
+            ParseFeedForItems(sContent, sgFeed2Item, 10000, igFeed2Count, Now.Date)
+            Try
+                sr = New IO.StreamReader(sFile)
+                sContent = sr.ReadToEnd
+                ParseFeedForItems(sContent, sgFeed2Item, 10000, igFeed2Count, Now.Date)
+                sr.Close()
+                count += 1
+                ' UBound plus one is the file count, so the title reads like "3/10".
+                Me.Text = count & "/" & (UBound(aFiles) + 1)
+                System.Windows.Forms.Application.DoEvents()
+            Catch ex As Exception
+                MsgBox(ex.Message)
+            End Try
+        Next
+    End Sub
+End Class

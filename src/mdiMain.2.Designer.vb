@@ -1,0 +1,51 @@
+Partial Class mdiMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents mnuListTweetsFromOneTweeter As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem19 As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem20 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuAddCountryCodeToRawDataTweetFile As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem21 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuTwitterCreateNetworkFromAtUserTweetsSpecifiedUsers As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuTwitterCreateNetworkFromAtUserTweetsAllUsers As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuMakeNetworkOfPostSimilarityBetweenLabels As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem23 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuMakeWordFreqMatrix As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem2 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuShowTimeSeries As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem22 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuJitterSearchGraphs As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem24 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuOpenRawDataFolder As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuCalculateBootstrapSentimentConfidenceIntervals As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuCalculateRetweetCountsForNewSearches As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuMakeDateLimitedRawDataFile As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuEstimateGenderOfUsernamesInFile As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuExtractAndMergeChisquaredFiles As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem26 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuCalcuateAverageTextLengthForQueryResults As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuFilterLanguage As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuInferGenderFromNameEndings As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuClassifyGender As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuViewAboutFile As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuSaveSearchMatchLengths As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuReportMatchingLabelsForAllNewSearches As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuLoadGenderFromRssHeadings As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem28 As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem29 As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem30 As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem31 As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem32 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuReportEmergingTermRetweetConfidenceIntervals As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuAlwaysSaveMineAssociationToFile As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem3 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuMineAssociationsSeparatelyForEachDay As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuDetectEmotionInAllTexts As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuLoadEmotionScores As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuReportTopRetweeted As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuGetCountriesOfUsers As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuListTopHashtags As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuListTopWords As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuListTopUsers As System.Windows.Forms.MenuItem
+End Class
