@@ -7,12 +7,6 @@ Imports System.IO
 Partial Public Class Network
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' Upper limits for random graph input. MAX_NODES also bounds ShowNodeInfoAllNodes and seeds
-    ''' the key minimums, so per-node arrays need at least MAX_NODES+1 elements.
-    ''' </summary>
-    Private Const MAX_NODES As Int32 = 10000
-    Private Const MAX_ARROWS As Int32 = 200000
 
     'NODE INFO
 

@@ -4,11 +4,6 @@ Partial Public Class Network
     Inherits System.Windows.Forms.Form
 
     'GRAPH-DRAWING
-    Const MAX_NODES As Integer = 10000
-    ''' <summary>
-    ''' This is the maximum number of entries allowed in the arrow arrays.
-    ''' </summary>
-    Const MAX_ARROWS As Integer = 200000
 
     'main node data
 

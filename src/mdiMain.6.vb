@@ -2,7 +2,6 @@ Partial Friend Class mdiMain
     Inherits System.Windows.Forms.Form
     Private gv As frmWordFrequencyAnalysis
 
-    Public Shared Property DefInstance As mdiMain
 
     Private Sub mdiMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim sMessage As String
