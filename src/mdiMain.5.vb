@@ -115,16 +115,6 @@ Partial Friend Class mdiMain
         End
 
     End Sub
-    ''' <summary>
-    ''' Returns the separate TimeSpan components, not totals. For example, 26 h 5 min 3 s shows d 1,
-    ''' h 2, m 5, s 3, ms 0. If the end is before the start, the parts are negative.
-    ''' </summary>
-    Public Function s_TimeTakenBreakdown(dStartDate As Date, dEndDate As Date) As String
-        Dim ts As TimeSpan
-        ts = dEndDate.Subtract(dStartDate)
-
-        Return "Started " & Format(dStartDate, "General Date") & vbCrLf & "Ended " & Format(dEndDate, "General Date") & vbCrLf & "Duration (d) " & ts.Days & vbCrLf & "Duration (h) " & ts.Hours & vbCrLf & "Duration (m) " & ts.Minutes & vbCrLf & "Duration (s) " & ts.Seconds & vbCrLf & "Duration (ms) " & ts.Milliseconds
-    End Function
     Public Sub mnuBuildNewIndex_Popup(eventSender As Object, eventArgs As EventArgs) Handles mnuBuildNewIndex.Popup
         mnuBuildNewIndex_Click(eventSender, eventArgs)
     End Sub

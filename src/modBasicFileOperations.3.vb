@@ -788,4 +788,32 @@ Partial Module modBasicFileOperations
         Next
         Return sText
     End Function 'capitalises 1st letter of a string
+
+    ''' <summary>
+    ''' Reads a tab-delimited file into a trie of the values in column iCol (for
+    ''' i_GetTriePositionForString with sKeys, iLessPtr, iMorePtr and iCount), keeping each whole
+    ''' line in sLines at its value's position. A value met again keeps the first line that had it.
+    ''' Lines too short to reach the column are skipped, as is the first line when
+    ''' bFirstLineIsHeader is set. bLowerCase stores the values in lower case.
+    ''' </summary>
+    Sub ReadFileAndIndexColumn(ByVal sFileName As String, ByVal iCol As Int32, ByRef sKeys() As String, ByRef sLines() As String, ByRef iLessPtr() As Int32, ByRef iMorePtr() As Int32, ByRef iCount As Int32, ByVal bLowerCase As Boolean, ByVal bFirstLineIsHeader As Boolean)
+        Dim iMax As Int32 = i_CountLinesInFile(sFileName) + 2
+        ReDim sKeys(iMax), sLines(iMax), iLessPtr(iMax), iMorePtr(iMax)
+        iCount = 0
+        Using srIn As New StreamReader(sFileName)
+            Dim sLine As String = srIn.ReadLine
+            If bFirstLineIsHeader AndAlso sLine IsNot Nothing Then sLine = srIn.ReadLine
+            While sLine IsNot Nothing
+                Dim sParts() As String = sLine.Split(Chr(9))
+                If UBound(sParts) >= iCol Then
+                    Dim sKey As String = sParts(iCol)
+                    If bLowerCase Then sKey = sKey.ToLower
+                    Dim iCountBefore As Int32 = iCount
+                    Dim iPos As Int32 = i_GetTriePositionForString(sKey, sKeys, iLessPtr, iMorePtr, iCount)
+                    If iCount > iCountBefore Then sLines(iPos) = sLine
+                End If
+                sLine = srIn.ReadLine
+            End While
+        End Using
+    End Sub
 End Module

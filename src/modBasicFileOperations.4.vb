@@ -951,5 +951,93 @@ Partial Module modBasicFileOperations
 
     End Sub
 
+    ''' <summary>
+    ''' Copies to sTargetFile one line for each value in column iCol of sSourceFile, chosen at
+    ''' random among the lines with that value, in the order in which the values first appear.
+    ''' Lines too short to reach the column are left out. Returns a summary of what was copied.
+    ''' </summary>
+    Public Function s_CopyLinesWithColnValueRandomSelectLine(ByVal sSourceFile As String, ByVal iCol As Integer, ByVal sTargetFile As String) As String
 
+        Dim iSourceFileSize As Integer = i_CountLinesInFile(sSourceFile, False) + 1
+        Application.DoEvents()
+
+        Dim sDataArray(iSourceFileSize) As String
+        Dim iDataArrayLessPtr(iSourceFileSize) As Integer
+        Dim iDataArrayMorePtr(iSourceFileSize) As Integer
+        Dim sChosenLine(iSourceFileSize) As String
+        Dim iLinesWithValue(iSourceFileSize) As Integer
+        Dim iDataArrayCount As Integer
+        Dim iLineCount As Integer
+        Dim rnd As New Random
+
+        Using srSourceFile As New StreamReader(sSourceFile)
+            Dim sLine As String = srSourceFile.ReadLine
+            While Not sLine Is Nothing
+                Dim sLineSplit() As String = sLine.Split(vbTab)
+                If UBound(sLineSplit) >= iCol Then
+                    iLineCount += 1
+                    Dim iPos As Integer = Trie.i_GetTriePositionForString(sLineSplit(iCol), sDataArray, iDataArrayLessPtr, iDataArrayMorePtr, iDataArrayCount, False)
+                    ' The n-th line with a value replaces the choice with chance 1/n, so each of
+                    ' the value's lines is kept with the same chance.
+                    iLinesWithValue(iPos) += 1
+                    If rnd.Next(iLinesWithValue(iPos)) = 0 Then sChosenLine(iPos) = sLine
+                End If
+                sLine = srSourceFile.ReadLine
+            End While
+        End Using
+
+        Using swTargetFile As New StreamWriter(sTargetFile)
+            For i As Integer = 1 To iDataArrayCount
+                swTargetFile.WriteLine(sChosenLine(i))
+            Next
+        End Using
+
+        Return "Copied " & iDataArrayCount & " out of " & iLineCount & " lines to " & sTargetFile
+
+    End Function
+
+    ''' <summary>
+    ''' Writes to sTargetFile each different value of column iColN (0-based) found in all the
+    ''' files, once, in the order first met, followed by a tab and its column iColM value when
+    ''' iColM is another column. bFirstLineIsHeader skips each file's first line. The form's title
+    ''' shows progress.
+    ''' </summary>
+    Public Sub ExtractUniqueColNWithColMFromAllFiles(ByVal sSourceFiles() As String, ByVal iColN As Integer, ByVal iColM As Integer, ByVal bFirstLineIsHeader As Boolean, ByVal sTargetFile As String, ByVal frmForm As Form)
+
+        Dim iMax As Integer = i_CountLinesInAllFiles(sSourceFiles) + 1
+        Dim sDataArray(iMax) As String
+        Dim iDataArrayLessPtr(iMax) As Integer
+        Dim iDataArrayMorePtr(iMax) As Integer
+        Dim iDataArrayCount As Integer
+        Dim iMaxCol As Integer = Math.Max(iColN, iColM)
+
+        Using swTargetFile As New StreamWriter(sTargetFile, False, Encoding.UTF8)
+            For iFile As Integer = 0 To UBound(sSourceFiles)
+                If frmForm IsNot Nothing Then
+                    frmForm.Text = "Extracting " & CStr(iFile + 1) & "/" & CStr(UBound(sSourceFiles) + 1) & " " & s_GetFileNameOfFile(sSourceFiles(iFile))
+                    Application.DoEvents()
+                End If
+                Using srSourceFile As New StreamReader(sSourceFiles(iFile))
+                    Dim sLine As String = srSourceFile.ReadLine
+                    If bFirstLineIsHeader AndAlso sLine IsNot Nothing Then sLine = srSourceFile.ReadLine
+                    While Not sLine Is Nothing
+                        Dim sLineSplit() As String = sLine.Split(vbTab)
+                        If UBound(sLineSplit) >= iMaxCol AndAlso sLineSplit(iColN) <> "" Then
+                            Dim iCountBefore As Integer = iDataArrayCount
+                            Trie.i_GetTriePositionForString(sLineSplit(iColN), sDataArray, iDataArrayLessPtr, iDataArrayMorePtr, iDataArrayCount, False)
+                            If iDataArrayCount > iCountBefore Then
+                                If iColM = iColN Then
+                                    swTargetFile.WriteLine(sLineSplit(iColN))
+                                Else
+                                    swTargetFile.WriteLine(sLineSplit(iColN) & vbTab & sLineSplit(iColM))
+                                End If
+                            End If
+                        End If
+                        sLine = srSourceFile.ReadLine
+                    End While
+                End Using
+            Next
+        End Using
+
+    End Sub
 End Module

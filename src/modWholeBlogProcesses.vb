@@ -1152,7 +1152,7 @@ LocalErr:
 
     End Sub
 
-    Function s_StripLfCrTab_old(ByVal sText As String) As String
+    Function s_StripLfCrTab(ByVal sText As String) As String
 
         ' Each character becomes one space, so vbCrLf becomes two spaces and the length is
         ' unchanged.
