@@ -136,6 +136,97 @@ Partial Module modPorter
 
     End Function
 
+    ''' <summary>
+    ''' Step 1a removes plural endings (sses, ies, ss, s). Step 1b removes eed (to ee, when the stem's
+    ''' measure is above 0), or ed and ing when the stem holds a vowel, then tidies the stem: at, bl
+    ''' and iz gain an e, a double consonant other than l, s or z loses one letter, and a
+    ''' consonant-vowel-consonant stem of measure 1 gains an e. Step 1c turns a final y into i when
+    ''' the stem holds a vowel. For example "caresses" gives "caress", "agreed" "agree", "hopping"
+    ''' "hop", "filing" "file" and "happy" "happi".
+    ''' </summary>
+    Private Sub PorterAlgorithmStep1(ByRef sWord As String)
+        On Error Resume Next
+        Dim i As Integer
+        Dim sTemp As String
+        Dim bEdOrIngRemoved As Boolean = False
+
+        'Step 1a: the first (longest) matching plural ending is replaced
+        For i = 0 To 3
+            If b_WordEndsWith(sWord, step1a(i, 0)) = True Then
+                sWord = s_TrimWordEnd(sWord, Len(step1a(i, 0))) & step1a(i, 1)
+                Exit For
+            End If
+        Next i
+
+        'Step 1b
+        If b_WordEndsWith(sWord, "eed") = True Then
+            sTemp = s_TrimWordEnd(sWord, 3)
+            If i_VowelConsontantSwapCountMeasure(sTemp) > 0 Then sWord = sTemp & "ee"
+        ElseIf b_WordEndsWith(sWord, "ed") = True Then
+            sTemp = s_TrimWordEnd(sWord, 2)
+            If b_WordContainsVowel(sTemp) Then
+                sWord = sTemp
+                bEdOrIngRemoved = True
+            End If
+        ElseIf b_WordEndsWith(sWord, "ing") = True Then
+            sTemp = s_TrimWordEnd(sWord, 3)
+            If b_WordContainsVowel(sTemp) Then
+                sWord = sTemp
+                bEdOrIngRemoved = True
+            End If
+        End If
+
+        If bEdOrIngRemoved Then
+            If b_WordEndsWith(sWord, "at") Or b_WordEndsWith(sWord, "bl") Or b_WordEndsWith(sWord, "iz") Then
+                sWord = sWord & "e"
+            ElseIf b_WordEndsInDoubleConsonant(sWord) AndAlso Not (b_WordEndsWith(sWord, "l") Or b_WordEndsWith(sWord, "s") Or b_WordEndsWith(sWord, "z")) Then
+                sWord = s_TrimWordEnd(sWord, 1)
+            ElseIf i_VowelConsontantSwapCountMeasure(sWord) = 1 AndAlso b_WordEndsCVCSpecial(sWord) Then
+                sWord = sWord & "e"
+            End If
+        End If
+
+        'Step 1c
+        If b_WordEndsWith(sWord, "y") = True Then
+            sTemp = s_TrimWordEnd(sWord, 1)
+            If b_WordContainsVowel(sTemp) Then sWord = sTemp & "i"
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Replaces the first (longest) matching step2 suffix when the stem before it has a measure
+    ''' above 0: "relational" gives "relate" but "rational" stays.
+    ''' </summary>
+    Private Sub PorterAlgorithmStep2(ByRef sWord As String)
+        On Error Resume Next
+        Dim i As Integer
+        Dim sTemp As String
+        For i = 0 To 20
+            If b_WordEndsWith(sWord, step2(i, 0)) = True Then
+                sTemp = s_TrimWordEnd(sWord, Len(step2(i, 0)))
+                If i_VowelConsontantSwapCountMeasure(sTemp) > 0 Then sWord = sTemp & step2(i, 1)
+                Exit For
+            End If
+        Next i
+    End Sub
+
+    ''' <summary>
+    ''' Replaces the first matching step3 suffix when the stem before it has a measure above 0:
+    ''' "hopeful" gives "hope" and "goodness" "good".
+    ''' </summary>
+    Private Sub PorterAlgorithmStep3(ByRef sWord As String)
+        On Error Resume Next
+        Dim i As Integer
+        Dim sTemp As String
+        For i = 0 To 6
+            If b_WordEndsWith(sWord, step3(i, 0)) = True Then
+                sTemp = s_TrimWordEnd(sWord, Len(step3(i, 0)))
+                If i_VowelConsontantSwapCountMeasure(sTemp) > 0 Then sWord = sTemp & step3(i, 1)
+                Exit For
+            End If
+        Next i
+    End Sub
+
     Private Sub PorterAlgorithmStep4(ByRef sWord As String)
         On Error Resume Next
         Dim i As Integer
