@@ -233,8 +233,8 @@ LoadBannedListErr:
     End Sub
 
     ''' <summary>
-    ''' Writes only the count for each ID, one per line in ID order, with no heading and no tab.
-    ''' LoadGlobalCitationFile takes values only from lines that hold a tab.
+    ''' Writes a heading, then ID and count for each ID, tab-separated and in ID order, the form
+    ''' that LoadGlobalCitationFile and the citation detection use.
     ''' </summary>
     Sub SaveGlobalCitationFile_old()
         '.citation stats
@@ -245,8 +245,9 @@ LoadBannedListErr:
         If UBound(igFeedItemCitations) < igLastFeedItemIDUsed Then Exit Sub
 
         Dim sCitations As New StreamWriter(sgRSSDataFolder & sgActiveProject & "\Item and Feed IDs\Citations.txt")
+        sCitations.WriteLine("Item" & vbTab & "Citations")
         For iFeedItemID = 1 To igLastFeedItemIDUsed '
-            sCitations.WriteLine(igFeedItemCitations(iFeedItemID))
+            sCitations.WriteLine(iFeedItemID & vbTab & igFeedItemCitations(iFeedItemID))
             If igFeedItemCitations(iFeedItemID) > igMaxCitations Then
                 igMaxCitations = igFeedItemCitations(iFeedItemID) 'this will be the global citation maximum, over the entire subproject...
             End If
