@@ -939,12 +939,11 @@ Module modSingleFeedAnalysis
             'Deal with final (or only) item
             If iLastFileInTargetProcessed > 0 And (sHeaderLine <> "") Then
                 'We have processed the first item so process the next header line and results of the last item
-                ExtractDataFromFeedItemHeading(sHeaderLine, dItemDate, iItemID, iFeedID, iCitations, False, sExtraInfo)
+                ExtractDataFromFeedItemHeading(sHeaderLine, dItemDate, iItemID, iFeedID, iCitations, False, sExtraInfo, sItemDateText)
                 If VB.Len(sItem) < 100000 And Not bgFeedBanned(iFeedID) Then
                     igLastFeedItemIDUsed += 1
-                    ' For the last item the date text is not passed, so s_MozdehDateTime writes
-                    ' its header date.
-                    sr.WriteLine(s_MakeFeedItemHeading(dItemDate, igLastFeedItemIDUsed, iFeedID, iCitations, sExtraInfo))
+                    ' As for the other items, the header's original date text is kept.
+                    sr.WriteLine(s_MakeFeedItemHeading(dItemDate, igLastFeedItemIDUsed, iFeedID, iCitations, sExtraInfo, sItemDateText))
                     sr.WriteLine(s_StripTagsFromFeedItem(sItem))
                 Else
                     Debug.WriteLine(sHeaderLine & Str(VB.Len(sItem)))
@@ -1534,7 +1533,6 @@ Module modSingleFeedAnalysis
         Dim sSourceFeedFile As String
         Dim sSourceFileName As String
         Dim iFileProcessed As Integer
-        Dim iPositionInName As Integer
 
         ' A missing source folder is created, which then yields no files.
         If Not Directory.Exists(sSourceTimeSeriesFolder) Then Directory.CreateDirectory(sSourceTimeSeriesFolder)
@@ -1543,12 +1541,7 @@ Module modSingleFeedAnalysis
         For Each sSourceFeedFile In sFeedFilenames
             iFileProcessed += 1
             'Work out the file name out of the full path and name
-            iPositionInName = InStrRev(sSourceFeedFile, "\")
-            If iPositionInName > 0 Then
-                sSourceFileName = sSourceFeedFile.Substring(iPositionInName)
-            Else
-                sSourceFileName = sSourceFeedFile
-            End If
+            sSourceFileName = s_GetFileNameOfFile(sSourceFeedFile)
             mdiMain.DefInstance.Text = "Date sorting" & Str(iFileProcessed) & "/" & Format(sFeedFilenames.Length, "") & ": " & sSourceFileName
             Application.DoEvents()
             CopyRSSItemsInFileToFilesWithCorrectDate(sSourceFeedFile, sTargetTimeSeriesFolder, iDaysBeforeFileToInclude, iDaysAfterFileToInclude)
@@ -1571,8 +1564,8 @@ Module modSingleFeedAnalysis
     ''' <summary>
     ''' Items are appended, so existing date files keep their content. File names come from the item
     ''' date without zero padding: 2001.5.3.xml by day, 2001.5.1.xml with bgSplitByMonth and
-    ''' 2001.1.1.xml with bgSplitByYear. Each item is written as one line: its header followed by
-    ''' its text lines joined by spaces.
+    ''' 2001.1.1.xml with bgSplitByYear. Each item is written as read: its header line, then its
+    ''' text lines, which is the layout MakeTagFreeFeedSeriesAndRemoveNonAscii reads.
     ''' </summary>
     Public Sub CopyRSSItemsInFileToFilesWithCorrectDate(ByRef sSourceTimeSeriesFile As String, ByRef sTargetTimeSeriesFolder As String, ByRef iDaysBeforeFileToInclude As Integer, ByRef iDaysAfterFileToInclude As Integer)
         'Passed a single time series file, puts the items in the right place by date
@@ -1592,7 +1585,7 @@ Module modSingleFeedAnalysis
 
         dExpectedDate = d_GetDateFromFileName(sSourceTimeSeriesFile)
 
-        sItem = s_GetNextFeedItem(sSourceTimeSeriesFile)
+        sItem = s_GetNextFeedItem(sSourceTimeSeriesFile, True)
         Do Until sItem = ""
             dActualDateOfItem = d_DateOfItem(sItem, dExpectedDate)
             ' An item with no readable date is filed under the source file's date. With
@@ -1647,7 +1640,7 @@ Module modSingleFeedAnalysis
                 'Now add the item into the file
                 swgCopyFileWriter.WriteLine(sItem)
             End If
-            sItem = s_GetNextFeedItem(sSourceTimeSeriesFile)
+            sItem = s_GetNextFeedItem(sSourceTimeSeriesFile, True)
         Loop
 
 
@@ -1678,7 +1671,7 @@ CopyAllRSSItemsToFileWithCorrectDateR_error:
         Dim sTimeText As String
         Dim sFileNameNoDirectoryPath As String
 
-        sFileNameNoDirectoryPath = VB.Mid(sFileName, InStrRev(sFileName, "\") + 1)
+        sFileNameNoDirectoryPath = s_GetFileNameOfFile(sFileName)
         sFileNameNoDirectoryPath = VB.Left(sFileNameNoDirectoryPath, Len(sFileNameNoDirectoryPath) - 4)
         sFileNameNoDirectoryPath = VB.Replace(sFileNameNoDirectoryPath, ".", "/")
 
