@@ -324,7 +324,7 @@ Module TextProcessing
     ''' s_ChopFileNameExtension plus ".col3.txt", which also matches *.txt on a later run.
     ''' </summary>
     Public Sub ExtractColFomAllFilesInFolder(ByRef sSourceFile As String, iCol As Integer)
-        Dim sFolder As String = sSourceFile.Substring(0, sSourceFile.LastIndexOf("\"))
+        Dim sFolder As String = s_FolderOfFile(sSourceFile)
         Dim sFiles() As String = IO.Directory.GetFiles(sFolder, "*.txt")
         ' GetFiles returns its list before the loop starts, so outputs created during this run are
         ' not picked up.

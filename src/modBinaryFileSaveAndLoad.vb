@@ -1628,9 +1628,9 @@ LocalErrorHandler:
                     iMax = iMax * 2
                     ReDim Preserve sFileNameOnly(iMax), iFileNamePosTried(iMax), iFileNameNextPos(iMax)
                 End If
-                ' Keep only the name after the last backslash, so the same name in different
+                ' Keep only the name after the last separator, so the same name in different
                 ' subfolders is collected together.
-                sF = sF.Substring(sF.LastIndexOf("\") + 1)
+                sF = s_GetFileNameOfFile(sF)
                 i_GetTriePositionForString(sF, sFileNameOnly, iFileNamePosTried, iFileNameNextPos, iFileNameCount, False)
             Next
         Next
