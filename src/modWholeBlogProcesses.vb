@@ -60,10 +60,9 @@ Module modWholeBlogProcesses
                 iLastFeedIndexAnalysedBefore = iLastFeedIndexAnalysedBefore - 1
             End If
 
-            ' Seeds the running record ID with the last ID in the previous whole-feed file, so new
-            ' records continue from it. It is 0 when that file is absent, so numbering then
-            ' restarts at 1.
-            iLastwholeFeedID = i_GetLastFeedIDInTimeSeriesFile(sgRSSDataFolder & sActiveWholeFeedFolder & "time series\" & sWholeFeedsFileNames(iLastFeedIndexAnalysedBefore) & ".xml")
+            ' Seeds the running record ID with the last ID in the previous whole-feed file, where
+            ' the records are written, so new records continue from it.
+            iLastwholeFeedID = i_GetLastFeedIDInTimeSeriesFile(sgRSSDataFolder & sActiveWholeFeedFolder & "time series plain text\" & sWholeFeedsFileNames(iLastFeedIndexAnalysedBefore) & ".xml")
 
             ' Position-by-position check that the first iLastFeedIndexAnalysedBefore source days
             ' are the days already converted. Otherwise new days would be appended out of step.
@@ -74,19 +73,17 @@ Module modWholeBlogProcesses
             Next iIndex
         End If
 
+        If iLastFeedIndexAnalysedBefore >= iLastFeedIndexAnalysed Then Exit Sub 'all fully analysed
+
         If iLastFeedIndexAnalysedBefore > 0 Then
             FileOpen(1, sgRSSDataFolder & sActiveWholeFeedFolder & "about.txt", OpenMode.Append)
-            PrintLine(1, "Updated [" & sActiveWholeFeedFolder & "] from [" & sgActiveProject & "] by adding time series [" & sFullDayFeedsFileNames(iLastFeedIndexAnalysedBefore + 1) & "] to [" & sFullDayFeedsFileNames(iLastFeedIndexAnalysed - 1) & "] on " & Format(Now, "long date"))
+            PrintLine(1, "Updated [" & sActiveWholeFeedFolder & "] from [" & sgActiveProject & "] by adding time series [" & sFullDayFeedsFileNames(iLastFeedIndexAnalysedBefore + 1) & "] to [" & sFullDayFeedsFileNames(iLastFeedIndexAnalysed) & "] on " & Format(Now, "long date"))
             FileClose(1)
         Else
             FileOpen(1, sgRSSDataFolder & sActiveWholeFeedFolder & "about.txt", OpenMode.Output)
-            PrintLine(1, "Made [" & s_Chop(sActiveWholeFeedFolder) & "] from [" & s_Chop(sgActiveProject) & "] by adding time series [" & sFullDayFeedsFileNames(iLastFeedIndexAnalysedBefore + 1) & "] to [" & sFullDayFeedsFileNames(iLastFeedIndexAnalysed - 1) & "] on " & Format(Now, "long date"))
+            PrintLine(1, "Made [" & s_Chop(sActiveWholeFeedFolder) & "] from [" & s_Chop(sgActiveProject) & "] by adding time series [" & sFullDayFeedsFileNames(iLastFeedIndexAnalysedBefore + 1) & "] to [" & sFullDayFeedsFileNames(iLastFeedIndexAnalysed) & "] on " & Format(Now, "long date"))
             FileClose(1)
         End If
-
-        ' This test comes after about.txt is written, so the log gets a line even when there is
-        ' nothing new to add.
-        If iLastFeedIndexAnalysedBefore >= iLastFeedIndexAnalysed Then Exit Sub 'all fully analysed
 
         'We now know which whole blog feeds need to be analysed
 

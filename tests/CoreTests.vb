@@ -1,0 +1,99 @@
+''' <summary>
+''' Tests of the data and index core: indexing a project, the Index and Advanced1 operations, the
+''' Various Feed Operations window, merging, loading and saving project files, and the rules they
+''' rest on.
+''' </summary>
+Public Class CoreTests
+
+    ''' <summary>Four posts by two authors over two days, in the on-disk format.</summary>
+    Private Shared Function d_TwoDays() As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        d("2013.5.30") = "<!--itemstart 1 1 30/05/2013 10:00:00-->" & vbCrLf & "apples and bananas" & vbCrLf & "fresh today" & vbCrLf &
+                         "<!--itemstart 2 2 30/05/2013 11:00:00--><--Cites 3-->" & vbCrLf & "cherries today" & vbCrLf
+        d("2013.5.31") = "<!--itemstart 3 1 31/05/2013 09:00:00-->" & vbCrLf & "durian smells" & vbCrLf &
+                         "<!--itemstart 4 2 31/05/2013 12:30:00-->" & vbCrLf & "elderberry wine today" & vbCrLf
+        Return d
+    End Function
+
+    ''' <summary>Makes a data folder holding a project in the on-disk format; returns the data folder.</summary>
+    Private Shared Function s_MakeProject(ByVal dDays As Dictionary(Of String, String), Optional ByVal sProject As String = "p", Optional ByVal sData As String = "") As String
+        If sData = "" Then sData = Path.Combine(Path.GetTempPath(), "coretest" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Path.Combine(sData, sProject, "time series"))
+        File.WriteAllText(Path.Combine(sData, sProject, "rssindex.txt"),
+            "1" & vbTab & "http://twitter.com/alice" & vbTab & "60" & vbTab & "q" & vbTab & "alice" & vbCrLf &
+            "2" & vbTab & "http://twitter.com/bob" & vbTab & "60" & vbTab & "q" & vbTab & "bob" & vbCrLf)
+        For Each kv In dDays
+            File.WriteAllText(Path.Combine(sData, sProject, "time series", kv.Key & ".xml"), kv.Value)
+        Next
+        Return sData
+    End Function
+
+    ''' <summary>Opens a project as frmWizard's OpenSelectedProject does, from a clean state.</summary>
+    Private Shared Sub OpenProject(ByVal sData As String, Optional ByVal sProject As String = "p")
+        sgRSSDataFolder = sData & "\"
+        sgActiveProject = sProject & "\"
+        sgTimeSeriesDirectory = sgRSSDataFolder & sgActiveProject & "time series\"
+        sgTimeSeriesDateSortedDirectory = sgRSSDataFolder & sgActiveProject & "time series date sorted\"
+        igOrderedTimeSeriesFileCount = 0
+        igLastFeedItemIDUsed = 0
+        igFeedOfItem = Nothing
+        igFeedIndexItemList = Nothing
+        LoadFeedDataFromRssindex()
+        LoadRSSIndexingOptionsFile(True, False)
+        LoadTimeSeriesGlobalArrays(0)
+        LoadTimeSeriesFileListIntoGlobalVariables(0)
+        InitialiseVocabulary(sgRSSDataFolder & sgActiveProject & "vocabulary", 10000, False, False)
+        If File.Exists(sgRSSDataFolder & sgActiveProject & "Item and Feed IDs\ListOfFeedIDsOfAllItems.dat") Then LoadFeedIDsOfAllItemsFromFile()
+    End Sub
+
+    ''' <summary>Opens and indexes a project (Index > Build New Index), then reopens it.</summary>
+    Private Shared Sub IndexProject(ByVal sData As String, Optional ByVal sProject As String = "p", Optional ByVal bUpToLastDay As Boolean = True)
+        OpenProject(sData, sProject)
+        bgIndexUpToLastDay = bUpToLastDay
+        IndexWholeProject(mdiMain.DefInstance, True)
+        OpenProject(sData, sProject)
+    End Sub
+
+    ''' <summary>The item IDs matching a query, as the search window asks for them (plurals removed first).</summary>
+    Private Shared Function s_Search(ByVal sQuery As String) As String
+        Dim iWordID() As Integer, iWordIDCount As Integer, iItemID() As Integer, iItemIDCount As Integer
+        If bgBasicStemmingNoPlurals Then RemoveAllPlurals(sQuery)
+        GetArrayOfRSSItemsContainingBooleanString(sQuery, iWordID, iWordIDCount, iItemID, iItemIDCount, 0)
+        Dim lst As New List(Of Integer)
+        For i = 1 To iItemIDCount : lst.Add(iItemID(i)) : Next
+        lst.Sort()
+        Return String.Join(",", lst)
+    End Function
+
+    Private Shared Function s_Read(ByVal sData As String, ByVal sRelative As String) As String
+        Return File.ReadAllText(Path.Combine(sData, sRelative.Replace("\", "/")))
+    End Function
+
+    <Fact>
+    Public Sub IndexingAProjectIndexesEveryPostSoThatSearchFindsIt()
+        TestDialogs.Reset()
+        Dim sData As String = s_MakeProject(d_TwoDays())
+        Dim sHits As New List(Of String)
+        TestDialogs.Ui(Sub()
+                           IndexProject(sData)
+                           For Each q In {"apples", "fresh", "cherries", "durian", "wine", "today"}
+                               sHits.Add(s_Search(q))
+                           Next
+                       End Sub)
+        Assert.Empty(TestDialogs.Seen)
+        Assert.Equal({"1", "1", "2", "3", "4", "1,2,4"}, sHits.ToArray)
+        Assert.Contains("elderberry wine today", s_Read(sData, "p\time series plain text\2013.5.31.xml"))
+        Assert.Contains("<!--itemstart 4 2 31/05/2013 12:30:00-->", s_Read(sData, "p\time series plain text\2013.5.31.xml"))
+        Dim sVocab As String = s_Read(sData, "p\vocabulary.txt")
+        For Each w In {"apple", "fresh", "today" & vbTab & "3", "durian", "elderberry"}
+            Assert.Contains(w, sVocab)
+        Next
+        Dim sTimeSeries() As String = File.ReadAllLines(Path.Combine(sData, "p", "TimeSeries.txt"))
+        Assert.Equal(3, sTimeSeries.Length)
+        Assert.StartsWith("2013.5.30" & vbTab & "-41424.0000" & vbTab & "2" & vbTab, sTimeSeries(1))
+        Assert.Equal("4", sTimeSeries(2).Split(vbTab)(4))
+        Assert.Equal({0, 1, 2, 1, 2}, igFeedOfItem)
+        Assert.True(File.Exists(Path.Combine(sData, "p", "complete index", "index.rev.page0.dat")))
+    End Sub
+
+End Class
