@@ -96,4 +96,107 @@ Public Class CoreTests
         Assert.True(File.Exists(Path.Combine(sData, "p", "complete index", "index.rev.page0.dat")))
     End Sub
 
+    <Fact>
+    Public Sub IndexingLeavesTheNewestDaysForALaterRunUnlessIndexingUpToTheLastDay()
+        TestDialogs.Reset()
+        Dim d As New Dictionary(Of String, String)
+        For i = 1 To 12
+            d("2013.6." & i) = "<!--itemstart " & i & " 1 " & Format(i, "00") & "/06/2013 10:00:00-->" & vbCrLf & "day" & Chr(96 + i) & " common" & vbCrLf
+        Next
+        Dim sData As String = s_MakeProject(d)
+        Dim sFirst, sSecond As String
+        TestDialogs.Ui(Sub()
+                           IndexProject(sData, "p", False)
+                           sFirst = igOrderedTimeSeriesFileCount & ":" & s_Search("common")
+                           ' Index > Alter max days before and after today: 1 and 0.
+                           igDaysBeforeFeedToCollect = 1
+                           igDaysAfterFeedToCollect = 0
+                           IndexProject(sData, "p", False)
+                           sFirst &= " " & igOrderedTimeSeriesFileCount
+                           igDaysBeforeFeedToCollect = 8
+                           igDaysAfterFeedToCollect = 2
+                           IndexProject(sData, "p", True)
+                           sSecond = igOrderedTimeSeriesFileCount & ":" & s_Search("common") & ":" & s_Search("dayl")
+                       End Sub)
+        ' The default 8 days before and 2 after are held back for a later run.
+        Assert.Equal("2:1,2 11", sFirst)
+        Assert.Equal("12:1,2,3,4,5,6,7,8,9,10,11,12:12", sSecond)
+    End Sub
+
+    <Fact>
+    Public Sub BooleanQueriesCombineWordsPhrasesAndExclusions()
+        TestDialogs.Reset()
+        Dim d As New Dictionary(Of String, String)
+        d("2013.5.30") = "<!--itemstart 1 1 30/05/2013 10:00:00-->" & vbCrLf & "red apple pie" & vbCrLf &
+                         "<!--itemstart 2 2 30/05/2013 11:00:00-->" & vbCrLf & "green apple tart" & vbCrLf &
+                         "<!--itemstart 3 1 30/05/2013 12:00:00-->" & vbCrLf & "red cherry pie" & vbCrLf &
+                         "<!--itemstart 4 2 30/05/2013 13:00:00-->" & vbCrLf & "blue sky" & vbCrLf
+        Dim sData As String = s_MakeProject(d)
+        Dim sQueries() As String = {"apple", "tart pie", "red and pie", "apple or sky", "apple -green", "-red",
+                                    """apple pie""", "pie -""red cherry""", "(apple or cherry) and red", "apple -(green tart)"}
+        Dim sExpected() As String = {"1,2", "1,2,3", "1,3", "1,2,4", "1", "2,4", "1", "1", "1,3", "1"}
+        Dim sHits As New List(Of String)
+        TestDialogs.Ui(Sub()
+                           IndexProject(sData)
+                           For Each q In sQueries
+                               sHits.Add(s_Search(q))
+                           Next
+                       End Sub)
+        Assert.Equal(sExpected, sHits.ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub IndexMenuLoadsRenamesDeletesAndRebuildsTheIndex()
+        TestDialogs.Reset()
+        Dim sData As String = s_MakeProject(d_TwoDays())
+        Dim sList, sEnds, sAfterRename, sAfterRebuild As String
+        Dim bDeleted As Boolean
+        TestDialogs.Ui(Sub()
+                           IndexProject(sData)
+                           ' Load feed index for items
+                           LoadAllItemFeedIndexes()
+                           sList = String.Join(",", igFeedIndexItemList)
+                           sEnds = String.Join(",", igFeedIndexEndPosOfFeedItemIDs.Take(3))
+                           ' Rename all index file extensions, and back
+                           RenameVocabularyAndAllIndexFileExtensions("dat", "bin")
+                           sAfterRename = File.Exists(sData & "/p/vocabulary.left.bin") & " " &
+                               Directory.GetFiles(sData & "/p/complete index", "*.dat").Length & " " &
+                               Directory.GetFiles(sData & "/p/daily index/2013.5.31", "*.dat").Length
+                           RenameVocabularyAndAllIndexFileExtensions("bin", "dat")
+                           ' Delete entire index
+                           DeleteVocabularyAndAllIndex()
+                           DeleteItemFeedIndex()
+                           bDeleted = Not File.Exists(sData & "/p/vocabulary.txt") AndAlso Not File.Exists(sData & "/p/TimeSeries.txt") AndAlso
+                               Directory.GetFiles(sData & "/p", "*.dat", SearchOption.AllDirectories).Length = 0
+                           ' The next start indexes the project again.
+                           IndexProject(sData)
+                           sAfterRebuild = s_Search("durian") & " " & s_Search("today")
+                       End Sub)
+        Assert.Equal("0,1,3,2,4", sList)
+        Assert.Equal("0,2,4", sEnds)
+        Assert.Equal("True 0 0", sAfterRename)
+        Assert.True(bDeleted)
+        Assert.Equal("3 1,2,4", sAfterRebuild)
+    End Sub
+
+    <Fact>
+    Public Sub FilteringTimeSeriesFilesForNonAsciiRemovesThoseCharactersBeforeIndexing()
+        TestDialogs.Reset()
+        Dim d As New Dictionary(Of String, String)
+        d("2013.5.30") = "<!--itemstart 1 1 30/05/2013 10:00:00-->" & vbCrLf & "café naïve plain" & vbCrLf
+        Dim sData As String = s_MakeProject(d)
+        Dim sHits As String
+        TestDialogs.Ui(Sub()
+                           bgFilterNonASCIIFromTimeSeriesFile = True
+                           Try
+                               IndexProject(sData)
+                           Finally
+                               bgFilterNonASCIIFromTimeSeriesFile = False
+                           End Try
+                           sHits = s_Search("caf") & " " & s_Search("nave") & " " & s_Search("plain")
+                       End Sub)
+        Assert.Contains("caf nave plain", s_Read(sData, "p\time series plain text\2013.5.30.xml"))
+        Assert.Equal("1 1 1", sHits)
+    End Sub
+
 End Class
