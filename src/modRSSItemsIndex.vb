@@ -71,7 +71,7 @@ Module modRSSItemsIndex
             Application.DoEvents()
             AddNewIndexToMainIndexInPages(sSaveFileName & ".rev", CInt(INDEX_LOG_MULTIPLIER * Math.Log(igVocabTotalWords)))
 
-            If Not File.Exists(sSaveFileName & ".done.dat") Then File.Create(sSaveFileName & ".done.dat")
+            If Not File.Exists(sSaveFileName & ".done.dat") Then File.Create(sSaveFileName & ".done.dat").Close()
         End If
     End Sub
     ''' <summary>
@@ -1938,7 +1938,8 @@ CleanupAndExit:
             ' "temp" file left by an earlier failed run makes that Rename fail and sends control
             ' to ErrorHandler.
             swInput = New StreamReader(sFilePath & "temp")
-            swOutput = New StreamWriter(sFilePath & sgOrderedTimeSeriesFileName(iDay) & ".xml", False, System.Text.Encoding.UTF8)
+            ' No byte order mark, as in MakeTagFreeFeedSeriesAndRemoveNonAscii.
+            swOutput = New StreamWriter(sFilePath & sgOrderedTimeSeriesFileName(iDay) & ".xml", False, New System.Text.UTF8Encoding(False))
             sLine = swInput.ReadLine()
 
             Do Until sLine Is Nothing

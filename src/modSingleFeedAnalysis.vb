@@ -896,8 +896,9 @@ Module modSingleFeedAnalysis
             mdiMain.DefInstance.Text = Format(iFileIndex - iTargetFileCount, "") & "/" & Format(iFileCount - iTargetFileCount - 1, "") & " preparing de-tagged text"
             Application.DoEvents()
             Dim fs As New StreamReader(sSourceFeedDirectory & sItemFileNames(iFileIndex) & ".xml")
-            ' The target file is overwritten, not appended to.
-            Dim sr As New StreamWriter(sTargetFeedDirectory & sItemFileNames(iFileIndex) & ".xml", False, System.Text.Encoding.UTF8)
+            ' The target file is overwritten, not appended to. It is written without a byte order
+            ' mark, so that readers using FileOpen and LineInput see the first header as it is.
+            Dim sr As New StreamWriter(sTargetFeedDirectory & sItemFileNames(iFileIndex) & ".xml", False, New System.Text.UTF8Encoding(False))
             sLine = fs.ReadLine
 
             Do Until sLine Is Nothing

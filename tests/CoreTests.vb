@@ -199,4 +199,36 @@ Public Class CoreTests
         Assert.Equal("1 1 1", sHits)
     End Sub
 
+    <Fact>
+    Public Sub MakingDailyFeedsJoinsEachAuthorsPostsOfADayAndUpdatesLater()
+        TestDialogs.Reset()
+        Dim d As New Dictionary(Of String, String)
+        d("2013.5.30") = "<!--itemstart 1 1 30/05/2013 10:00:00-->" & vbCrLf & "apples" & vbCrLf &
+                         "<!--itemstart 2 2 30/05/2013 11:00:00-->" & vbCrLf & "cherries" & vbCrLf &
+                         "<!--itemstart 3 1 30/05/2013 12:00:00-->" & vbCrLf & "figs" & vbCrLf
+        d("2013.5.31") = "<!--itemstart 4 1 31/05/2013 09:00:00-->" & vbCrLf & "durian" & vbCrLf &
+                         "<!--itemstart 5 2 31/05/2013 12:00:00-->" & vbCrLf & "wine" & vbCrLf
+        Dim sData As String = s_MakeProject(d)
+        Dim sWhole As String = sData & "/p.Whole Feeds/time series plain text/"
+        TestDialogs.Ui(Sub()
+                           IndexProject(sData)
+                           ConvertAllNewIndividualFeedsToAggregatedDailyFeeds()
+                       End Sub)
+        ' One record for each author: alice's two posts of the day are joined.
+        Dim sRecords() As String = File.ReadAllText(sWhole & "2013.5.30.xml").Split({"<!--itemstart "}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.Equal(2, sRecords.Length)
+        Assert.Matches("^1 1 30/05/2013(.|\n)*apples(.|\n)*figs", sRecords(0).Replace(vbCr, ""))
+        Assert.Matches("^2 2 30/05/2013(.|\n)*cherries", sRecords(1).Replace(vbCr, ""))
+        Assert.StartsWith("<!--itemstart 3 1 31/05/2013", File.ReadAllText(sWhole & "2013.5.31.xml"))
+        ' A new day is collected, indexed and added to the whole-feed project.
+        File.WriteAllText(sData & "/p/time series/2013.6.1.xml", "<!--itemstart 1 2 01/06/2013 09:00:00-->" & vbCrLf & "grapes" & vbCrLf)
+        TestDialogs.Answer("Yes", "No")
+        TestDialogs.Ui(Sub()
+                           IndexProject(sData)
+                           ConvertAllNewIndividualFeedsToAggregatedDailyFeeds()
+                       End Sub)
+        Assert.StartsWith("<!--itemstart 5 2 01/06/2013", File.ReadAllText(sWhole & "2013.6.1.xml"))
+        Assert.Contains("to [2013.6.1]", File.ReadAllText(sData & "/p.Whole Feeds/about.txt"))
+    End Sub
+
 End Class
