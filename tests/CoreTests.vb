@@ -231,4 +231,71 @@ Public Class CoreTests
         Assert.Contains("to [2013.6.1]", File.ReadAllText(sData & "/p.Whole Feeds/about.txt"))
     End Sub
 
+    ''' <summary>Writes a word-to-items page file as indexing does, one (word, item) pair per array slot.</summary>
+    Private Shared Sub SaveIndexPages(ByVal sBase As String, ByVal iWords() As Integer, ByVal iItems() As Integer)
+        Dim iX(iWords.Length) As Integer, iY(iWords.Length) As Integer
+        For i = 1 To iWords.Length
+            iX(i) = iWords(i - 1) : iY(i) = iItems(i - 1)
+        Next
+        Directory.CreateDirectory(Path.GetDirectoryName(sBase.Replace("\", "/")))
+        SaveArrayAsBinaryFilesInPages(sBase, iX, iY, iWords.Length, ARRAY_SAVE_UNIQUE_TARGET_LIST_FORMAT, 0, 0, 0, -1)
+    End Sub
+
+    ''' <summary>The pages of a paged file as "word:items" groups.</summary>
+    Private Shared Function s_Pages(ByVal sFile As String) As String
+        Dim pf As New PagedFile
+        pf.b_LoadAllPageFileData(sFile)
+        Dim sb As New List(Of String)
+        For iY = 1 To pf.igYPagesCount
+            sb.Add(pf.igYValues(iY) & ":" & String.Join(",", pf.igXValues.Skip(pf.igXValuesStart(iY)).Take(pf.i_XValuesCount(iY))))
+        Next
+        Return String.Join(" ", sb)
+    End Function
+
+    <Fact>
+    Public Sub PagedIndexFilesSaveMergeAndLoadByPage()
+        Dim sDir As String = Path.Combine(Path.GetTempPath(), "coretest" & Guid.NewGuid.ToString("N"))
+        TestDialogs.Reset()
+        TestDialogs.Ui(Sub()
+                           ' Word w goes to page CInt(10 ln w): 3 to page 11, 4 to 14 and 40 to 37.
+                           SaveIndexPages(sDir & "\daily\a\index.rev", {3, 40, 3, 4}, {1, 2, 2, 1})
+                           SaveIndexPages(sDir & "\daily\b\index.rev", {3, 4}, {5, 6})
+                           Directory.CreateDirectory(sDir & "/complete")
+                           ' Advanced1 > Test index merging
+                           MergeAllFilesWithSameNameInSourceSubfolders(sDir & "\daily\", sDir & "\complete\", mdiMain.DefInstance)
+                           ' The fast merged index adds one day's pages to the main ones.
+                           File.Copy(sDir & "/daily/a/index.rev.page11.dat", sDir & "/main.page11.dat")
+                           CombineTwoBinaryPagedFiles32(sDir & "\main.page11.dat", sDir & "\daily\b\index.rev.page11.dat")
+                       End Sub)
+        Assert.Empty(TestDialogs.Seen)
+        Assert.Equal("3:1,2", s_Pages(sDir & "/daily/a/index.rev.page11.dat"))
+        Assert.Equal("3:1,2,5", s_Pages(sDir & "/complete/index.rev.page11.dat"))
+        Assert.Equal("4:1,6", s_Pages(sDir & "/complete/index.rev.page14.dat"))
+        Assert.Equal("40:2", s_Pages(sDir & "/complete/index.rev.page37.dat"))
+        Assert.Equal("3:1,2,5", s_Pages(sDir & "/main.page11.dat"))
+        ' Advanced1 > Test page file loading prints the pages.
+        Dim pf As New PagedFile
+        pf.b_LoadAllPageFileData(sDir & "/complete/index.rev.page11.dat")
+        Using sw As New StreamWriter(sDir & "/pages.txt")
+            pf.PrintPages(sw)
+        End Using
+        Assert.Contains("1 [3,3:1,2,5,]", File.ReadAllText(sDir & "/pages.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub LoadingSentimentStrengthsGivesEachPostItsScores()
+        TestDialogs.Reset()
+        Dim sData As String = s_MakeProject(d_TwoDays())
+        Dim sScores As String
+        TestDialogs.Ui(Sub()
+                           IndexProject(sData)
+                           File.WriteAllText(sData & "/p/Item and Feed IDs/sentiment.txt", "Item" & vbTab & "PosEmo" & vbTab & "NegEmo" & vbCrLf &
+                                             "1" & vbTab & "3" & vbTab & "-1" & vbCrLf & "4" & vbTab & "1" & vbTab & "-4" & vbCrLf)
+                           bgEmoLoaded = False
+                           LoadSentimentStrengths(sgRSSDataFolder & sgActiveProject & "Item and Feed IDs\sentiment.txt")
+                           sScores = bgEmoLoaded & " " & String.Join(",", igItemPosEmo) & " " & String.Join(",", igItemNegEmo)
+                       End Sub)
+        Assert.Equal("True 0,3,0,0,1 0,-1,0,0,-4", sScores)
+    End Sub
+
 End Class
