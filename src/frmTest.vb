@@ -149,4 +149,45 @@ Friend Class frmTest
             End Try
         Next
     End Sub
+
+    ''' <summary>
+    ''' The items of the last feed parsed by ParseFeedForItems, from 1 to igFeed2Count.
+    ''' </summary>
+    Private sgFeed2Item() As String
+    Private igFeed2Count As Integer
+
+    ''' <summary>
+    ''' Splits an RSS or Atom feed into its items: the text of each &lt;item&gt; or &lt;entry&gt;
+    ''' element, tags included, stored from index 1. At most iMaxItems are kept. An item dated more
+    ''' than igDaysBeforeFeedToCollect days before dToday, or more than igDaysAfterFeedToCollect
+    ''' days after it, is ignored; an item with no readable date is kept.
+    ''' </summary>
+    Private Sub ParseFeedForItems(ByRef sFeed As String, ByRef sItems() As String, ByVal iMaxItems As Integer, ByRef iCount As Integer, ByVal dToday As Date)
+        Dim iStart, iEnd As Integer
+        Dim sTag, sItem As String
+        Dim dItemDate As Date
+
+        iCount = 0
+        ReDim sItems(iMaxItems)
+        iStart = InStr(sFeed, "<")
+        Do While iStart > 0 And iCount < iMaxItems
+            sTag = s_RSSTagName(iStart, sFeed).ToLower
+            If sTag = "item" Or sTag = "entry" Then
+                ' The item runs to the end of its closing tag; an unclosed item ends the parse.
+                iEnd = InStr(iStart, sFeed, "</" & sTag, CompareMethod.Text)
+                If iEnd = 0 Then Exit Do
+                iEnd = InStr(iEnd, sFeed, ">")
+                If iEnd = 0 Then Exit Do
+                sItem = Mid(sFeed, iStart, iEnd - iStart + 1)
+                dItemDate = d_DateOfItem(sItem, dToday)
+                If dItemDate = Date.FromOADate(0) OrElse (dItemDate >= dToday.AddDays(-igDaysBeforeFeedToCollect) And dItemDate < dToday.AddDays(igDaysAfterFeedToCollect + 1)) Then
+                    iCount += 1
+                    sItems(iCount) = sItem
+                End If
+                iStart = InStr(iEnd, sFeed, "<")
+            Else
+                iStart = InStr(iStart + 1, sFeed, "<")
+            End If
+        Loop
+    End Sub
 End Class

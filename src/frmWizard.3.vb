@@ -1,4 +1,4 @@
-Partial Friend Class frmWizard
+﻿Partial Friend Class frmWizard
 	Inherits System.Windows.Forms.Form
 	
 	'Variables used to count through files in directory
@@ -140,6 +140,7 @@ ErrHandler:
         WaitSplashScreen.lblTechnical.Text = "Loading,...."
         Application.DoEvents()
         LoadFeedDataFromRssindex()
+        twitter.sgDataSource = s_DataSourceOfProject(sgRSSDataFolder & sgActiveProject)
 		
         lblStartingMessage.Text = "Loading indexing options file..."
         WaitSplashScreen.lblTechnical.Text = "Loading,......"
@@ -218,6 +219,32 @@ ErrHandler:
 		
 	End Sub
 	
+    ''' <summary>
+    ''' The source of a project's data as its own files record it: the first "Data from" line of
+    ''' about.txt (each import and collection appends one), else a source named anywhere in
+    ''' about.txt, else Twitter when the Twitter collection file is there, else "". The sources
+    ''' that the program tests for are given in the form that it tests.
+    ''' </summary>
+    Private Function s_DataSourceOfProject(ByVal sProjectFolder As String) As String
+        Dim sSources() As String = {"TikTok videos", "TikTok", "YouTube", "Twitter", "TripAdvisor"}
+        Dim sAbout As String = ""
+        If IO.File.Exists(sProjectFolder & "about.txt") Then sAbout = IO.File.ReadAllText(sProjectFolder & "about.txt")
+        For Each sLine As String In sAbout.Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+            If sLine.StartsWith("Data from ") Then
+                sLine = sLine.Substring(10).Trim
+                For Each sSource As String In sSources
+                    If sLine.StartsWith(sSource) Then Return sSource
+                Next
+                Return sLine
+            End If
+        Next
+        For Each sSource As String In sSources
+            If sAbout.IndexOf(sSource) >= 0 Then Return sSource
+        Next
+        If IO.File.Exists(sProjectFolder & "TwitterSearches_Tweets.txt") Or IO.File.Exists(sProjectFolder & "raw data\TwitterSearches_Tweets.txt") Then Return "Twitter"
+        Return ""
+    End Function
+
 	Private Sub IndexProjectIfNecessary()
 		' The presence of vocabulary.txt marks a project as already indexed. Without it, the full
 		' indexing and sentiment pass runs.
@@ -362,9 +389,9 @@ ErrHandler:
         Dim i As Integer
 
         ' Example: "C:\apps\mozdeh.exe" gives i = 7, and sgProgramLocation becomes "C:\apps\".
-        ' With no "\", i is -1 and the full path is kept.
+        ' Under Mono the path separator is "/", so the last of either separator is taken.
         sgProgramLocation = Application.ExecutablePath()
-        i = sgProgramLocation.LastIndexOf("\")
+        i = sgProgramLocation.LastIndexOfAny({"\"c, "/"c})
 
         ' TLS 1.2 is set for all later HTTPS requests made through ServicePointManager in this
         ' process.

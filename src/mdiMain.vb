@@ -96,5 +96,9 @@ Partial Friend Class mdiMain
     ''' Shared as well, and False until set.
     ''' </summary>
     Private Shared m_InitializingDefInstance As Boolean
+    ''' <summary>
+    ''' Set once Dispose has run MDIForm_Terminate_Renamed, so that step runs only once.
+    ''' </summary>
+    Private gu As Boolean
 
 End Class
