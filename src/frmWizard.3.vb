@@ -132,6 +132,11 @@ ErrHandler:
 		
 		sgTimeSeriesDirectory = sgRSSDataFolder & sgActiveProject & "time series\"
 		sgTimeSeriesDateSortedDirectory = sgRSSDataFolder & sgActiveProject & "time series date sorted\"
+        ' The search window reads these folders when it loads, so they are set before it is made.
+		sgReportsFolder = sgRSSDataFolder & sgActiveProject & "reports"
+		sgDataFolder = sgRSSDataFolder & sgActiveProject & "raw data"
+        sgSubprojectFolder = sgRSSDataFolder & sgActiveProject & "subprojects"
+        sgItemAndFeedIDFolder = sgRSSDataFolder & sgActiveProject & "Item and Feed IDs"
 		
         Me.Text = "Loading data, please wait..."
         'UPGRADE_WARNING: Screen property Screen.MousePointer has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
@@ -189,10 +194,6 @@ ErrHandler:
             IO.Directory.CreateDirectory(sgGenderFolder.Trim("\"c))
         End If
 		
-		sgReportsFolder = sgRSSDataFolder & sgActiveProject & "reports"
-		sgDataFolder = sgRSSDataFolder & sgActiveProject & "raw data"
-        sgSubprojectFolder = sgRSSDataFolder & sgActiveProject & "subprojects"
-        sgItemAndFeedIDFolder = sgRSSDataFolder & sgActiveProject & "Item and Feed IDs"
 
         If IO.File.Exists(sgItemAndFeedIDFolder & "\sentiment.txt") Then
             LoadSentimentStrengths(sgItemAndFeedIDFolder & "\sentiment.txt")
