@@ -184,6 +184,80 @@ Partial Friend Class frmSearch
 
     End Sub
 
+    ''' <summary>
+    ''' Tidies one comma-separated list of queries: a %label% at its start is moved into the label
+    ''' box, and spaces around the queries and empty queries are dropped.
+    ''' </summary>
+    Private Sub CleanCowordList(ByRef sLine As String)
+        Dim iLabelEnd As Integer
+        Dim sQuery As String
+        Dim lsQueries As New List(Of String)
+
+        If sLine.StartsWith("%") Then
+            iLabelEnd = sLine.IndexOf("%", 1)
+            If iLabelEnd > 0 Then
+                cboFeedTypeName.Text = sLine.Substring(1, iLabelEnd - 1).Trim
+                sLine = sLine.Substring(iLabelEnd + 1)
+            End If
+        End If
+
+        For Each sQuery In sLine.Split(","c)
+            If sQuery.Trim <> "" Then lsQueries.Add(sQuery.Trim)
+        Next
+        sLine = String.Join(",", lsQueries)
+    End Sub
+
+    ''' <summary>
+    ''' Compares the words in the texts matching each query of the list against those of the other
+    ''' queries, with the limits and options of the association mining panels. With male v. female
+    ''' ticked, each query is instead compared between male and female authors, one file set per
+    ''' query.
+    ''' </summary>
+    Private Sub CalculateCowordFrequenciesForSingleLine(ByVal sLine As String, ByVal sMainResultsFile As String)
+        Dim sQueries() As String = sLine.Split(","c)
+        Dim sQuery As String
+
+        If chkAssociationMiningMaleVsFemale.Checked Then
+            For Each sQuery In sQueries
+                CalculateCowordFrequencies({sQuery & " <M>", sQuery & " <F>"}, Val(txtMinFreqForWordCounts.Text), Val(txtMaxFreqForWordCounts.Text), chkOnlyTestConsecutiveWordPairs.Checked, chkAssociationMiningCompareAgainstNonMatchingTexts.Checked, chkAssociationMiningMinFreqIsAcrossTwoSets.Checked, chkIgnoreHashtags.Checked, chkIgnoreAts.Checked, s_ChopFileNameExtension(sMainResultsFile) & " " & sQuery & ".txt", Me)
+            Next
+        Else
+            CalculateCowordFrequencies(sQueries, Val(txtMinFreqForWordCounts.Text), Val(txtMaxFreqForWordCounts.Text), chkOnlyTestConsecutiveWordPairs.Checked, chkAssociationMiningCompareAgainstNonMatchingTexts.Checked, chkAssociationMiningMinFreqIsAcrossTwoSets.Checked, chkIgnoreHashtags.Checked, chkIgnoreAts.Checked, sMainResultsFile, Me)
+        End If
+    End Sub
+
+    Private Sub txtCowordList_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtCowordList.TextChanged
+        cmdCalculateCowordFrequencies.Enabled = (txtCowordList.Text.Trim <> "")
+    End Sub
+
+    Private Sub cmdCalculateCowordFrequencies_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCalculateCowordFrequencies.Click
+        'Compare the words in the texts matching the queries in the box
+        Dim sLine As String = txtCowordList.Text.Trim
+
+        CleanCowordList(sLine)
+        If sLine = "" Then Exit Sub
+
+        sfdSaveFile.Title = "Select main filename To save results In - derivative filenames will also be created"
+        sfdSaveFile.FileName = sgReportsFolder & "\Assoc" & txtMinFreqForWordCounts.Text & "-" & s_ShortNumber(txtMaxFreqForWordCounts.Text) & ".txt"
+        sfdSaveFile.InitialDirectory = sgReportsFolder
+        If sfdSaveFile.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
+
+        Me.Cursor = Cursors.WaitCursor
+        EnableClickablePartsOfScreen(False)
+        System.Windows.Forms.Application.DoEvents()
+
+        CalculateCowordFrequenciesForSingleLine(sLine, sfdSaveFile.FileName)
+
+        Me.Cursor = Cursors.Default
+        EnableClickablePartsOfScreen(True)
+        MsgBox("Finished finding word associations! Results saved In derivatives Of" & vbCrLf & _
+               sfdSaveFile.FileName)
+        Me.Text = Application.ProductName & s_CurrentProjectAndSubproject()
+
+        ViewReports()
+
+    End Sub
+
     Private Sub cmdCalculateCowordFrequenciesFromFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCalculateCowordFrequenciesFromFile.Click
         'Process a file of word association queries, one set per line
 
@@ -222,6 +296,10 @@ Partial Friend Class frmSearch
 
         ViewReports()
 
+    End Sub
+
+    Private Sub cmdWATA_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdWATA.Click
+        WATA()
     End Sub
 
     Public Sub WATA()
@@ -390,6 +468,40 @@ Partial Friend Class frmSearch
         If txtMinNeg.Text <> "1" Then Return True
         If txtMaxNeg.Text <> "5" Then Return True
         Return False
+    End Function
+
+    ''' <summary>
+    ''' Empties the query and puts every on-screen filter back to its unfiltered value, so the next
+    ''' search runs again over all texts.
+    ''' </summary>
+    Public Sub ResetSearchParameters()
+        txtSearch.Text = ""
+        txtFeedIDToMatch.Text = ""
+        cboUserCountry.Text = ""
+        cboGender.Text = "Any"
+        txtURLPart.Text = ""
+        txtMinCitations.Text = "0"
+        If igMaxCitations > 0 Then txtMaxCitations.Text = igMaxCitations Else txtMaxCitations.Text = ""
+        cboFeedTypeName.Text = ""
+        SetSentimentRange("1", "5", "1", "5")
+        txtMinTweetsToExcludeTweeter.Text = ""
+        chkReportOneMatchPerFeedPerDay.Checked = False
+        chkFilterOutDuplicates.Checked = False
+        chkTweetedByLabelTweeter.Checked = False
+        chkOnlyIncludeTimestampComments.Checked = False
+        txtVideoId.Text = ""
+        bgParameterChange = True
+    End Sub
+
+    ''' <summary>
+    ''' A whole number written short for a file name: 10000000 gives "10M", 50000 gives "50K";
+    ''' other text comes back as it is.
+    ''' </summary>
+    Private Function s_ShortNumber(ByVal sNumber As String) As String
+        Dim iNumber As Long = Val(sNumber)
+        If iNumber >= 1000000 AndAlso iNumber Mod 1000000 = 0 Then Return (iNumber \ 1000000) & "M"
+        If iNumber >= 1000 AndAlso iNumber Mod 1000 = 0 Then Return (iNumber \ 1000) & "K"
+        Return sNumber.Trim
     End Function
 
     Public Sub SaveRandomSearchMatchesToFile(ByRef sQueryWithEmbeddedParameters As String, ByVal iTextsToSave As Integer, ByVal bSaveHeader As Boolean, ByVal bUseFiltersOnScreen As Boolean, ByRef sFiltersOnScreenUsed As String, ByRef swOut As StreamWriter)

@@ -283,6 +283,20 @@ Partial Friend Class frmSearch
     End Sub
 
     ''' <summary>
+    ''' Each of these filters changes which texts match, so the next search runs again.
+    ''' </summary>
+    Private Sub Filter_Changed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cboGender.SelectedIndexChanged, cboSubProject.SelectedIndexChanged, chkFilterOutDuplicates.CheckedChanged, chkHideBlankResults.CheckStateChanged, txtURLPart.TextChanged
+        bgParameterChange = True
+    End Sub
+
+    ''' <summary>
+    ''' Hashtags and @s are hidden or shown in the list only, so the current page is shown again.
+    ''' </summary>
+    Private Sub chkHideHashtagsAndAts_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkHideHashtagsAndAts.CheckedChanged
+        If igCurrentSearchMatchesCount > 0 Then BooleanWordSearch(2, True, 0, "")
+    End Sub
+
+    ''' <summary>
     ''' Red marks a value other than 1 on both the box and its label.
     ''' </summary>
     Private Sub txtMinPos_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtMinPos.TextChanged
@@ -509,6 +523,30 @@ Partial Friend Class frmSearch
             MsgBox("Sorry, the number in the Texts to save box should be at least 1.", , txtRandomTweetsToSave.Text)
             eventArgs.Cancel = True
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Sentiment strengths run from 1 to 5, so other values are refused and the focus stays in
+    ''' the box.
+    ''' </summary>
+    Private Sub txtSentiment_Validating(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles txtMinPos.Validating, txtMaxPos.Validating, txtMinNeg.Validating, txtMaxNeg.Validating
+        Dim txtBox As TextBox = eventSender
+        Dim iValue As Integer
+
+        Try
+            iValue = CInt(Val(txtBox.Text))
+        Catch ex As Exception
+
+        End Try
+
+        If iValue < 1 OrElse iValue > 5 Then
+            MsgBox("Sorry, sentiment strengths run from 1 to 5.", , txtBox.Text)
+            eventArgs.Cancel = True
+        End If
+    End Sub
+
+    Private Sub lklblMozdehHelp_LinkClicked(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lklblMozdehHelp.LinkClicked
+        Call ActivateLinkLabelLink(lklblMozdehHelp, twitter.sgMozdehUrl)
     End Sub
 
     Private Sub cboUserCountry_Validating(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles cboUserCountry.Validating

@@ -5,10 +5,12 @@ Partial Friend Class frmSearch
 
     Public Shared Property DefInstance() As frmSearch
         Get
-            ' A disposed form is replaced, so reopening after closing gives a fresh instance.
+            ' A disposed form is replaced, so reopening after closing gives a fresh instance. The
+            ' window is the default instance that code naming the class (frmSearch.txtSearch) also
+            ' reaches, so both ways lead to one window.
             If m_vb6FormDefInstance Is Nothing OrElse m_vb6FormDefInstance.IsDisposed Then
                 m_InitializingDefInstance = True
-                m_vb6FormDefInstance = New frmSearch()
+                m_vb6FormDefInstance = My.Forms.frmSearch
                 m_InitializingDefInstance = False
             End If
             DefInstance = m_vb6FormDefInstance
@@ -185,6 +187,7 @@ Partial Friend Class frmSearch
         Dim sWordFrequencyFilename As String
         Dim sItemFrequencyFilename As String
         Dim sVideoResultsFilename As String
+        Dim sNewSubproject As String
 
         Dim bSearchProduced As Boolean = False
 
@@ -532,6 +535,7 @@ Partial Friend Class frmSearch
         If sgProjectCountries Is Nothing OrElse bgCountryClassificationsAdded Then
             mdiMain.DefInstance.GetTrieOfCountriesInProjectAndFrequencies(sgProjectCountries, igProjectCountriesLessPtr, igProjectCountriesMorePtr, igProjectCountriesFreq, igProjectCountriesCount)
             ReDim igSearchMatchCountriesFreq(igProjectCountriesCount + 1)
+            bgCountryClassificationsAdded = False
         Else
             If igSearchMatchCountriesFreq Is Nothing Then
                 ReDim igSearchMatchCountriesFreq(igProjectCountriesCount)

@@ -559,6 +559,8 @@ Partial Friend Class frmSearch
             Exit Sub
         End If
         Me.cboUserCountry.Items.Clear()
+        ' The users' country labels may have changed, so the next search counts them afresh.
+        bgCountryClassificationsAdded = True
         mdiMain.mnuGetCountriesOfUsers.Enabled = False
 
         ReDim iIndex(iCountryIDCount)

@@ -619,4 +619,40 @@ Partial Friend Class frmSearch
 
     End Sub
 
+    ''' <summary>
+    ''' Sets the nouns that captions, charts and the snippet use for texts, authors and reposts
+    ''' from the data source of the project; sources without nouns of their own get the generic
+    ''' post ones.
+    ''' </summary>
+    Private Sub ChooseAppropriateVariableNames()
+        Dim sSource As String = sgDataSource.ToLower
+
+        If sSource.IndexOf("twitter") >= 0 Then
+            sgRetweetsName = "Retweets"
+            sgAuthorTypeName = "Tweeter "
+            sgItemNameHash = "Tweet #"
+            sgItemName = "tweet"
+        ElseIf sSource.IndexOf("youtube") >= 0 OrElse sSource.IndexOf("tiktok") >= 0 Then
+            sgRetweetsName = "Likes"
+            sgAuthorTypeName = "Commenter "
+            sgItemNameHash = "Comment #"
+            sgItemName = "comment"
+        ElseIf sSource.IndexOf("reddit") >= 0 Then
+            sgRetweetsName = "Score"
+            sgAuthorTypeName = "Redditor "
+            sgItemNameHash = "Post #"
+            sgItemName = sgPostName
+        ElseIf sSource.IndexOf("tripadvisor") >= 0 Then
+            sgRetweetsName = "Rating"
+            sgAuthorTypeName = "Reviewer "
+            sgItemNameHash = "Review #"
+            sgItemName = "review"
+        Else
+            sgRetweetsName = "Reposts"
+            sgAuthorTypeName = "Author "
+            sgItemNameHash = "Post #"
+            sgItemName = sgPostName
+        End If
+    End Sub
+
 End Class

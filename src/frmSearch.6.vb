@@ -402,6 +402,60 @@ Partial Friend Class frmSearch
         txtBox.Text = s.ToString
     End Sub
 
+    ''' <summary>
+    ''' Loads a word frequency reference set: a plain text file whose first line is "Texts", a tab
+    ''' and the number of texts in the set, followed by one word per line with, in its last tab
+    ''' column, the number of texts of the set containing it (a project's vocabulary_items.txt also
+    ''' serves, the number of texts then being asked for). Later word association lists compare the
+    ''' matches against this set instead of the rest of the project.
+    ''' </summary>
+    Private Sub cmdLoadWordFrequencyReferenceSet_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdLoadWordFrequencyReferenceSet.Click
+        Dim sr As StreamReader
+        Dim sLine As String
+        Dim sParts() As String
+        Dim iWordID, iWordsFound As Integer
+
+        ofdOpenFile.Title = "Select a word frequency reference set (""Texts"" [tab] texts, then word [tab] texts containing it)"
+        ofdOpenFile.InitialDirectory = sgRSSDataFolder
+        ofdOpenFile.FileName = "UKIrelandTweetsVocabulary.txt"
+        If ofdOpenFile.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
+
+        Cursor = Cursors.WaitCursor
+        Application.DoEvents()
+        ReDim igVocabInComparisonCorpusCount(igVocabTotalWords)
+        igVocabInComparisonTotalTexts = 0
+        sr = New StreamReader(ofdOpenFile.FileName)
+        sLine = sr.ReadLine
+        Do While sLine IsNot Nothing
+            sParts = sLine.Split(vbTab)
+            If UBound(sParts) >= 1 Then
+                If sParts(0) = "Texts" AndAlso iWordsFound = 0 Then
+                    igVocabInComparisonTotalTexts = Val(sParts(1))
+                Else
+                    'only words of this project's vocabulary can be compared
+                    iWordID = Trie.i_StringIsInTrie(sParts(0), sgVocab, igVocabArrayLessPtr, igVocabArrayMorePtr, igVocabTotalWords)
+                    If iWordID > 0 Then
+                        igVocabInComparisonCorpusCount(iWordID) = Val(sParts(UBound(sParts)))
+                        iWordsFound += 1
+                    End If
+                End If
+            End If
+            sLine = sr.ReadLine
+        Loop
+        sr.Close()
+        Cursor = Cursors.Default
+
+        If igVocabInComparisonTotalTexts < 1 Then igVocabInComparisonTotalTexts = Val(InputBox("How many texts are in the reference set " & ofdOpenFile.FileName & "?", "Word frequency reference set", ""))
+        If igVocabInComparisonTotalTexts < 1 OrElse iWordsFound = 0 Then
+            igVocabInComparisonCorpusCount = Nothing
+            MsgBox("No reference set loaded: " & iWordsFound & " words of this project found in " & ofdOpenFile.FileName)
+            Exit Sub
+        End If
+
+        sgVocabInComparisionFile = ofdOpenFile.FileName
+        MsgBox("Reference set loaded: " & iWordsFound & " words of this project, from " & igVocabInComparisonTotalTexts & " texts." & vbCrLf & "Word association lists now compare the matches against it.")
+    End Sub
+
     Private Function s_MakeSearchDescription() As String
         Dim s As String
         s = txtSearch.Text
@@ -420,6 +474,15 @@ Partial Friend Class frmSearch
         End If
 
         s_MakeSearchDescription = s
+    End Function
+
+    ''' <summary>
+    ''' The filters set on screen, in words, without the characters that a file name cannot hold;
+    ''' empty when no filter is set.
+    ''' </summary>
+    Private Function s_FilterDescription() As String
+        Dim s As String = s_RemoveStrangeCharacters(s_SummariseFiltersOnScreen(Me))
+        Return s.Replace("|", "-").Replace("<", "").Replace(">", "").Replace("*", " ").Trim(" "c, ","c)
     End Function
 
     Public Sub MakeTopWordsListAndListInTextBox_old(ByRef txtBox As TextBox)

@@ -759,6 +759,68 @@ ShowSaveDialog:
 
     End Sub
 
+    Private Sub cmdMakeSpamFreeNewProject_Click(sender As Object, e As EventArgs) Handles cmdMakeSpamFreeNewProject.Click
+        'creates a new project from the texts not marked as spam
+
+        If i_CountSpam() = 0 Then
+            MsgBox("Spam must be marked before creating a spam-free project")
+            Exit Sub
+        End If
+
+        Call ResetSearchParameters()
+        optHideSpamFromSearchResults.Checked = True
+
+        'the new project is named after the current one with a .spam-free suffix
+        chkMakeNewProjectFromItems.Checked = True
+        bgSavingNewSpamProject = True
+        Windows.Forms.Application.DoEvents()
+
+        'search for everything
+        BooleanWordSearch(0, True, 0, "")
+
+        bgSavingNewSpamProject = False
+        optShowAllTweetsInResultsBox.Checked = True
+
+    End Sub
+
+    Private Sub cmdMarkDuplicateTweetsAsSpam_Click(sender As Object, e As EventArgs) Handles cmdMarkDuplicateTweetsAsSpam.Click
+        'marks as spam every text whose words repeat an earlier text of the project
+        Dim i, iUniqueCount, iMarked As Integer
+        Dim iUniqueItemID(igLastFeedItemIDUsed) As Integer
+        Dim bUnique(igLastFeedItemIDUsed) As Boolean
+
+        If bgItemIsSpam Is Nothing Then i_LoadSpamList()
+
+        Me.Cursor = Cursors.WaitCursor
+        Windows.Forms.Application.DoEvents()
+
+        For i = 1 To igLastFeedItemIDUsed
+            iUniqueItemID(i) = i
+        Next i
+        iUniqueCount = igLastFeedItemIDUsed
+        RemoveDuplicateItems(iUniqueItemID, iUniqueCount)
+        For i = 1 To iUniqueCount
+            bUnique(iUniqueItemID(i)) = True
+        Next i
+        For i = 1 To igLastFeedItemIDUsed
+            If Not bUnique(i) AndAlso Not bgItemIsSpam(i) Then
+                bgItemIsSpam(i) = True
+                iMarked += 1
+            End If
+        Next i
+
+        Me.Cursor = Cursors.Default
+        cmdSaveSpamList.ForeColor = Color.Red
+        FlickrSpamWarning()
+        MsgBox(iMarked & " duplicate texts newly marked as spam, out of " & igLastFeedItemIDUsed & " texts.")
+
+        'show the current results with the new marks
+        If igCurrentSearchMatchesCount > 0 Then
+            bgParameterChange = True
+            BooleanWordSearch(2, True, 0, "")
+        End If
+    End Sub
+
     Private Sub cmdHowManySpam_Click(sender As Object, e As EventArgs) Handles cmdHowManySpam.Click
         Dim iSpamCount As Integer
 

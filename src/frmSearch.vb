@@ -90,6 +90,25 @@ Partial Friend Class frmSearch
     Public igMatchingItemIDCount As Integer
     Public bgAlwaysSaveMineAssociationToFile As Boolean
 
+    ''' <summary>
+    ''' The search state of BooleanWordSearch: hw is the query being run, hx the query of the
+    ''' last full search (so an unchanged query only redisplays), hv the word IDs of the query as
+    ''' text, ia the number of word IDs in hz(), and ic() the display order of the matches. hx, hz
+    ''' and ic must last from one call to the next.
+    ''' </summary>
+    Dim hw As String
+    Dim hx As String
+    Dim hv As String
+    Dim ia As Integer
+    Dim hz() As Integer
+    Dim ic() As Integer
+
+    ''' <summary>
+    ''' Set when the country labels of the project's users have changed, so the next search
+    ''' rebuilds its list of project countries.
+    ''' </summary>
+    Public bgCountryClassificationsAdded As Boolean
+
 #End Region
 
 End Class

@@ -41,7 +41,7 @@ Module modFullBooleanRSSItemSearch
             End If
         Loop
 
-        If Left(sCurrentSearch, 1) = Chr$(34) Then
+        If Left(sCurrentSearch, 1) = Chr(34) Then
             'If double quote then must be a phrase to search on etc.
             i_QuotesCount = InStr(2, sCurrentSearch, Chr(34))
             If i_QuotesCount < 1 Then
