@@ -591,6 +591,62 @@ Partial Friend Class mdiMain
     End Sub
 
     ''' <summary>
+    ''' Lists the tweets of a raw data file (header line, then text in column 4, tweeter in column 9
+    ''' and retweet count in column 11) with at least iMinRetweets retweets and, when sContainsText
+    ''' is given, any of its |-separated texts (not case sensitive). A retweet "RT @user: text"
+    ''' counts as the original text of @user, so each text is listed once, with its highest count,
+    ''' most retweeted first.
+    ''' </summary>
+    Private Sub ListMostRetweeted(ByVal sRawFile As String, ByVal bIncludeUsernames As Boolean, ByVal sContainsText As String, ByVal iMinRetweets As Integer, ByVal sSaveFile As String, ByRef frmForm As Form)
+        Const TEXT_COL As Integer = 3, USER_COL As Integer = 8, RETWEETS_COL As Integer = 10
+        Dim sTexts() As String = sContainsText.ToLower.Split("|"c)
+        Dim sTweet(1000) As String, iLessPtr(1000) As Integer, iMorePtr(1000) As Integer
+        Dim sTweeter(1000) As String, iRetweets(1000) As Integer
+        Dim iTweets, iPos, iCount As Integer
+        Dim sFields(), sText, sUser As String
+
+        Dim srRaw As New IO.StreamReader(sRawFile)
+        Dim sLine As String = srRaw.ReadLine
+        If sLine IsNot Nothing Then sLine = srRaw.ReadLine
+        Do Until sLine Is Nothing
+            sFields = sLine.Split(vbTab)
+            If UBound(sFields) >= RETWEETS_COL Then
+                iCount = Val(sFields(RETWEETS_COL))
+                sText = sFields(TEXT_COL)
+                sUser = sFields(USER_COL)
+                If sText.StartsWith("RT @") AndAlso sText.IndexOf(": ") > 0 Then
+                    sUser = sText.Substring(4, sText.IndexOf(": ") - 4)
+                    sText = sText.Substring(sText.IndexOf(": ") + 2)
+                End If
+                If iCount >= iMinRetweets AndAlso (sContainsText = "" OrElse Array.Exists(sTexts, Function(s) sText.ToLower.Contains(s))) Then
+                    If iTweets + 1 >= UBound(sTweet) Then
+                        ReDim Preserve sTweet(2 * iTweets), iLessPtr(2 * iTweets), iMorePtr(2 * iTweets), sTweeter(2 * iTweets), iRetweets(2 * iTweets)
+                    End If
+                    iPos = Trie.i_GetTriePositionForString(sText, sTweet, iLessPtr, iMorePtr, iTweets)
+                    If iCount > iRetweets(iPos) Then iRetweets(iPos) = iCount
+                    If sTweeter(iPos) = "" Then sTweeter(iPos) = sUser
+                End If
+            End If
+            sLine = srRaw.ReadLine
+        Loop
+        srRaw.Close()
+        frmForm.Text = iTweets & " tweets with at least " & iMinRetweets & " retweets"
+
+        Dim iIndex(iTweets) As Integer
+        For iPos = 1 To iTweets
+            iIndex(iPos) = iPos
+        Next iPos
+        If iTweets > 1 Then QuickSortNumbersDescendingViaIndex(iRetweets, iIndex, 1, iTweets)
+
+        Dim swOut As New IO.StreamWriter(sSaveFile)
+        swOut.WriteLine("Retweets" & If(bIncludeUsernames, vbTab & "Tweeter", "") & vbTab & "Tweet")
+        For iPos = 1 To iTweets
+            swOut.WriteLine(iRetweets(iIndex(iPos)) & If(bIncludeUsernames, vbTab & sTweeter(iIndex(iPos)), "") & vbTab & sTweet(iIndex(iPos)))
+        Next iPos
+        swOut.Close()
+    End Sub
+
+    ''' <summary>
     ''' DoEvents lets the title and cursor repaint before the long synchronous work that follows.
     ''' </summary>
     Private Sub LookBusy(Optional ByRef sTitleBarMessage As String = "Working")

@@ -800,4 +800,236 @@ Partial Friend Class mdiMain
 
     End Function
 
+    Private Sub mnuListTopHashtags_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuListTopHashtags.Click
+        ListTopVocabulary("h#", "hashtags")
+    End Sub
+
+    Private Sub mnuListTopWords_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuListTopWords.Click
+        ListTopVocabulary("", "words")
+    End Sub
+
+    Private Sub mnuListTopUsers_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuListTopUsers.Click
+        ListTopVocabulary("a@", "@users")
+    End Sub
+
+    ''' <summary>
+    ''' Asks how many to list, saves the top terms of the project vocabulary in
+    ''' (reports)\Top (name).txt and opens it. sPrefix "h#" selects hashtags and "a@" @users, as
+    ''' the vocabulary stores them; "" selects the words that are neither.
+    ''' </summary>
+    Private Sub ListTopVocabulary(ByVal sPrefix As String, ByVal sName As String)
+        Dim iTop As Integer = Val(InputBox("How many of the most frequent " & sName & " to list?", , "100"))
+        If iTop < 1 Then Exit Sub
+        Dim sSaveFile As String = sgReportsFolder & "\Top " & sName & ".txt"
+        Me.Cursor = Cursors.WaitCursor
+        Dim iCount As Integer = i_SaveTopVocabulary(sPrefix, iTop, sSaveFile)
+        Me.Cursor = Cursors.Default
+        If iCount = 0 Then
+            MsgBox("No " & sName & " found in the vocabulary of this project.")
+        Else
+            Shell("notepad.exe """ & sSaveFile & """", AppWinStyle.NormalFocus)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Saves the iTop most frequent vocabulary terms starting with sPrefix (or, for "", with none of
+    ''' h#, a@ and s$), one a line with its frequency, most frequent first, with the h or a marker
+    ''' removed. Returns the number saved.
+    ''' </summary>
+    Public Function i_SaveTopVocabulary(ByVal sPrefix As String, ByVal iTop As Integer, ByVal sSaveFile As String) As Integer
+        Dim iWord(igVocabTotalWords) As Integer
+        Dim iWords, iw As Integer
+        For iw = 1 To igVocabTotalWords
+            If sgVocab(iw) <> "" Then
+                If sPrefix = "" Then
+                    If s_StripInitialAorHorSFromUsersAndHashtagsAndDollars(sgVocab(iw)) = sgVocab(iw) Then iWords += 1 : iWord(iWords) = iw
+                ElseIf sgVocab(iw).StartsWith(sPrefix) Then
+                    iWords += 1
+                    iWord(iWords) = iw
+                End If
+            End If
+        Next iw
+        Dim iIndex(iWords) As Integer, iFreq(iWords) As Integer
+        For iw = 1 To iWords
+            iIndex(iw) = iw
+            iFreq(iw) = igVocabCount(iWord(iw))
+        Next iw
+        If iWords > 1 Then QuickSortNumbersDescendingViaIndex(iFreq, iIndex, 1, iWords)
+        If iTop > iWords Then iTop = iWords
+
+        Dim swOut As New IO.StreamWriter(sSaveFile)
+        swOut.WriteLine(If(sPrefix = "", "Word", If(sPrefix = "h#", "Hashtag", "@user")) & vbTab & "Frequency")
+        For iw = 1 To iTop
+            swOut.WriteLine(s_StripInitialAorHorSFromUsersAndHashtagsAndDollars(sgVocab(iWord(iIndex(iw)))) & vbTab & iFreq(iIndex(iw)))
+        Next iw
+        swOut.Close()
+        Return iTop
+    End Function
+
+    Private Sub mnuReportGendersForSearches_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuReportGendersForSearches.Click
+        mnuReportGendersForSearches.Checked = Not mnuReportGendersForSearches.Checked
+        frmSearch.DefInstance.bgReportSearchMatchGenders = mnuReportGendersForSearches.Checked
+    End Sub
+
+    Private Sub mnuReportCountriesForSearches_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuReportCountriesForSearches.Click
+        mnuReportCountriesForSearches.Checked = Not mnuReportCountriesForSearches.Checked
+        frmSearch.DefInstance.bgReportSearchMatchCountries = mnuReportCountriesForSearches.Checked
+    End Sub
+
+    Private Sub mnuReportMatchingUsers_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuReportMatchingUsers.Click
+        mnuReportMatchingUsers.Checked = Not mnuReportMatchingUsers.Checked
+        frmSearch.DefInstance.bgReportSearchMatchUsers = mnuReportMatchingUsers.Checked
+    End Sub
+
+    Private Sub mnuSortCountriesAlphabetically_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSortCountriesAlphabetically.Click
+        mnuSortCountriesAlphabetically.Checked = Not mnuSortCountriesAlphabetically.Checked
+        frmSearch.DefInstance.PopulateCountryBoxIfNecessary()
+    End Sub
+
+    ''' <summary>
+    ''' The user information file saved when getting countries, with its username and description
+    ''' columns (0-based): the project's Twitter2UserInfo.txt (V2) or the shared UserInfoFile.txt
+    ''' (V1), whose columns are UserName, Country, DisplayName, Location, Description.
+    ''' </summary>
+    Private Function s_UserInfoFile(ByRef iUserCol As Integer, ByRef iDescriptionCol As Integer) As String
+        If IO.File.Exists(sgRSSDataFolder & sgActiveProject & "Twitter2UserInfo.txt") Then
+            iUserCol = 1
+            iDescriptionCol = 4
+            Return sgRSSDataFolder & sgActiveProject & "Twitter2UserInfo.txt"
+        End If
+        iUserCol = 0
+        iDescriptionCol = 4
+        Return sgRSSDataFolder & "UserInfoFile.txt"
+    End Function
+
+    ''' <summary>
+    ''' Sets each user's country to the text in iLabelCol of the lines of sFile whose iUserCol
+    ''' holds the user (the first line is a header), "None" where that text is blank. Users not in
+    ''' the file keep their country. Returns the number of users given a label.
+    ''' </summary>
+    Private Function i_ReplaceCountriesWithLabelsFromFile(ByVal sFile As String, ByVal iUserCol As Integer, ByVal iLabelCol As Integer) As Integer
+        Dim sUsers() As String = Nothing, iUsersLessPtr() As Integer = Nothing, iUsersMorePtr() As Integer = Nothing
+        Dim iUsersId() As Integer = Nothing, iUsersCount As Integer
+        GetTrieOfUsersInProject(sUsers, iUsersLessPtr, iUsersMorePtr, iUsersId, iUsersCount)
+        Dim iMatched, iPos As Integer
+        Dim sCols() As String
+        Dim sr As New IO.StreamReader(sFile)
+        Dim sLine As String = sr.ReadLine
+        If sLine IsNot Nothing Then sLine = sr.ReadLine
+        Do Until sLine Is Nothing
+            sCols = sLine.Split(vbTab)
+            If UBound(sCols) >= Math.Max(iUserCol, iLabelCol) Then
+                iPos = Trie.i_GetTriePositionForString(sCols(iUserCol), sUsers, iUsersLessPtr, iUsersMorePtr, iUsersCount, True)
+                If iPos > 0 Then
+                    sgFeedCountry(iUsersId(iPos)) = If(sCols(iLabelCol).Trim = "", "None", sCols(iLabelCol).Trim)
+                    iMatched += 1
+                End If
+            End If
+            sLine = sr.ReadLine
+        Loop
+        sr.Close()
+        Return iMatched
+    End Function
+
+    Private Sub mnuReplaceCountryWithOtherUserLabelTemporary_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuReplaceCountryWithOtherUserLabelTemporary.Click
+        Dim iUserCol, iDescriptionCol As Integer
+        Dim sFile As String = s_UserInfoFile(iUserCol, iDescriptionCol)
+        If Not IO.File.Exists(sFile) Then MsgBox("No user information file found: " & sFile) : Exit Sub
+        Dim iCol As Integer = Val(InputBox("Which column of the user profiles should replace the countries?" & vbNewLine & s_ListColumnHeaders(sFile), , "4"))
+        If iCol < 1 Then Exit Sub
+        Dim iMatched As Integer = i_ReplaceCountriesWithLabelsFromFile(sFile, iUserCol, iCol - 1)
+        frmSearch.DefInstance.PopulateCountryBoxIfNecessary()
+        mnuSavedReplacedLabels.Enabled = True
+        MsgBox(iMatched & " users' countries replaced until " & Application.ProductName & " closes or the labels are saved.")
+    End Sub
+
+    Private Sub mnuReplaceCountryWithLabelFromFileOfUsernames_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuReplaceCountryWithLabelFromFileOfUsernames.Click
+        ofdOpenFile.Title = "Select tab-delimited file with a header line, then username tab label on each line"
+        ofdOpenFile.Filter = "Text (*.txt)|*.txt"
+        If ofdOpenFile.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
+        Dim iMatched As Integer = i_ReplaceCountriesWithLabelsFromFile(ofdOpenFile.FileName, 0, 1)
+        frmSearch.DefInstance.PopulateCountryBoxIfNecessary()
+        mnuSavedReplacedLabels.Enabled = True
+        MsgBox(iMatched & " users' countries replaced by labels from " & ofdOpenFile.FileName)
+    End Sub
+
+    Private Sub mnuSavedReplacedLabels_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSavedReplacedLabels.Click
+        UpdateRSSIndexWithCountries()
+        MsgBox("Country labels saved in " & sgRSSDataFolder & sgActiveProject & "rssindex.txt")
+    End Sub
+
+    Private Sub mnuFindCountryLabelsAgain_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFindCountryLabelsAgain.Click
+        Dim sUsers() As String = Nothing, iUsersLessPtr() As Integer = Nothing, iUsersMorePtr() As Integer = Nothing
+        Dim iUsersId() As Integer = Nothing, iUsersCount As Integer
+        For i As Integer = 1 To igFeedCount
+            sgFeedCountry(i) = ""
+        Next i
+        GetTrieOfUsersInProject(sUsers, iUsersLessPtr, iUsersMorePtr, iUsersId, iUsersCount)
+        If IO.File.Exists(sgRSSDataFolder & sgActiveProject & "Twitter2UserInfo.txt") Then
+            i_PopulateUserCountriesFromMozdehFileV2(sgRSSDataFolder & sgActiveProject & "Twitter2UserInfo.txt", sUsers, iUsersLessPtr, iUsersMorePtr, iUsersId, iUsersCount, Me)
+        Else
+            i_PopulateUserCountriesFromMozdehFileV1(sgRSSDataFolder & "UserInfoFile.txt", sUsers, iUsersLessPtr, iUsersMorePtr, iUsersId, iUsersCount, Me)
+        End If
+        frmSearch.DefInstance.PopulateCountryBoxIfNecessary()
+        Me.Text = Application.ProductName
+    End Sub
+
+    ''' <summary>
+    ''' Loads the users' descriptions from the user information file unless already loaded.
+    ''' Returns False, with a message, when there is no such file.
+    ''' </summary>
+    Private Function b_LoadUserDescriptionsIfNecessary() As Boolean
+        If sgFeedDescription IsNot Nothing Then Return True
+        Dim iUserCol, iDescriptionCol As Integer
+        Dim sFile As String = s_UserInfoFile(iUserCol, iDescriptionCol)
+        If Not IO.File.Exists(sFile) Then
+            MsgBox("No user descriptions found. Get countries of Twitter users first. " & sFile)
+            Return False
+        End If
+        Dim sUsers() As String = Nothing, iUsersLessPtr() As Integer = Nothing, iUsersMorePtr() As Integer = Nothing
+        Dim iUsersId() As Integer = Nothing, iUsersCount As Integer
+        GetTrieOfUsersInProject(sUsers, iUsersLessPtr, iUsersMorePtr, iUsersId, iUsersCount)
+        i_LoadUserDescriptions(sFile, iUserCol, iDescriptionCol, sUsers, iUsersLessPtr, iUsersMorePtr, iUsersId, iUsersCount, Me)
+        mnuDetectAgeFromUserDescriptions.Enabled = True
+        mnuReportUserDescriptionsWhenClickingOnResults.Checked = True
+        Return True
+    End Function
+
+    Private Sub mnuReportUserDescriptionsWhenClickingOnResults_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuReportUserDescriptionsWhenClickingOnResults.Click
+        If mnuReportUserDescriptionsWhenClickingOnResults.Checked Then
+            mnuReportUserDescriptionsWhenClickingOnResults.Checked = False
+            sgFeedDescription = Nothing
+            igFeedAge = Nothing
+        Else
+            Me.Cursor = Cursors.WaitCursor
+            b_LoadUserDescriptionsIfNecessary()
+            Me.Cursor = Cursors.Default
+        End If
+    End Sub
+
+    Private Sub mnuIdentifyGendersFromPronouns_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuIdentifyGendersFromPronouns.Click
+        Dim iUserCol, iDescriptionCol As Integer
+        Dim sFile As String = s_UserInfoFile(iUserCol, iDescriptionCol)
+        If Not IO.File.Exists(sFile) Then MsgBox("No user descriptions found. Get countries of Twitter users first. " & sFile) : Exit Sub
+        Me.Cursor = Cursors.WaitCursor
+        LoadGenderInformation(False)
+        Dim sUsers() As String = Nothing, iUsersLessPtr() As Integer = Nothing, iUsersMorePtr() As Integer = Nothing
+        Dim iUsersId() As Integer = Nothing, iUsersCount As Integer
+        GetTrieOfUsersInProject(sUsers, iUsersLessPtr, iUsersMorePtr, iUsersId, iUsersCount)
+        'the display name (column 3) of the profile can hold pronouns as well as the description
+        Dim iMatched As Integer = i_LoadUserGendersFromPronouns(sFile, iUserCol, iDescriptionCol, 2, sUsers, iUsersLessPtr, iUsersMorePtr, iUsersId, iUsersCount, Me)
+        Me.Cursor = Cursors.Default
+        Me.Text = Application.ProductName
+        MsgBox(iMatched & " users' genders identified from pronouns in their profiles.")
+    End Sub
+
+    Private Sub mnuDetectAgeFromUserDescriptions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDetectAgeFromUserDescriptions.Click
+        If Not b_LoadUserDescriptionsIfNecessary() Then Exit Sub
+        Me.Cursor = Cursors.WaitCursor
+        Dim iAges As Integer = i_LoadUserAgesFromDescriptions(Me)
+        Me.Cursor = Cursors.Default
+        Me.Text = Application.ProductName
+        MsgBox(iAges & " users' ages found in their descriptions. They are reported with the descriptions when clicking on results.")
+    End Sub
+
 End Class

@@ -74,14 +74,14 @@ Partial Friend Class mdiMain
 			" 1: Largest Minimum of {posts FROM user to someone, posts TO user from someone - @user}" & vbNewLine & _
 			" 2: Most posts sent + received" & vbNewLine & _
 			" 3: Most posts TO user (always used for co-networks)" & vbNewLine & _
-			" 4: Most posts FROM user", Default:="1"))
+			" 4: Most posts FROM user", DefaultResponse:="1"))
 		
 		' Val returns a Double, and assigning one above Int32.MaxValue to the Integer throws. That
 		' leaves iMaxNodes at 0, so the prompt repeats. Blank, cancelled or below-2 answers become
 		' 50, which ends the loop.
 		Do While iMaxNodes = 0
 			Try 
-				iMaxNodes = Val(InputBox("Enter the maximum number of nodes for the networks. More than 50 makes the networks too cluttered, and large numbers (e.g., Over 20,000) may result in an out of memory error when creating the networks.", Default:="50"))
+				iMaxNodes = Val(InputBox("Enter the maximum number of nodes for the networks. More than 50 makes the networks too cluttered, and large numbers (e.g., Over 20,000) may result in an out of memory error when creating the networks.", DefaultResponse:="50"))
 				If iMaxNodes < 2 Then
 					iMaxNodes = 50
 				End If
@@ -294,7 +294,7 @@ Partial Friend Class mdiMain
 		If Not sColHeaders Is Nothing AndAlso UBound(sColHeaders) >= 3 AndAlso sColHeaders(3).IndexOf("Title") >= 0 Then
 			iTweetsCol = 4
 		Else
-			iTweetsCol = Val(InputBox("Which column contains the TWEETS, comments or posts (select Title column)" & vbNewLine & sColHeaderList, Default:="4"))
+			iTweetsCol = Val(InputBox("Which column contains the TWEETS, comments or posts (select Title column)" & vbNewLine & sColHeaderList, DefaultResponse:="4"))
 		End If
 		If Not sColHeaders Is Nothing AndAlso UBound(sColHeaders) >= 8 AndAlso sColHeaders(8).IndexOf("AuthorURL") >= 0 Then
 			iTweetersCol = 9
@@ -359,7 +359,7 @@ Partial Friend Class mdiMain
 		If Not sColHeaders Is Nothing AndAlso UBound(sColHeaders) >= 3 AndAlso sColHeaders(3).IndexOf("Published") >= 0 Then
 			iDateCol = 3
 		Else
-			iDateCol = Val(InputBox("Which column contains the dates (select Published column)" & vbNewLine & sColHeaderList, Default:="3"))
+			iDateCol = Val(InputBox("Which column contains the dates (select Published column)" & vbNewLine & sColHeaderList, DefaultResponse:="3"))
 		End If
 		
 	End Sub
@@ -403,7 +403,7 @@ Partial Friend Class mdiMain
 
 		' Columns are 1-based here. Blank, cancelled or non-numeric input gives 0 and stops the
 		' action.
-		iSourceCol = Val(InputBox("Which column contains the texts to be filtered for short URLs?" & vbNewLine & s_ListColumnHeaders(ofdOpenFile.FileName, Nothing), Default:="4"))
+		iSourceCol = Val(InputBox("Which column contains the texts to be filtered for short URLs?" & vbNewLine & s_ListColumnHeaders(ofdOpenFile.FileName, Nothing), DefaultResponse:="4"))
 		If iSourceCol < 1 Then Exit Sub
 
 		sfdSaveFile.FileName = s_ChopFileNameExtension(ofdOpenFile.FileName) & " noShortURLs.txt"
@@ -523,7 +523,7 @@ Partial Friend Class mdiMain
 		ofdOpenFile.InitialDirectory = sgDataFolder
 		If ofdOpenFile.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
 
-		iSourceCol = Val(InputBox("Which column contains the texts to be filtered to remove #hashtags?" & vbNewLine & s_ListColumnHeaders(ofdOpenFile.FileName, Nothing), Default:="4"))
+		iSourceCol = Val(InputBox("Which column contains the texts to be filtered to remove #hashtags?" & vbNewLine & s_ListColumnHeaders(ofdOpenFile.FileName, Nothing), DefaultResponse:="4"))
 		If iSourceCol < 1 Then Exit Sub
 
 		sfdSaveFile.FileName = s_ChopFileNameExtension(ofdOpenFile.FileName) & " noHashtags.txt"
@@ -640,7 +640,7 @@ Partial Friend Class mdiMain
 		ofdOpenFile.InitialDirectory = sgDataFolder
 		If ofdOpenFile.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
 		
-		iSourceCol = Val(InputBox("Which column contains the texts to be filtered to remove @users?" & vbNewLine & s_ListColumnHeaders(ofdOpenFile.FileName, Nothing), Default:="4"))
+		iSourceCol = Val(InputBox("Which column contains the texts to be filtered to remove @users?" & vbNewLine & s_ListColumnHeaders(ofdOpenFile.FileName, Nothing), DefaultResponse:="4"))
 		If iSourceCol < 1 Then Exit Sub
 
 		sfdSaveFile.FileName = s_ChopFileNameExtension(ofdOpenFile.FileName) & " noAtUsers.txt"
