@@ -1177,4 +1177,165 @@ Module JSON
         Return -1
 
     End Function
+
+    ''' <summary>
+    ''' Returns the value of the first "name" found between iFrom and iTo: the text of a quoted value,
+    ''' or a bare value (number, true, false) up to the next comma, brace or white space. Returns ""
+    ''' when the name is not there.
+    ''' </summary>
+    Public Function s_GetJsonValue(ByRef sJson As String, ByVal sName As String, ByVal iFrom As Integer, ByVal iTo As Integer) As String
+        Dim iStart As Integer
+        Dim iEnd As Integer
+        If sJson Is Nothing OrElse iFrom < 0 OrElse iFrom >= sJson.Length Then Return ""
+        If iTo > sJson.Length Then iTo = sJson.Length
+        iStart = sJson.IndexOf("""" & sName & """", iFrom, iTo - iFrom)
+        If iStart < 0 Then Return ""
+        iStart = sJson.IndexOf(":", iStart + sName.Length + 2)
+        If iStart < 0 OrElse iStart >= iTo Then Return ""
+        iStart += 1
+        Do While iStart < iTo AndAlso Char.IsWhiteSpace(sJson(iStart))
+            iStart += 1
+        Loop
+        If iStart >= iTo Then Return ""
+        If sJson(iStart) = """"c Then
+            iEnd = sJson.IndexOf("""", iStart + 1)
+            If iEnd < 0 Then Return ""
+            Return sJson.Substring(iStart + 1, iEnd - iStart - 1)
+        End If
+        iEnd = sJson.IndexOfAny(New Char() {","c, "}"c, "]"c, " "c, ControlChars.Cr, ControlChars.Lf}, iStart)
+        If iEnd < 0 OrElse iEnd > iTo Then iEnd = iTo
+        Return sJson.Substring(iStart, iEnd - iStart)
+    End Function
+
+    ''' <summary>
+    ''' Parses JSON text into nested Dictionary(Of String, Object) for objects, List(Of Object) for
+    ''' arrays, String for strings, Boolean, and Nothing for null. Numbers are kept as their text so
+    ''' that long IDs stay exact (read them with Val). Throws on text that is not JSON.
+    ''' </summary>
+    Public Function o_ParseJson(ByVal sJson As String) As Object
+        Dim iPos As Integer = 0
+        Return o_ParseJsonValue(sJson, iPos)
+    End Function
+
+    Private Function o_ParseJsonValue(ByRef sJson As String, ByRef iPos As Integer) As Object
+        SkipJsonWhiteSpace(sJson, iPos)
+        Select Case sJson(iPos)
+            Case "{"c
+                Dim dObject As New Dictionary(Of String, Object)
+                iPos += 1
+                SkipJsonWhiteSpace(sJson, iPos)
+                If sJson(iPos) = "}"c Then
+                    iPos += 1
+                    Return dObject
+                End If
+                Do
+                    SkipJsonWhiteSpace(sJson, iPos)
+                    Dim sName As String = s_ParseJsonString(sJson, iPos)
+                    SkipJsonWhiteSpace(sJson, iPos)
+                    If sJson(iPos) <> ":"c Then Throw New FormatException("JSON: colon expected at " & iPos)
+                    iPos += 1
+                    dObject(sName) = o_ParseJsonValue(sJson, iPos)
+                    SkipJsonWhiteSpace(sJson, iPos)
+                    iPos += 1
+                    If sJson(iPos - 1) = "}"c Then Return dObject
+                    If sJson(iPos - 1) <> ","c Then Throw New FormatException("JSON: comma expected at " & iPos)
+                Loop
+            Case "["c
+                Dim lArray As New List(Of Object)
+                iPos += 1
+                SkipJsonWhiteSpace(sJson, iPos)
+                If sJson(iPos) = "]"c Then
+                    iPos += 1
+                    Return lArray
+                End If
+                Do
+                    lArray.Add(o_ParseJsonValue(sJson, iPos))
+                    SkipJsonWhiteSpace(sJson, iPos)
+                    iPos += 1
+                    If sJson(iPos - 1) = "]"c Then Return lArray
+                    If sJson(iPos - 1) <> ","c Then Throw New FormatException("JSON: comma expected at " & iPos)
+                Loop
+            Case """"c
+                Return s_ParseJsonString(sJson, iPos)
+            Case Else
+                Dim iStart As Integer = iPos
+                Do While iPos < sJson.Length AndAlso "+-.0123456789eEtrufalsn".IndexOf(sJson(iPos)) >= 0
+                    iPos += 1
+                Loop
+                Dim sBare As String = sJson.Substring(iStart, iPos - iStart)
+                Select Case sBare
+                    Case "true" : Return True
+                    Case "false" : Return False
+                    Case "null" : Return Nothing
+                    Case "" : Throw New FormatException("JSON: value expected at " & iPos)
+                End Select
+                Return sBare
+        End Select
+    End Function
+
+    Private Sub SkipJsonWhiteSpace(ByRef sJson As String, ByRef iPos As Integer)
+        Do While iPos < sJson.Length AndAlso Char.IsWhiteSpace(sJson(iPos))
+            iPos += 1
+        Loop
+        If iPos >= sJson.Length Then Throw New FormatException("JSON: unexpected end")
+    End Sub
+
+    Private Function s_ParseJsonString(ByRef sJson As String, ByRef iPos As Integer) As String
+        Dim sb As New StringBuilder
+        If sJson(iPos) <> """"c Then Throw New FormatException("JSON: string expected at " & iPos)
+        iPos += 1
+        Do While sJson(iPos) <> """"c
+            If sJson(iPos) = "\"c Then
+                iPos += 1
+                Select Case sJson(iPos)
+                    Case "n"c : sb.Append(vbLf)
+                    Case "r"c : sb.Append(vbCr)
+                    Case "t"c : sb.Append(vbTab)
+                    Case "b"c : sb.Append(ChrW(8))
+                    Case "f"c : sb.Append(ChrW(12))
+                    Case "u"c
+                        sb.Append(ChrW(Convert.ToInt32(sJson.Substring(iPos + 1, 4), 16)))
+                        iPos += 4
+                    Case Else : sb.Append(sJson(iPos))
+                End Select
+            Else
+                sb.Append(sJson(iPos))
+            End If
+            iPos += 1
+        Loop
+        iPos += 1
+        Return sb.ToString
+    End Function
+
+    ''' <summary>
+    ''' Follows a dotted path such as "meta.next_token" through parsed JSON objects, returning Nothing
+    ''' where any step is missing.
+    ''' </summary>
+    Public Function o_JsonMember(ByVal oJson As Object, ByVal sPath As String) As Object
+        For Each sName As String In sPath.Split("."c)
+            Dim dObject As Dictionary(Of String, Object) = TryCast(oJson, Dictionary(Of String, Object))
+            If dObject Is Nothing OrElse Not dObject.ContainsKey(sName) Then Return Nothing
+            oJson = dObject(sName)
+        Next
+        Return oJson
+    End Function
+
+    ''' <summary>
+    ''' The text at a dotted path of parsed JSON ("" when missing or null; booleans as true/false).
+    ''' </summary>
+    Public Function s_JsonText(ByVal oJson As Object, ByVal sPath As String) As String
+        Dim oValue As Object = o_JsonMember(oJson, sPath)
+        If oValue Is Nothing Then Return ""
+        If TypeOf oValue Is Boolean Then Return If(CBool(oValue), "true", "false")
+        Return oValue.ToString
+    End Function
+
+    ''' <summary>
+    ''' The list at a dotted path of parsed JSON, or an empty list when it is missing.
+    ''' </summary>
+    Public Function l_JsonList(ByVal oJson As Object, ByVal sPath As String) As List(Of Object)
+        Dim lList As List(Of Object) = TryCast(o_JsonMember(oJson, sPath), List(Of Object))
+        If lList Is Nothing Then Return New List(Of Object)
+        Return lList
+    End Function
 End Module

@@ -8,7 +8,11 @@ Module Reddit
     Private sgMozdehRedditRedirectURIEncoded As String = "http%3A%2F%2Fauthredirect.example%2F"
     Private sgMozdehRedditClientID As String = "YOUR_REDDIT_CLIENT_ID"
     Private sgUserAgent As String = "Windows:authredirect.example:v5.7 (by /u/exampleuser)"
-    Private sgRedditApiBaseUrl As String = "https://www.reddit.com/"
+    Private ReadOnly Property sgRedditApiBaseUrl As String
+        Get
+            Return twitter.s_WebRoot("https://www.reddit.com/")
+        End Get
+    End Property
     Private sgRedditApiBaseBearerUrl As String = "https://oauth.reddit.com/"
     Private igRedditRequestsLeftThisMinute As Integer = -99
     Private dgRedditRequestMinuteEnd As Date

@@ -364,7 +364,7 @@ Partial Module YouTubeV3
         ' Category, channel and topic flags are checked in that order. The first one set decides
         ' the filter and the query text becomes its ID. With none set it is a keyword search.
         If bSearchCategories Then
-            sFirstPartOfURL = "https://www.googleapis.com/youtube/v3/search?part=snippet&videoCategoryId=" & s_URLEncode(sThisQuery) & "&order=" & sResultsOrder & "&type=video&maxResults=50&key=" & sgYouTubeV3BrowserKey
+            sFirstPartOfURL = twitter.s_WebRoot("https://www.googleapis.com/youtube/v3/") & "search?part=snippet&videoCategoryId=" & s_URLEncode(sThisQuery) & "&order=" & sResultsOrder & "&type=video&maxResults=50&key=" & sgYouTubeV3BrowserKey
         ElseIf bSearchChannel Then
             ' A channel page address is cut down to the ID between "/channel/" (9 characters) and
             ' the next slash, so "x/channel/UCabc/videos" gives "UCabc". Text without "/channel/"
@@ -374,11 +374,11 @@ Partial Module YouTubeV3
             iPtr = sThisQuery.IndexOf("/")
             If iPtr > 0 Then sThisQuery = sThisQuery.Substring(0, iPtr)
 
-            sFirstPartOfURL = "https://www.googleapis.com/youtube/v3/search?part=snippet&channelId=" & s_URLEncode(sThisQuery) & "&order=" & sResultsOrder & "&type=video&maxResults=50&key=" & sgYouTubeV3BrowserKey
+            sFirstPartOfURL = twitter.s_WebRoot("https://www.googleapis.com/youtube/v3/") & "search?part=snippet&channelId=" & s_URLEncode(sThisQuery) & "&order=" & sResultsOrder & "&type=video&maxResults=50&key=" & sgYouTubeV3BrowserKey
         ElseIf bSearchFreebase Then
-            sFirstPartOfURL = "https://www.googleapis.com/youtube/v3/search?part=snippet&topicId=" & s_URLEncode(sThisQuery) & "&order=" & sResultsOrder & "&type=video&maxResults=50&key=" & sgYouTubeV3BrowserKey
+            sFirstPartOfURL = twitter.s_WebRoot("https://www.googleapis.com/youtube/v3/") & "search?part=snippet&topicId=" & s_URLEncode(sThisQuery) & "&order=" & sResultsOrder & "&type=video&maxResults=50&key=" & sgYouTubeV3BrowserKey
         Else
-            sFirstPartOfURL = "https://www.googleapis.com/youtube/v3/search?part=snippet&q=" & s_URLEncode(sThisQuery) & "&order=" & sResultsOrder & "&type=video&maxResults=50&key=" & sgYouTubeV3BrowserKey
+            sFirstPartOfURL = twitter.s_WebRoot("https://www.googleapis.com/youtube/v3/") & "search?part=snippet&q=" & s_URLEncode(sThisQuery) & "&order=" & sResultsOrder & "&type=video&maxResults=50&key=" & sgYouTubeV3BrowserKey
         End If
 
 
@@ -671,9 +671,9 @@ Partial Module YouTubeV3
         Dim swJsonLogFile As StreamWriter
 
         If bChannelIDsAreUsernames Then
-            sURL = "https://www.googleapis.com/youtube/v3/channels?part=" & sChannelInfoToGetPartList & "&forUsername=" & s_URLEncode(sChannelID) & "&key=" & sgYouTubeV3BrowserKey
+            sURL = twitter.s_WebRoot("https://www.googleapis.com/youtube/v3/") & "channels?part=" & sChannelInfoToGetPartList & "&forUsername=" & s_URLEncode(sChannelID) & "&key=" & sgYouTubeV3BrowserKey
         Else
-            sURL = "https://www.googleapis.com/youtube/v3/channels?part=" & sChannelInfoToGetPartList & "&id=" & s_URLEncode(sChannelID) & "&key=" & sgYouTubeV3BrowserKey
+            sURL = twitter.s_WebRoot("https://www.googleapis.com/youtube/v3/") & "channels?part=" & sChannelInfoToGetPartList & "&id=" & s_URLEncode(sChannelID) & "&key=" & sgYouTubeV3BrowserKey
         End If
         sChannelJson = s_GetYouTubePageWaitAndTryAgainIfCantGet(sURL, True, frmSearch)
 
@@ -697,7 +697,7 @@ Partial Module YouTubeV3
         Dim sURL4 As String
         Dim swJsonLogFile As StreamWriter
 
-        sURL = "https://www.googleapis.com/youtube/v3/videos?part=" & sVideoInfoToGetPartList & "&id=" & s_URLEncode(sVideoID) & "&key=" & sgYouTubeV3BrowserKey
+        sURL = twitter.s_WebRoot("https://www.googleapis.com/youtube/v3/") & "videos?part=" & sVideoInfoToGetPartList & "&id=" & s_URLEncode(sVideoID) & "&key=" & sgYouTubeV3BrowserKey
 
         sVideoJson = s_GetYouTubePageWaitAndTryAgainIfCantGet(sURL, True, frmSearch)
 
@@ -1139,7 +1139,7 @@ Partial Module YouTubeV3
 
         ' Also can request single comment: https://developers.google.com/apis-explorer/#p/youtube/v3/youtube.commentThreads.list?part=replies%252C%2520snippet&videoId=akUg7AFOaB4&_h=3&fields=prevPageToken%252CpageInfo%252CnextPageToken%252Citems&maxResults=100&key=%7BYOUR_API_KEY%7D&
         Dim sCommentThreadsJson As String
-        Dim sURL3 As String = "https://www.googleapis.com/youtube/v3/commentThreads?videoId=" & s_URLEncode(sVideoID) & "&part=replies,snippet&textFormat=plainText&maxResults=100&key=" & sgYouTubeV3BrowserKey
+        Dim sURL3 As String = twitter.s_WebRoot("https://www.googleapis.com/youtube/v3/") & "commentThreads?videoId=" & s_URLEncode(sVideoID) & "&part=replies,snippet&textFormat=plainText&maxResults=100&key=" & sgYouTubeV3BrowserKey
         Dim iCommentPrevCount As Integer
         Dim iPrevTotalCount As Integer
         Dim iCount As Integer = 0
@@ -1344,6 +1344,45 @@ Partial Module YouTubeV3
         End Try
         Return sCommentSingleFile
     End Function
+
+    ''' <summary>
+    ''' Writes the reply network of comments iFirst to iLast as a Pajek file: one vertex per author of
+    ''' those comments (labelled with the display name) and an arc from each replier to the author of
+    ''' the comment replied to, weighted by the number of such replies. No file is written when the
+    ''' comments hold no replies to known comments.
+    ''' </summary>
+    Private Sub MakePajekCommentNetwork(ByRef sAuthorUsername As String(), ByRef sAuthorDisplayName As String(), ByRef iAuthorUsernameLessPtr As Integer(), ByRef iAuthorUsernameMorePtr As Integer(), ByRef iAuthorComments As Integer(), ByVal iAuthorCount As Integer, ByRef sCommentID As String(), ByRef dCommentDate As Date(), ByRef sCommentVideoID As String(), ByRef bIsReply As Boolean(), ByRef iCommentIDLessPtr As Integer(), ByRef iCommentIDMorePtr As Integer(), ByRef sCommentText As String(), ByRef iCommentAuthor As Integer(), ByRef iCommentLikes As Integer(), ByRef iCommentIsReplyToComment As Integer(), ByVal iCommentCount As Integer, ByVal iFirst As Integer, ByVal iLast As Integer, ByRef sNetFile As String)
+        Dim iVertex(iAuthorCount) As Integer
+        Dim sVertexLabel As New List(Of String)
+        Dim dArcs As New SortedDictionary(Of Long, Integer)
+        Dim i As Integer
+
+        If iLast > iCommentCount Then iLast = iCommentCount
+        For i = iFirst To iLast
+            If bIsReply(i) AndAlso iCommentIsReplyToComment(i) > 0 Then
+                For Each iAuthor As Integer In New Integer() {iCommentAuthor(i), iCommentAuthor(iCommentIsReplyToComment(i))}
+                    If iVertex(iAuthor) = 0 Then
+                        sVertexLabel.Add(sAuthorDisplayName(iAuthor))
+                        iVertex(iAuthor) = sVertexLabel.Count
+                    End If
+                Next
+                Dim lArc As Long = CLng(iVertex(iCommentAuthor(i))) * 1000000 + iVertex(iCommentAuthor(iCommentIsReplyToComment(i)))
+                If dArcs.ContainsKey(lArc) Then dArcs(lArc) += 1 Else dArcs(lArc) = 1
+            End If
+        Next
+        If dArcs.Count = 0 Then Exit Sub
+
+        Dim sw As New StreamWriter(sNetFile, False)
+        sw.WriteLine("*Vertices" & Str(sVertexLabel.Count))
+        For i = 1 To sVertexLabel.Count
+            sw.WriteLine(Str(i) & " " & Chr(34) & sVertexLabel(i - 1).Replace(Chr(34), "'") & Chr(34))
+        Next
+        sw.WriteLine("*Arcs")
+        For Each kvArc As KeyValuePair(Of Long, Integer) In dArcs
+            sw.WriteLine(Str(kvArc.Key \ 1000000) & Str(kvArc.Key Mod 1000000) & Str(kvArc.Value))
+        Next
+        sw.Close()
+    End Sub
 
     Private Sub ReadCommentNetwork(ByRef sYT3CommentFile As String, ByRef sAuthorUsername As String(), ByRef sAuthorDisplayName As String(), ByRef iAuthorUsernameLessPtr As Integer(), ByRef iAuthorUsernameMorePtr As Integer(), ByRef iAuthorComments As Integer(), ByRef iAuthorCount As Integer, ByRef sCommentID As String(), ByRef dCommentDate As Date(), ByRef sCommentVideoID As String(), ByRef bIsReply As Boolean(), ByRef iCommentIDLessPtr As Integer(), ByRef iCommentIDMorePtr As Integer(), ByRef sCommentText As String(), ByRef iCommentAuthor As Integer(), ByRef iCommentLikes As Integer(), ByRef iCommentIsReplyToComment As Integer(), ByRef iCommentCount As Integer)
         ' Base column indexes follow the heading order of

@@ -123,7 +123,7 @@ Partial Public Class frmDataCollection
         Me.Close()
     End Sub
 
-    Private Sub cmdCollectTweetsByStatusID_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub cmdCollectTweetsByStatusID_Click(sender As System.Object, e As System.EventArgs) Handles cmdCollectTweetsByStatusID.Click
         ofdOpenFileDialog.Title = "Select file with Twitter status IDs or URLs to download"
 
         If ofdOpenFileDialog.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
@@ -150,7 +150,7 @@ Partial Public Class frmDataCollection
 
     End Sub
 
-    Private Sub chkGetTweetsFromStatusIDs_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub chkGetTweetsFromStatusIDs_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chkGetTweetsFromStatusIDs.CheckedChanged
         If chkGetTweetsFromStatusIDs.Checked = True Then
             cmdMonitorTwitter.Text = "Get tweets from IDs"
         Else
@@ -159,7 +159,7 @@ Partial Public Class frmDataCollection
         cmdMonitorTwitter.Enabled = True
     End Sub
 
-    Private Sub cmdQuit_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub cmdQuit_Click(sender As System.Object, e As System.EventArgs) Handles cmdQuit.Click
         Dim sWarning As String
         Dim sProjectFolder As String
         Dim sProjectSubFolders As String()
@@ -241,7 +241,7 @@ Partial Public Class frmDataCollection
         End If
     End Sub
 
-    Private Sub cmdSetYouTubeVideosEarliestDate_Click(sender As Object, e As EventArgs)
+    Private Sub cmdSetYouTubeVideosEarliestDate_Click(sender As Object, e As EventArgs) Handles cmdSetYouTubeVideosEarliestDate.Click
         Dim iYear As Integer
         Dim iMonth As Integer
         Dim iDay As Integer
@@ -268,7 +268,7 @@ Partial Public Class frmDataCollection
 
     End Sub
 
-    Private Sub cmdDownloadTimelinesFromFile_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub cmdDownloadTimelinesFromFile_Click(sender As System.Object, e As System.EventArgs) Handles cmdDownloadTimelinesFromFile.Click
         '' ****************************************
         '' Purpose: Download from each of a set of usernames (given in a text file)
         '' Version: 4. v2
@@ -324,7 +324,7 @@ Partial Public Class frmDataCollection
         Return strIPAddress
     End Function
 
-    Private Sub cmdAbortResponsiveSleep_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdAbortResponsiveSleep_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAbortResponsiveSleep.Click
         bgAbortResponsiveSleep = True
         Me.Text = "Waking..."
         Application.DoEvents()
@@ -401,7 +401,7 @@ Partial Public Class frmDataCollection
 
     End Sub
 
-    Private Sub txtTwitter2Type_Validating(sender As Object, e As ComponentModel.CancelEventArgs)
+    Private Sub txtTwitter2Type_Validating(sender As Object, e As ComponentModel.CancelEventArgs) Handles txtTwitter2Type.Validating
         ' Values other than 1, 2 or 3 leave the interface as it is.
         If txtTwitter2Type.Text = "1" Then ConfigureInterfaceForRecentSearch()
         If txtTwitter2Type.Text = "2" Then ConfigureInterfaceForAcademicResearch()
@@ -447,15 +447,15 @@ Partial Public Class frmDataCollection
 
     End Sub
 
-    Private Sub lklAcademicTwitterV2Access_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs)
+    Private Sub lklAcademicTwitterV2Access_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lklAcademicTwitterV2Access.LinkClicked
         ActivateLinkLabelLink(lklAcademicTwitterV2Access, "https://developer.twitter.com/en/products/twitter-api/academic-research")
     End Sub
 
-    Private Sub lklStandardTwitterV2Access_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs)
+    Private Sub lklStandardTwitterV2Access_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lklStandardTwitterV2Access.LinkClicked
         ActivateLinkLabelLink(lklStandardTwitterV2Access, "https://developer.twitter.com/en/portal/petition/essential/basic-info")
     End Sub
 
-    Private Sub cboAccessMethod_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub cboAccessMethod_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboAccessMethod.SelectedIndexChanged
         ' Any other access method text leaves the interface unchanged.
         If cboAccessMethod.Text = "Developer bearer token" Then ConfigureInterfaceForRecentSearch()
         If cboAccessMethod.Text = "Academic bearer token" Then ConfigureInterfaceForAcademicResearch()
@@ -464,24 +464,24 @@ Partial Public Class frmDataCollection
     Private Sub txtYouTubeV3ApiKey_TextChanged(sender As Object, e As EventArgs) Handles txtYouTubeV3ApiKey.TextChanged
     End Sub
 
-    Private Sub chkAnonymiseUsers_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub chkAnonymiseUsers_CheckedChanged(sender As Object, e As EventArgs) Handles chkAnonymiseUsers.CheckedChanged
         chkSaveAnonymisationIndexes.Visible = chkAnonymiseUsers.Checked
         chkSaveOringinalComments.Visible = chkAnonymiseUsers.Checked
     End Sub
 
-    Private Sub chkAnonymiseUsers_Validated(sender As Object, e As EventArgs)
+    Private Sub chkAnonymiseUsers_Validated(sender As Object, e As EventArgs) Handles chkAnonymiseUsers.Validated
         ' This repeats the CheckedChanged logic so the dependent boxes match the checkbox again
         ' after focus leaves it.
         chkSaveAnonymisationIndexes.Visible = chkAnonymiseUsers.Checked
         chkSaveOringinalComments.Visible = chkAnonymiseUsers.Checked
     End Sub
 
-    Private Sub lklSignForTikTokResearch_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs)
+    Private Sub lklSignForTikTokResearch_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lklSignForTikTokResearch.LinkClicked
         lklSignForTikTokResearch.LinkVisited = True
         OpenPageInBrowser("https://developers.tiktok.com/products/research-api/")
     End Sub
 
-    Private Sub txtTikTokClientKey_TextChanged(sender As Object, e As EventArgs)
+    Private Sub txtTikTokClientKey_TextChanged(sender As Object, e As EventArgs) Handles txtTikTokClientKey.TextChanged
         If txtTikTokClientKey.Text = "Alex" Then
             txtTikTokClientKey.Text = "YOUR_TIKTOK_CLIENT_KEY"
             txtTikTokClientSecretKey.Text = "YOUR_TIKTOK_CLIENT_SECRET"
@@ -495,13 +495,13 @@ Partial Public Class frmDataCollection
         If txtTikTokQueries.Text <> "" AndAlso txtTikTokClientKey.Text <> "" AndAlso txtTikTokClientSecretKey.Text <> "" Then cmdStartTikTok.Enabled = True Else cmdStartTikTok.Enabled = False
     End Sub
 
-    Private Sub txtTikTokQueries_TextChanged(sender As Object, e As EventArgs)
+    Private Sub txtTikTokQueries_TextChanged(sender As Object, e As EventArgs) Handles txtTikTokQueries.TextChanged
         ' Any "@" switches to user queries. Removing it later does not switch back.
         If txtTikTokQueries.Text.IndexOf("@") >= 0 Then optQueriesAreTikTokUsers.Checked = True
         CanSearchTikTok()
     End Sub
 
-    Private Sub txtTikTokClientSecretKey_TextChanged(sender As Object, e As EventArgs)
+    Private Sub txtTikTokClientSecretKey_TextChanged(sender As Object, e As EventArgs) Handles txtTikTokClientSecretKey.TextChanged
         CanSearchTikTok()
     End Sub
 

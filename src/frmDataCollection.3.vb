@@ -10,7 +10,7 @@ Partial Public Class frmDataCollection
     ''' Saves the queries to the project folder, sets credentials, collects for the chosen mode,
     ''' converts the comment files, records the run, then closes the form.
     ''' </summary>
-    Private Sub cmdStartTikTok_Click(sender As Object, e As EventArgs)
+    Private Sub cmdStartTikTok_Click(sender As Object, e As EventArgs) Handles cmdStartTikTok.Click
         Dim sOutputFile As String
         Dim iCodeForWho, iCodeForComments, iCodeForGlobalFormat, iCodeForVideos, iCodeForVideoInfoWhateverThisIs, iCodeForPageDetails, iCodeForNewSubtitles As Integer
         Dim sInputFile As String

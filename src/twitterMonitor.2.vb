@@ -445,7 +445,7 @@ Partial Module twitterMonitor
     ''' Jan 15 10:20:30 +0000 2013" gives "2013 Jan 15 10:20:30". Anything else is returned
     ''' unchanged.
     ''' </summary>
-    Private Function s_StandardiseTwitterDate(ByVal sDate As String) As String
+    Public Function s_StandardiseTwitterDate(ByVal sDate As String) As String
         Dim sBits() As String
 
         If sDate.IndexOf(" ") < 0 Then

@@ -97,7 +97,7 @@ Partial Module twitterMonitor
             igTwitterURLCount = igTwitterURLCount + 1
             RedimTwitterUrlArraysIfNecessary(iMaxURLs)
 
-            sgTwitterURL(igTwitterURLCount) = "https://api.twitter.com/2/users/" & sIDs(i1) & sgTwitter2TimelineRootUrlPart2 & sgTwitter2TimelineRootUrlEnding
+            sgTwitterURL(igTwitterURLCount) = sgTwitter2TimelineRootUrlPart1 & sIDs(i1) & sgTwitter2TimelineRootUrlPart2 & sgTwitter2TimelineRootUrlEnding
 
             If bIgnoreRetweets Then sgTwitterURL(igTwitterURLCount) &= "&exclude=retweets"
             sgTwitterURLLabel(igTwitterURLCount) = sIDs(i1)
