@@ -232,7 +232,8 @@ Module TikTok
     Public Function d_GetTikTokDate(ByVal sDate As String) As Date
         sDate = sDate.Trim.ToLower.Replace("ago", "").Trim
         If sDate <> "" AndAlso sDate.All(AddressOf Char.IsDigit) Then Return New Date(1970, 1, 1, 0, 0, 0).AddSeconds(CDbl(sDate))
-        Dim iNumber As Integer = CInt(sDate.Substring(0, sDate.Length - 1))
+        Dim iNumber As Integer
+        If sDate.Length < 2 OrElse Not Integer.TryParse(sDate.Substring(0, sDate.Length - 1), iNumber) Then Throw New FormatException("Not a TikTok date: " & sDate)
         Select Case sDate.Substring(sDate.Length - 1)
             Case "s" : Return Now.AddSeconds(-iNumber)
             Case "m" : Return Now.AddMinutes(-iNumber)

@@ -362,7 +362,7 @@ Module twitter
         If sText = "" Then sText = s_JsonText(oTweet, "text")
         Dim sDate As String = s_JsonText(oTweet, "created_at")
         Dim dDate As Date
-        If Date.TryParseExact(sDate, "ddd MMM dd HH:mm:ss zzz yyyy", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.AdjustToUniversal, dDate) Then sDate = dDate.ToString("yyyy-MM-ddTHH:mm:ssZ")
+        If Date.TryParseExact(sDate, "ddd MMM dd HH:mm:ss '+0000' yyyy", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.AssumeUniversal Or Globalization.DateTimeStyles.AdjustToUniversal, dDate) Then sDate = dDate.ToString("yyyy-MM-ddTHH:mm:ssZ")
         sw.WriteLine("StatusID" & vbTab & s_JsonText(oTweet, "id_str") & vbTab & sDate & vbTab & s_StripLfCrTab(sText) & vbTab & s_JsonText(oTweet, "lang") & vbTab & s_JsonText(oTweet, "place.full_name") & vbTab & s_JsonText(oTweet, "place.country_code") & vbTab & s_StripLfCrTab(s_JsonText(oTweet, "user.name")) & vbTab & s_JsonText(oTweet, "user.screen_name") & vbTab & s_JsonText(oTweet, "user.followers_count") & vbTab & s_JsonText(oTweet, "retweet_count") & vbTab & s_JsonText(oTweet, "favorite_count") & vbTab & "" & vbTab & s_JsonText(oTweet, "in_reply_to_screen_name") & vbTab & s_JsonText(oTweet, "user.id_str"))
         igTweetsSaved += 1
     End Sub
