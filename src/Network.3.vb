@@ -833,6 +833,7 @@ Partial Public Class Network
         ' coordinates, which triggers a random layout below. A file whose node 1 truly sits at X 0
         ' also gets relaid out.
         igNodeX(1) = 0 ' 0 = no layout
+        bgArrowTwinsCalculated = False
 
         LoadNetworkFromPajekFileF(sFileName, sgNodeName, igNodeX, igNodeY, fgNodeSize, cgNodeFill, cgNodeBoundary, _
               sgNodeShape, igNodeCount, _
