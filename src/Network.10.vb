@@ -472,18 +472,18 @@ Partial Public Class Network
     ''' nodes. When bBinaryWeights is set every arrow counts as length 1, otherwise its width is
     ''' used as its length.
     ''' </summary>
-    Private Sub BetweennessCentrality(ByVal bBinaryWeights As Boolean, ByRef fBetweenness() As Double)
+    Private Sub BetweennessCentrality(ByVal bBinaryWeights As Boolean, ByRef fBetweenness() As Double, ByVal iNodes As Integer, ByRef iArrowSource() As Integer, ByRef iArrowTarget() As Integer, ByRef fArrowWidth() As Single, ByVal iArrows As Integer)
         ' Any path of this length or more counts as unreachable, so summed arrow weights must stay
         ' below it.
         Dim fInfinity As Double = 100000
-        ReDim fBetweenness(igNodeCount + 1)
+        ReDim fBetweenness(iNodes + 1)
         Dim fShortestPathLength(,) As Double
         Dim iShortestPathCount(,) As Integer
         Dim i, j, k As Integer
-        FindAndCountAllShortestPathLengths(bBinaryWeights, fInfinity, fShortestPathLength, iShortestPathCount)
-        For k = 1 To igNodeCount
-            For i = 1 To igNodeCount
-                For j = 1 To igNodeCount
+        FindAndCountAllShortestPathLengths(bBinaryWeights, fInfinity, fShortestPathLength, iShortestPathCount, iNodes, iArrowSource, iArrowTarget, fArrowWidth, iArrows)
+        For k = 1 To iNodes
+            For i = 1 To iNodes
+                For j = 1 To iNodes
                     ' Ordered pairs are used and arrows are followed only from source to target.
                     ' In a network with arrows both ways, each pair therefore adds twice.
                     If i <> k AndAlso j <> k AndAlso i <> j Then
@@ -508,16 +508,16 @@ Partial Public Class Network
     ''' Fills both tables for every root node, indexed from 1. Entries for pairs with no path stay
     ''' 0.
     ''' </summary>
-    Private Sub FindAndCountAllShortestPathLengths(ByVal bBinaryWeights As Boolean, ByRef fInfinity As Double, ByRef fShortestPathLength(,) As Double, ByRef iShortestPathCount(,) As Integer)
+    Private Sub FindAndCountAllShortestPathLengths(ByVal bBinaryWeights As Boolean, ByRef fInfinity As Double, ByRef fShortestPathLength(,) As Double, ByRef iShortestPathCount(,) As Integer, ByVal iNodes As Integer, ByRef iArrowSource() As Integer, ByRef iArrowTarget() As Integer, ByRef fArrowWidth() As Single, ByVal iArrows As Integer)
         '*this finds the shortest path, so that you can calculate the betweenness centrality of each node in the network
         '*the shortest path calculation is from http://en.wikipedia.org/wiki/Dijkstra's_algorithm
-        Dim fMinPathLength(igNodeCount + 1), fPathLength As Double 'fPathLength is the length of the shortest path from RootNode to Node_i
-        Dim iMinPathCount(igNodeCount + 1), iRootNode, iNodeCount, iCandidateNode, iRootNodeConnectionCount As Integer '*the node from which the path lengths are calculated
-        Dim bNodeProcessed(igNodeCount + 1) As Boolean
-        ReDim fShortestPathLength(igNodeCount + 1, igNodeCount + 1) 'contains the length of the shortest path between node_i and node_j
-        ReDim iShortestPathCount(igNodeCount + 1, igNodeCount + 1)
-        For iRootNode = 1 To igNodeCount 'iRootNode can be a parent or a child
-            For iNodeCount = 1 To igNodeCount
+        Dim fMinPathLength(iNodes + 1), fPathLength As Double 'fPathLength is the length of the shortest path from RootNode to Node_i
+        Dim iMinPathCount(iNodes + 1), iRootNode, iNodeCount, iCandidateNode, iRootNodeConnectionCount As Integer '*the node from which the path lengths are calculated
+        Dim bNodeProcessed(iNodes + 1) As Boolean
+        ReDim fShortestPathLength(iNodes + 1, iNodes + 1) 'contains the length of the shortest path between node_i and node_j
+        ReDim iShortestPathCount(iNodes + 1, iNodes + 1)
+        For iRootNode = 1 To iNodes 'iRootNode can be a parent or a child
+            For iNodeCount = 1 To iNodes
                 bNodeProcessed(iNodeCount) = False
                 fMinPathLength(iNodeCount) = fInfinity '*this is the shortest path that has been found from RootNode to NodeCount
                 iMinPathCount(iNodeCount) = 0 '*the number of paths of the shortest length found
@@ -528,19 +528,19 @@ Partial Public Class Network
             Do While iCandidateNode > 0 '*while there are nodes for which the shortest path hasn't been found
                 bNodeProcessed(iCandidateNode) = True '*when you chose a node you've answered the question for that node
                 ' Every arrow is scanned for each settled node, so the whole run costs about
-                ' igNodeCount squared times (igNodeCount + igArrowCount).
-                For iRootNodeConnectionCount = 1 To igArrowCount
-                    If igArrowSource(iRootNodeConnectionCount) = iCandidateNode AndAlso Not bNodeProcessed(igArrowTarget(iRootNodeConnectionCount)) Then
+                ' iNodes squared times (iNodes + iArrows).
+                For iRootNodeConnectionCount = 1 To iArrows
+                    If iArrowSource(iRootNodeConnectionCount) = iCandidateNode AndAlso Not bNodeProcessed(iArrowTarget(iRootNodeConnectionCount)) Then
                         If (bBinaryWeights) Then
                             fPathLength = fMinPathLength(iCandidateNode) + 1 '*"+1" because each step is the same length
                         Else
-                            fPathLength = fMinPathLength(iCandidateNode) + fgArrowWidth(iRootNodeConnectionCount)
+                            fPathLength = fMinPathLength(iCandidateNode) + fArrowWidth(iRootNodeConnectionCount)
                         End If
-                        If fPathLength < fMinPathLength(igArrowTarget(iRootNodeConnectionCount)) Then
-                            fMinPathLength(igArrowTarget(iRootNodeConnectionCount)) = fPathLength
-                            iMinPathCount(igArrowTarget(iRootNodeConnectionCount)) = 1
-                        ElseIf fPathLength = fMinPathLength(igArrowTarget(iRootNodeConnectionCount)) Then
-                            iMinPathCount(igArrowTarget(iRootNodeConnectionCount)) += 1
+                        If fPathLength < fMinPathLength(iArrowTarget(iRootNodeConnectionCount)) Then
+                            fMinPathLength(iArrowTarget(iRootNodeConnectionCount)) = fPathLength
+                            iMinPathCount(iArrowTarget(iRootNodeConnectionCount)) = iMinPathCount(iCandidateNode)
+                        ElseIf fPathLength = fMinPathLength(iArrowTarget(iRootNodeConnectionCount)) Then
+                            iMinPathCount(iArrowTarget(iRootNodeConnectionCount)) += iMinPathCount(iCandidateNode)
                         End If
                     End If
                     'choose next unprocessed node, i.e. one for which MinimumPathLength is NOT yet established and the MinimumPathLength is lowest
@@ -550,7 +550,7 @@ Partial Public Class Network
                 ' Settling nodes in this order assumes no arrow width is negative.
                 iCandidateNode = -1
                 fPathLength = fInfinity
-                For iNodeCount = 1 To igNodeCount
+                For iNodeCount = 1 To iNodes
                     'choose and check vertex U as Dist != +infinity and Known[U] == false (not already known as the shortest length).
                     If Not bNodeProcessed(iNodeCount) AndAlso fMinPathLength(iNodeCount) < fPathLength Then
                         iCandidateNode = iNodeCount
@@ -561,7 +561,7 @@ Partial Public Class Network
             Loop
             ' Only reached nodes are written. Unreachable pairs keep the 0 length and 0 count from
             ' the ReDim, and the root itself gets length 0 and count 1.
-            For iNodeCount = 1 To igNodeCount
+            For iNodeCount = 1 To iNodes
                 If iMinPathCount(iNodeCount) > 0 Then
                     fShortestPathLength(iRootNode, iNodeCount) = fMinPathLength(iNodeCount)
                     iShortestPathCount(iRootNode, iNodeCount) = iMinPathCount(iNodeCount)

@@ -346,7 +346,13 @@ Partial Public Class Network
                                     Exit Sub
                                 End If
                                 iArrowSource(iArrowCount) = iSourceIndex
-                                iArrowTarget(iArrowCount) = iTargetIndex
+                                ' A row written with a leading separator has its first column at
+                                ' piece 1, otherwise at piece 0
+                                If sLine(0) = "" Then
+                                    iArrowTarget(iArrowCount) = iTargetIndex
+                                Else
+                                    iArrowTarget(iArrowCount) = iTargetIndex + 1
+                                End If
                                 fArrowWidth(iArrowCount) = fNetworkEdgeWeight
                                 If bLoadDrawingInfo Then
                                     cArrowColor(iArrowCount) = cgDefaultArrowColour

@@ -403,16 +403,14 @@ Partial Public Class Network
                             Else
                                 sURL = "http://" & sURL
                             End If
-                            ' Double quotes are removed because the address is passed inside
-                            ' quotes on the command line.
-                            Shell("explorer.exe """ & sURL.Replace("""", "") & """", AppWinStyle.MinimizedFocus)
+                            zPARSEURL.OpenPageInBrowser(sURL)
                             Exit For
                         End If
                     End If
                 End If
                 ' The query is escaped so that spaces and symbols in the node text survive as one
                 ' URL argument.
-                Shell("explorer.exe ""http://www.google.co.uk/search?sourceid=navclient&ie=UTF-8&rls=HPEA,HPEA:2006-31,HPEA:en&q=" & Uri.EscapeDataString(sURL) & """", AppWinStyle.MinimizedFocus)
+                zPARSEURL.OpenPageInBrowser("http://www.google.co.uk/search?sourceid=navclient&ie=UTF-8&rls=HPEA,HPEA:2006-31,HPEA:en&q=" & Uri.EscapeDataString(sURL))
                 Exit For
             End If
         Next i
@@ -465,7 +463,7 @@ Partial Public Class Network
             ' dimensions.
             Call GetScreenDimensions(i, l, p, t, False)
             igNodeX(z) = CInt(i + (p - i) * Rnd())
-            igNodeY(z) = CInt(i + (t - l) * Rnd())
+            igNodeY(z) = CInt(l + (t - l) * Rnd())
             fgNodeSize(z) = 20.0
             cgNodeFill(z) = Color.Red
             igNodeBorderWidth(z) = 1

@@ -513,7 +513,7 @@ Partial Public Class Network
         For n = 1 To igNodeCount
             If s_NodeURLOnly(n) <> "" Then iColour(n) = i_GetTriePositionForString(s_GetTLDFromURL(s_NodeURLOnly(n)), sDomains, iDomainLessPointers, iDomainMorePointers, iDomainCount, False)
         Next n
-        ColourNodes(iColour, iColourIndex)
+        ColourNodes(iColour, iDomainCount)
         If MsgBox("Do you want to add a TLD key? This will override any existing key.", MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then
             ' Cutting the count back to the title discards the old key before AddKey appends the
             ' new one.

@@ -768,7 +768,7 @@ Partial Public Class Network
                 End If
             Next
 
-            ColourNodes(iColour, iFirstColour)
+            ColourNodes(iColour, iUniqueItems)
             If iExtractionType = 4 Then
                 'add a colour key?
                 If MsgBox("Do you want to add a TLD key? This will override any existing key.", MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then

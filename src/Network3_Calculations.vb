@@ -64,7 +64,7 @@ Partial Public Class Network
         Dim fBetweennessBinaryUndirected() As Double
         Dim oStreamForResultsFile As StreamWriter
 
-        BetweennessCentrality(True, fBetweennessBinaryUndirected)
+        BetweennessCentrality(True, fBetweennessBinaryUndirected, iNodeCount, iArrowSource, iArrowTarget, fArrowWidth, iArrowCount)
 
         'First, find the redefined indegrees and outdegrees - these are used throughout this calculation
         'The indegree is the width of arrows pointing into the node, so we first add the arrow width to the target node

@@ -7,6 +7,8 @@ Partial Public Class Network
         ' Node names are drawn in the default font, which otherwise only the font dialog sets
         fntgDefaultFont = fdgFont.Font
         Call ShowNodeInfoAllNodes()
+        ' The form has its final size only now, so put the tabs against its right edge
+        Call frmNetwork_Resize(Me, e)
 
         ' Load the network that the calling window asked for
         If sgPajekFileToLoad <> "" Then
@@ -80,6 +82,9 @@ Partial Public Class Network
                 If i_GetArrowTwin(iArrow) <> iArrow Then
                     igArrowDisplaceX(iArrow) = CInt(fDY / fLength * (f_ArrowWidthDrawn(iArrow) / 2 + 1))
                     igArrowDisplaceY(iArrow) = CInt(-fDX / fLength * (f_ArrowWidthDrawn(iArrow) / 2 + 1))
+                Else
+                    igArrowDisplaceX(iArrow) = 0
+                    igArrowDisplaceY(iArrow) = 0
                 End If
             End If
 

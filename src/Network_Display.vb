@@ -159,6 +159,7 @@ Partial Public Class Network
                 igArrowSource(iNextArrowNew) = igArrowSource(I)
                 igArrowTarget(iNextArrowNew) = igArrowTarget(I)
                 fgArrowWidth(iNextArrowNew) = fgArrowWidth(I)
+                cgArrowColor(iNextArrowNew) = cgArrowColor(I)
             Else
                 iCountDeleted += 1
             End If
@@ -352,6 +353,9 @@ Partial Public Class Network
                     cgNodeFill(iNextNodeNew) = cgNodeFill(I)
                     cgNodeBoundary(iNextNodeNew) = cgNodeBoundary(I)
                     sgNodeName(iNextNodeNew) = sgNodeName(I)
+                    sgNodeInfo(iNextNodeNew) = sgNodeInfo(I)
+                    bgShowNodeName(iNextNodeNew) = bgShowNodeName(I)
+                    bgShowNodeInfo(iNextNodeNew) = bgShowNodeInfo(I)
                     bgPinNode(iNextNodeNew) = bgPinNode(I)
                     sgNodeShape(iNextNodeNew) = sgNodeShape(I)
                     fngNodeFont(iNextNodeNew) = fngNodeFont(I)
