@@ -886,7 +886,7 @@ Friend Class frmTimeSeriesGraph
 
         'Write the main working string to drive
         Try
-            iNegStart = txtSentimentCounts.Text.IndexOf("Neg" & vbTab & "1")
+            iNegStart = txtSentimentCounts.Text.IndexOf("Neg" & sgEmotionTypeLoaded & vbTab & "1")
             If iNegStart > 0 Then
                 Dim oWriteStreamNeg As System.IO.StreamWriter
                 Dim oWriteStreamPos As System.IO.StreamWriter
@@ -899,7 +899,7 @@ Friend Class frmTimeSeriesGraph
                 oWriteStreamNeg.Close()
                 oWriteStreamPos.Close()
             Else
-                MsgBox("Did not save - could not find Neg" & vbTab & "1")
+                MsgBox("Did not save - could not find Neg" & sgEmotionTypeLoaded & vbTab & "1")
             End If
         Catch ex As Exception
 

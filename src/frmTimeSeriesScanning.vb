@@ -675,6 +675,7 @@ CopyError:
         Dim iMatchingItemID() As Integer
         Dim iMatchingItemIDCount As Integer
         Dim iItemIDArraySize As Integer
+        Dim sScanFileRoot As String
         'Get the first and final words to be considered, the min and max frequencies from the form
 
         On Error GoTo TimeSeriesFileError
@@ -717,11 +718,13 @@ CopyError:
         'Open output file and print out headers
         CalculateCumulativeAndTotalItemsOrFeeds(iCumulativeTotalItems, iTotalItemsOrFeedsPerDay, sCountingUnit)
 
+        ' The top stories report below reads back the same file, so its name is kept.
         If optReportProportionOfFeedsPerDayContainingEachWord.Checked Then
-            FileOpen(10, s_ChopFileNameExtension(sRootFileName) & ".proportion of " & sCountingUnit & " containing word.txt", OpenMode.Output)
+            sScanFileRoot = s_ChopFileNameExtension(sRootFileName) & ".proportion of " & sCountingUnit & " containing word"
         Else
-            FileOpen(10, s_ChopFileNameExtension(sRootFileName) & ".total " & sCountingUnit & " containing word.txt", OpenMode.Output)
+            sScanFileRoot = s_ChopFileNameExtension(sRootFileName) & ".total " & sCountingUnit & " containing word"
         End If
+        FileOpen(10, sScanFileRoot & ".txt", OpenMode.Output)
 
         'Print out details of search conditions at the top!
         PrintLine(10, sbInfo.ToString)
@@ -843,7 +846,7 @@ CopyError:
             iClustersToPresent = CInt(Val(txtNumberOfWordsForTopStoriesReport.Text))
             'if fewer words found than this number then use total words found
             If iClustersToPresent > iMatchingWordCount Then iClustersToPresent = iMatchingWordCount
-            SelectTheTopResultsInFileAndClusterByItemMembership(s_ChopFileNameExtension(sRootFileName) & ".proportion of " & sCountingUnit & " containing word", iClustersToPresent, iStartCheckingDay, iEndCheckingDay, iMatchingWordCount,
+            SelectTheTopResultsInFileAndClusterByItemMembership(sScanFileRoot, iClustersToPresent, iStartCheckingDay, iEndCheckingDay, iMatchingWordCount,
             CInt(Val(txtMaxWordDistance.Text)), Val(txtClusterProportion.Text), chkIncludeSnippets.Checked, sbInfo.ToString)
         End If
         Exit Sub
@@ -1292,7 +1295,7 @@ CombineError:
         eventArgs.Cancel = Cancel
     End Sub
 
-    Private Sub txtFirstDayToConsider_Validating(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs)
+    Private Sub txtFirstDayToConsider_Validating(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles txtFirstDayToConsider.Validating
         Dim Cancel As Boolean = eventArgs.Cancel
         If Val(txtFirstDayToConsider.Text) < 1 Then
             MsgBox("The first day to consider must be at least day 1!")
