@@ -209,7 +209,7 @@ Module modClassificationOfLanguage
 
     ''' <summary>
     ''' Upper and lower case map to the same code from 0 to 25, so "Ab" and "ab" count as the same
-    ''' bigram. Any other character gives -1.
+    ''' bigram. Accented letters 192-255 map to 26-89. Any other character gives -1.
     ''' </summary>
     Public Function i_ValidLetterCode(ByRef sChar As String) As Integer
         'Returns -1 if the ASCII code is invalid
@@ -218,7 +218,7 @@ Module modClassificationOfLanguage
                 i_ValidLetterCode = Asc(sChar) - 97
             Case 65 To 90   'A-Z
                 i_ValidLetterCode = Asc(sChar) - 65
-            Case -63
+            Case 192 To 255
                 i_ValidLetterCode = Asc(sChar) - 166
             Case Else
                 i_ValidLetterCode = -1

@@ -1359,7 +1359,9 @@ Module ssthEmotionDetectionTagged
                 End If
                 ExtractDataFromFeedItemHeading(t, dDate, iItemID, iFeed, iCitations, False, sName, "")
             Else
-                strBuffer &= t & vbCrLf
+                ' Lines are joined with a space: the tagger ends words and emoticons only at a
+                ' space, so a line break would stick to the last word of the line.
+                strBuffer &= t & " "
             End If
             t = oSR.ReadLine
         Loop
