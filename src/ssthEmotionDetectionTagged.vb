@@ -438,6 +438,8 @@ Module ssthEmotionDetectionTagged
         InitialiseNegatingWordList(bOverrideAllLoadedData)
         InitialiseIdiomLookupTable(bOverrideAllLoadedData, sEmotion)
         InitialiseQuestionWords(bOverrideAllLoadedData)
+        ' The word list lets the tagger shorten stretched words such as "loooove" to a known word.
+        InitialiseDictionary(bgOpenFilesInUTF8, bOverrideAllLoadedData)
     End Sub
 
     '*** ---------------------------------------------------------------------------------------------------------------------
