@@ -128,5 +128,6 @@ Public Module TestDialogs
             Click(frmTop, btnOK)
         End If
         hAnswered.Add(frmTopDialog)
+        If Seen.Count > 0 Then Console.WriteLine("[dialog] " & Seen.Last & " -> " & If(sAnswer, "(default)"))
     End Sub
 End Module
