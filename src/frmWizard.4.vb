@@ -42,8 +42,8 @@ Partial Friend Class frmWizard
                             If Not s_GetFileNameOfFile(sProject).IndexOf("_") = 0 Then
                                 If b_ValidProjectFolder(sProject) Then
                                     ' Keeps only the last path segment, so "C:\data\Elections" is
-                                    ' listed as "Elections".
-                                    iPos = InStrRev(sProject, "\")
+                                    ' listed as "Elections"; under Mono the last separator may be "/".
+                                    iPos = Math.Max(InStrRev(sProject, "\"), InStrRev(sProject, "/"))
                                     If iPos > 0 Then sProject = Mid(sProject, iPos + 1)
                                     lstProjects.Items.Add(sProject)
                                 End If
