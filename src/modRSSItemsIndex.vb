@@ -115,7 +115,7 @@ Module modRSSItemsIndex
             If Not Directory.Exists(sgRSSDataFolder & sgActiveProject & "\complete index") Then Directory.CreateDirectory(sgRSSDataFolder & sgActiveProject & "\complete index")
             If Not Directory.Exists(sgRSSDataFolder & sgActiveProject & "\time series date sorted") Then Directory.CreateDirectory(sgRSSDataFolder & sgActiveProject & "\time series date sorted")
             If Not Directory.Exists(sgRSSDataFolder & sgActiveProject & "\Item and Feed IDs") Then Directory.CreateDirectory(sgRSSDataFolder & sgActiveProject & "\Item and Feed IDs")
-            If Not Directory.Exists(sgRSSDataFolder & sgActiveProject & "\Subprojects") Then Directory.CreateDirectory(sgRSSDataFolder & sgActiveProject & "\Subprojects")
+            If Not Directory.Exists(sgRSSDataFolder & sgActiveProject & "\subprojects") Then Directory.CreateDirectory(sgRSSDataFolder & sgActiveProject & "\subprojects")
             If Not Directory.Exists(sgRSSDataFolder & sgActiveProject & "\time series") Then Directory.CreateDirectory(sgRSSDataFolder & sgActiveProject & "\time series")
         Catch e As Exception
             MsgBox("Error creating folders in which to store files! Index will not be created/updated!" & vbCrLf & vbCrLf & e.Message)
