@@ -528,7 +528,7 @@ Partial Friend Class frmWizard
         sText = Me.Text
         Me.Text = "Checking internet..."
         Application.DoEvents()
-        sTestResult = twitter.s_RunTestLikeTwitterQueryWithUserAccessToken(twitter.s_WebRoot("https://mozdeh.example/Mozdeh/tree/main"))
+        sTestResult = twitter.s_RunTestLikeTwitterQueryWithUserAccessToken("https://mozdeh.example/Mozdeh/tree/main")
         Me.Cursor = Cursors.Default
         Me.Text = sText
         Application.DoEvents()
