@@ -14,7 +14,7 @@
 			Exit Sub
 		End If
 		
-		If Not IO.File.Exists(sgRSSDataFolder & sgActiveProject & "about.txt") Then
+		If Not IO.File.Exists(sgRSSDataFolder & lstProjects.Items(lstProjects.SelectedIndex).ToString & "\about.txt") Then
 			If MsgBox("Are you REALLY REALLY sure you want to delete the whole project <" & lstProjects.Items(lstProjects.SelectedIndex).ToString & ">?" & vbCrLf & vbCrLf & "All the data in this project will be permanently lost! FOREVER! WITH NO WAY BACK! NONE!", MsgBoxStyle.YesNoCancel) <> MsgBoxResult.Yes Then
 				Exit Sub
 			End If
