@@ -157,7 +157,7 @@ Partial Friend Class mdiMain
         Dim iRedirectCount As Integer
 
         Do
-            httpClass.GetURLHTTPWebHeaderToCheckForRedirect(sURL) ' is also in UNSHORTNER routine
+            httpClass.GetURLHTTPWebHeaderToCheckForRedirect(twitter.s_WebRoot(sURL)) ' is also in UNSHORTNER routine
 
             ' An empty sgChangedURL means the header showed no redirect.
             If httpClass.sgChangedURL <> "" Then 'redirect
@@ -175,7 +175,7 @@ Partial Friend Class mdiMain
             End If
         Loop Until iRedirectCount > 0
 
-        Return "" 'avoid errors that all paths return a value
+        Return sURL
     End Function
     Public Function s_GetExpandedURL(ByVal sURL As String, ByRef frmForm As System.Windows.Forms.Form, Optional ByVal iTimeoutSecs As Integer = 30) As String
 

@@ -786,8 +786,8 @@ Module twitter
 
     ''' <summary>
     ''' Splits a raw tweets file (header line first) into (file)_Male.txt and (file)_Female.txt by
-    ''' the gender inferred from the first name of each tweet's author (the "Author" column, else
-    ''' column 8) with the project's male and female name lists. Both files start with the header.
+    ''' the gender inferred from the first name of each tweet's author (column 8, the author's name)
+    ''' with the project's male and female name lists. Both files start with the header.
     ''' </summary>
     Public Sub SplitRawDataFolderByGender(ByVal sRawTweetsFile As String)
         Dim sMaleFile As String = sgRSSDataFolder & "\Male Names.txt"
@@ -798,8 +798,7 @@ Module twitter
         Dim srTweets As New IO.StreamReader(sRawTweetsFile)
         Dim sLine As String = srTweets.ReadLine
         If sLine Is Nothing Then srTweets.Close() : Exit Sub
-        Dim iAuthorCol As Integer = Array.IndexOf(sLine.Split(vbTab), "Author")
-        If iAuthorCol < 0 Then iAuthorCol = 7
+        Const AUTHOR_COL As Integer = 7
         Dim swMale As New IO.StreamWriter(s_ChopFileNameExtension(sRawTweetsFile) & "_Male.txt")
         Dim swFemale As New IO.StreamWriter(s_ChopFileNameExtension(sRawTweetsFile) & "_Female.txt")
         swMale.WriteLine(sLine)
@@ -808,8 +807,8 @@ Module twitter
         sLine = srTweets.ReadLine
         Do Until sLine Is Nothing
             sFields = sLine.Split(vbTab)
-            If UBound(sFields) >= iAuthorCol AndAlso sFields(iAuthorCol) <> "" Then
-                Select Case i_InferGenderFromName(sFields(iAuthorCol), sMaleFile, sFemaleFile)
+            If UBound(sFields) >= AUTHOR_COL AndAlso sFields(AUTHOR_COL) <> "" Then
+                Select Case i_InferGenderFromName(sFields(AUTHOR_COL), sMaleFile, sFemaleFile)
                     Case MALE : swMale.WriteLine(sLine)
                     Case FEMALE : swFemale.WriteLine(sLine)
                 End Select
