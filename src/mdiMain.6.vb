@@ -47,7 +47,7 @@ Partial Friend Class mdiMain
         Application.DoEvents()
         frmSearch.DefInstance.BringToFront()
         Application.DoEvents()
-        frmSearch.DefInstance.WindowState = FormWindowState.Maximized
+        frmSearch.DefInstance.Dock = DockStyle.Fill
         Application.DoEvents()
 
         ' For TripAdvisor data sources the time series graph starts off, and the menu tick is
