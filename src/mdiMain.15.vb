@@ -215,6 +215,8 @@ Partial Friend Class mdiMain
         Dim srProjectCountrysOut As New IO.StreamWriter(sProjectUserInfoFile, False, System.Text.Encoding.UTF8)
 
         b_GetUserCountriesFromTwitter = twitter.b_GetTwitterUserInfoFromUsernameList(iFeedsNeeded, iFeedNeededCount, srOut, srProjectCountrysOut, Me)
+        ' The project file just written holds each user found with a country column.
+        If b_GetUserCountriesFromTwitter Then i_PopulateUserCountriesFromMozdehFileV1(sProjectUserInfoFile, sUsers, iUsersLessPtr, iUsersMorePtr, iUsersId, iUsersCount, Me)
 
     End Function
 
