@@ -890,7 +890,7 @@ Partial Friend Class mdiMain
 
     ''' <summary>
     ''' The user information file saved when getting countries, with its username and description
-    ''' columns (0-based): the project's Twitter2UserInfo.txt (V2) or the shared UserInfoFile.txt
+    ''' columns (0-based): the project's Twitter2UserInfo.txt (V2) or TwitterUserInfoFile.txt
     ''' (V1), whose columns are UserName, Country, DisplayName, Location, Description.
     ''' </summary>
     Private Function s_UserInfoFile(ByRef iUserCol As Integer, ByRef iDescriptionCol As Integer) As String
@@ -901,7 +901,7 @@ Partial Friend Class mdiMain
         End If
         iUserCol = 0
         iDescriptionCol = 4
-        Return sgRSSDataFolder & "UserInfoFile.txt"
+        Return sgRSSDataFolder & sgActiveProject & "TwitterUserInfoFile.txt"
     End Function
 
     ''' <summary>
@@ -970,7 +970,7 @@ Partial Friend Class mdiMain
         If IO.File.Exists(sgRSSDataFolder & sgActiveProject & "Twitter2UserInfo.txt") Then
             i_PopulateUserCountriesFromMozdehFileV2(sgRSSDataFolder & sgActiveProject & "Twitter2UserInfo.txt", sUsers, iUsersLessPtr, iUsersMorePtr, iUsersId, iUsersCount, Me)
         Else
-            i_PopulateUserCountriesFromMozdehFileV1(sgRSSDataFolder & "UserInfoFile.txt", sUsers, iUsersLessPtr, iUsersMorePtr, iUsersId, iUsersCount, Me)
+            i_PopulateUserCountriesFromMozdehFileV1(sgRSSDataFolder & sgActiveProject & "TwitterUserInfoFile.txt", sUsers, iUsersLessPtr, iUsersMorePtr, iUsersId, iUsersCount, Me)
         End If
         frmSearch.DefInstance.PopulateCountryBoxIfNecessary()
         Me.Text = Application.ProductName
