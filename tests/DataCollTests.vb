@@ -183,17 +183,17 @@ Public Class DataCollTests
         WithForm(Sub(frm)
                      frm.txtYouTubeV3ApiKey.Text = "standin-key"
                      frm.optVideoIDs.Checked = True
-                     frm.txtYouTubeQueries.Text = "vidRain0001"
+                     frm.txtYouTubeQueries.Text = "vidRain0001" & vbCrLf & "vidRain0002"
                      frm.chkMaxOneYouTubeCommentPerUser.Checked = False
                      frm.chkAnonymiseUsers.Checked = True
                      frm.chkSaveAnonymisationIndexes.Checked = True
                      Raise(frm.cmdYouTubeV3SearchesFromBox, "OnClick")
                  End Sub)
         Dim sComments As List(Of String()) = Rows(sProject & "_Temp/YouTube.comments.txt")
-        Assert.Equal(3, sComments.Count)
+        Assert.Equal(4, sComments.Count)
         Assert.DoesNotContain(sComments, Function(r) r(7).Contains("Susan") OrElse r(7).Contains("Mary"))
         ' Susan's two comments share one pseudonym, in the name and the channel columns.
-        Dim sSusan As String() = sComments.Where(Function(r) r(3) <> "Ugr1a.r1").Select(Function(r) r(7)).Distinct.ToArray
+        Dim sSusan As String() = sComments.Where(Function(r) r(3) = "Ugr1a" OrElse r(3) = "Ugr1a.r2").Select(Function(r) r(7)).Distinct.ToArray
         Assert.Single(sSusan)
         Assert.StartsWith("@", sSusan(0))
         Assert.Contains(File.ReadAllLines(sProject & "_Temp/AnonymisationIndex.txt"), Function(s) s.StartsWith("@Susan White" & ControlChars.Tab))
