@@ -794,30 +794,28 @@ Module twitter
         Dim sFemaleFile As String = sgRSSDataFolder & "\Female Names.txt"
         If Not IO.File.Exists(sMaleFile) Then sMaleFile = sgGenderFolder & "Male Names.txt"
         If Not IO.File.Exists(sFemaleFile) Then sFemaleFile = sgGenderFolder & "Female Names.txt"
+        'each line with M, F or U and a tab in front
+        Dim sGendered As String = s_ChopFileNameExtension(sRawTweetsFile) & "_gendered.tmp"
+        InferGenderFromNames_IndividualFile(sRawTweetsFile, 7, sMaleFile, sFemaleFile, sGendered)
 
-        Dim srTweets As New IO.StreamReader(sRawTweetsFile)
-        Dim sLine As String = srTweets.ReadLine
-        If sLine Is Nothing Then srTweets.Close() : Exit Sub
-        Const AUTHOR_COL As Integer = 7
+        Dim srGendered As New IO.StreamReader(sGendered)
         Dim swMale As New IO.StreamWriter(s_ChopFileNameExtension(sRawTweetsFile) & "_Male.txt")
         Dim swFemale As New IO.StreamWriter(s_ChopFileNameExtension(sRawTweetsFile) & "_Female.txt")
-        swMale.WriteLine(sLine)
-        swFemale.WriteLine(sLine)
-        Dim sFields() As String
-        sLine = srTweets.ReadLine
+        Dim sLine As String = srGendered.ReadLine
+        If sLine IsNot Nothing Then
+            swMale.WriteLine(sLine.Substring(2))
+            swFemale.WriteLine(sLine.Substring(2))
+            sLine = srGendered.ReadLine
+        End If
         Do Until sLine Is Nothing
-            sFields = sLine.Split(vbTab)
-            If UBound(sFields) >= AUTHOR_COL AndAlso sFields(AUTHOR_COL) <> "" Then
-                Select Case i_InferGenderFromName(sFields(AUTHOR_COL), sMaleFile, sFemaleFile)
-                    Case MALE : swMale.WriteLine(sLine)
-                    Case FEMALE : swFemale.WriteLine(sLine)
-                End Select
-            End If
-            sLine = srTweets.ReadLine
+            If sLine.StartsWith("M" & vbTab) Then swMale.WriteLine(sLine.Substring(2))
+            If sLine.StartsWith("F" & vbTab) Then swFemale.WriteLine(sLine.Substring(2))
+            sLine = srGendered.ReadLine
         Loop
-        srTweets.Close()
+        srGendered.Close()
         swMale.Close()
         swFemale.Close()
+        IO.File.Delete(sGendered)
     End Sub
 
     ''' <summary>
