@@ -12,6 +12,7 @@ Public Class MenusTests
     Private Shared ReadOnly sStubs As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs"))
     Private Shared server As WebStandIn.WebStandInServer
     Private Shared sData As String
+    Private Shared sOldStandIn As String
 
     ''' <summary>
     ''' A fresh data folder holding project p (raw data\tweets.txt, reports, rssindex.txt of the
@@ -108,6 +109,7 @@ Public Class MenusTests
         File.WriteAllText(sWeb & "twitter/tweets.tsv", "id	author_id	created_at	lang	place_id	in_reply_to_user_id	retweets	likes	replies	text" & vbLf)
         File.WriteAllText(sWeb & "twitter/places.tsv", "id	full_name	country_code	country	lat	lon" & vbLf)
         If server IsNot Nothing Then server.Stop()
+        sOldStandIn = CStr(MozdehTwitterTimeSeriesAnalysis.My.MySettings.Default("WebStandInAddress"))
         Dim iPort As Integer = WebStandIn.WebStandInServer.i_FreePort()
         server = New WebStandIn.WebStandInServer(iPort, sWeb)
         server.Start()
@@ -248,7 +250,7 @@ Public Class MenusTests
             TestDialogs.Answer(sRaw, "4", sData & "long.txt")
             Click(Function(m) m.mnuExpandShortURLs)
         Finally
-            MozdehTwitterTimeSeriesAnalysis.My.MySettings.Default("WebStandInAddress") = ""
+            MozdehTwitterTimeSeriesAnalysis.My.MySettings.Default("WebStandInAddress") = sOldStandIn
         End Try
         Dim sLong() As String = Lines(sData & "long.txt")
         Assert.Contains("@bob @carol flu jab today #health http://example.org/news/rain.html", sLong(1))
@@ -313,7 +315,7 @@ Public Class MenusTests
             TestDialogs.Answer("Yes")
             Click(Function(m) m.mnuGetCountriesOfUsers)
         Finally
-            MozdehTwitterTimeSeriesAnalysis.My.MySettings.Default("WebStandInAddress") = ""
+            MozdehTwitterTimeSeriesAnalysis.My.MySettings.Default("WebStandInAddress") = sOldStandIn
         End Try
         Assert.Equal({"UK", "France", "None", "Japan", "None"}, sgFeedCountry.Skip(1).Take(5))
         Assert.Equal({"UK", "France", "None", "Japan", "None"}, Col(sData & "p/rssindex.txt", 5))
