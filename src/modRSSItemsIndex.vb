@@ -971,6 +971,9 @@ ErrorHandler:
         If sLastFeedDateOutput <> "" Then
             swOutput.Close()
         End If
+        ' A name that is not a file closes the day file the item reader keeps open, so that
+        ' later FileOpen calls on it are not refused.
+        s_GetFeedItemFastSequentialForwardAccess("", 0)
     End Sub
     ''' <summary>
     ''' This is the same as PrintAllItemsToDateFolders, but passes iFeedIndex to the item reader.
@@ -1012,6 +1015,9 @@ ErrorHandler:
         If sLastFeedDateOutput <> "" Then
             swOutput.Close()
         End If
+        ' A name that is not a file closes the day file the item reader keeps open, so that
+        ' later FileOpen calls on it are not refused.
+        s_GetFeedItemFastSequentialForwardAccess("", 0)
     End Sub
 
     ''' <summary>

@@ -430,6 +430,8 @@ LocalErr:
                 lActiveFeedsForDay = lActiveFeedsForDay + sItemSeries(lFeedID, iFileIndex)
             Next iFileIndex
             PrintLine(2, Format(sItemSeries(lFeedID, iFileCount), ""))
+            ' The last day is printed on its own above, and counts towards the total too.
+            lActiveFeedsForDay = lActiveFeedsForDay + sItemSeries(lFeedID, iFileCount)
 
             PrintLine(3, Format(lFeedID, "") & vbTab & sgFeedURL(lFeedID) & vbTab & sgFeedName(lFeedID) & vbTab & Format(lActiveFeedsForDay, ""))
         Next lFeedID

@@ -298,4 +298,80 @@ Public Class CoreTests
         Assert.Equal("True 0,3,0,0,1 0,-1,0,0,-4", sScores)
     End Sub
 
+
+    <Fact>
+    Public Sub VariousFeedOperationsWindowButtonsMakeTheirFilesAndProjects()
+        TestDialogs.Reset()
+        Dim sData As String = s_MakeProject(d_TwoDays())
+        Dim sOut As String = sData & "/out"
+        Directory.CreateDirectory(sOut & "/ts")
+        File.WriteAllText(sOut & "/feeds.txt", "2" & vbCrLf)
+        File.WriteAllText(sOut & "/words.txt", "n" & vbTab & "word" & vbCrLf & "1" & vbTab & "apple" & vbCrLf & "2" & vbTab & "wine" & vbCrLf)
+        File.WriteAllText(sOut & "/page.html", "<html><head><title>apple</title></head><body><p>Apples and Wine, apple pie</p></body></html>")
+        Dim sLastIDs As String
+        TestDialogs.Ui(Sub()
+                           IndexProject(sData)
+                           ' Each window's save and open dialogs are used once.
+                           Dim f As New frmVariousFeedOperations
+                           TestDialogs.Answer(sData & "/p/Item and Feed IDs/item word counts")
+                           f.cmdMeasureWordsPerItem.PerformClick()
+                           f.txtMinWordsNeeded.Text = "3"
+                           TestDialogs.Answer("p.noblank")
+                           f.cmdMakeNewProjectWithoutBlankItems.PerformClick()
+                           TestDialogs.Answer("Yes", sOut & "/feeds.txt")
+                           f.cmdProduceNewProjectFromFeedList.PerformClick()
+                           igOrderedTimeSeriesLastItemTodayID(2) = 0
+                           f.cmdFixBadItemIDsInTimeSeriesFile.PerformClick()
+                           sLastIDs = String.Join(",", igOrderedTimeSeriesLastItemTodayID.Take(3))
+                           f = New frmVariousFeedOperations
+                           TestDialogs.Answer("Yes", sOut & "/counts")
+                           f.cmdCountItemsByFeed.PerformClick()
+                           f = New frmVariousFeedOperations
+                           f.txtSearch.Text = "today -wine"
+                           f.chkSaveToFile.Checked = True
+                           TestDialogs.Answer(sOut & "/found", "No", "Cancel")
+                           f.cmdSearch.PerformClick()
+                           f = New frmVariousFeedOperations
+                           f.txtSearch.Text = "today -wine"
+                           f.chkMakeTimeSeriesFilesFromItems.Checked = True
+                           TestDialogs.Answer(sOut & "/ts/index")
+                           f.cmdSearch.PerformClick()
+                           f.AnnotateWordsInWebPage(sOut & "/words.txt", 1, sOut & "/page.html")
+                       End Sub)
+        ' Measure words per item
+        Assert.Equal({"5", "2", "2", "3"}, File.ReadAllLines(sData & "/p/Item and Feed IDs/item word counts.txt"))
+        ' New project without blank items: posts of 3 words or more
+        Dim sNoBlank As String = File.ReadAllText(sData & "/p.noblank/time series plain text/2013.5.30.xml") & File.ReadAllText(sData & "/p.noblank/time series plain text/2013.5.31.xml")
+        Assert.Contains("apples and bananas fresh today", sNoBlank)
+        Assert.Contains("elderberry wine today", sNoBlank)
+        Assert.DoesNotContain("cherries", sNoBlank)
+        ' New project from a feed list: bob's posts
+        Dim sBob As String = File.ReadAllText(sData & "/1/time series plain text/2013.5.30.xml") & File.ReadAllText(sData & "/1/time series plain text/2013.5.31.xml")
+        Assert.Contains("cherries today", sBob)
+        Assert.Contains("elderberry wine today", sBob)
+        Assert.DoesNotContain("apples", sBob)
+        ' Fix bad item IDs
+        Assert.Equal("0,2,4", sLastIDs)
+        ' Count items by feed
+        Assert.Equal("1" & vbTab & "http://twitter.com/alice" & vbTab & "alice" & vbTab & "2", File.ReadAllLines(sOut & "/counts.overall feed totals.txt")(1))
+        Assert.Equal({"Total Items" & vbTab & "Day", "2" & vbTab & "2013.5.30", "2" & vbTab & "2013.5.31"}, File.ReadAllLines(sOut & "/counts.items per day.txt"))
+        ' Search and save: today -wine finds posts 1 and 2
+        Dim sFound As String = File.ReadAllText(sOut & "/found.txt")
+        Assert.Contains("000001", sFound)
+        Assert.Contains("000002", sFound)
+        Assert.DoesNotContain("000004", sFound)
+        Assert.Equal(3, File.ReadAllLines(sOut & "/foundfeeds.txt").Length)
+        Dim sTs As String = File.ReadAllText(sOut & "/ts/2013.5.30.xml")
+        Assert.Contains("apples and bananas fresh today", sTs)
+        Assert.Contains("cherries today", sTs)
+        Assert.False(File.Exists(sOut & "/ts/2013.5.31.xml"))
+        ' Annotate words in a web page: words in the body, plurals included
+        Dim sAnnotated As String = File.ReadAllText(sOut & "/page.html.annotated.html")
+        Assert.Contains("<title>apple</title>", sAnnotated)
+        Assert.Contains(">Apples</span>", sAnnotated)
+        Assert.Contains(">Wine</span>", sAnnotated)
+        Assert.Contains(">apple</span> pie", sAnnotated)
+        Assert.Equal({"Word" & vbTab & "Times found in page", "apple" & vbTab & "2", "wine" & vbTab & "1"}, File.ReadAllLines(sOut & "/page.html.annotated.txt"))
+    End Sub
+
 End Class
