@@ -374,4 +374,34 @@ Public Class CoreTests
         Assert.Equal({"Word" & vbTab & "Times found in page", "apple" & vbTab & "2", "wine" & vbTab & "1"}, File.ReadAllLines(sOut & "/page.html.annotated.txt"))
     End Sub
 
+    <Fact>
+    Public Sub MergingProjectsMakesANewProjectWithBothProjectsPosts()
+        TestDialogs.Reset()
+        Dim sData As String = s_MakeProject(d_TwoDays())
+        Dim d As New Dictionary(Of String, String)
+        d("2013.5.31") = "<!--itemstart 1 2 31/05/2013 15:00:00-->" & vbCrLf & "grapes from q" & vbCrLf
+        d("2013.6.1") = "<!--itemstart 2 1 01/06/2013 08:00:00-->" & vbCrLf & "honeydew from q" & vbCrLf
+        s_MakeProject(d, "q", sData)
+        Dim sHits As String, sFeeds As String
+        TestDialogs.Ui(Sub()
+                           IndexProject(sData, "q")
+                           IndexProject(sData, "p")
+                           TestDialogs.ModalFormHandler = Sub(frm As Form)
+                                                              Dim fs As frmProjectSelection = CType(frm, frmProjectSelection)
+                                                              fs.cboChoices.SelectedItem = "q"
+                                                              fs.cmdOK.PerformClick()
+                                                          End Sub
+                           ' The defaults: Yes to the posts, the name "p + q" and the folder of posts.
+                           MergeRSSProjects()
+                           ' Opening the new project indexes it.
+                           IndexProject(sData, "p + q")
+                           sHits = s_Search("today") & " " & s_Search("grapes") & " " & s_Search("honeydew") & " " & s_Search("durian")
+                           sFeeds = igFeedCount & " " & sgFeedName(3) & " " & igFeedOfItem(igLastFeedItemIDUsed)
+                       End Sub)
+        Assert.Equal("1,2,4 5 6 3", sHits)
+        ' q's authors follow p's: q's bob is feed 4 and its alice feed 3.
+        Assert.Equal("4 alice 3", sFeeds)
+        Assert.Contains("combined with the above project(s): q", File.ReadAllText(sData & "/p + q/about.txt"))
+    End Sub
+
 End Class
