@@ -51,6 +51,9 @@ Module modSingleFeedAnalysis
     Public sgFeedItemText() As String
     Public dgFeedItemDate() As Date
     Public igFeedItemID() As Integer
+    ''' <summary>
+    ''' Citation counts indexed by item ID, as Citations.txt holds them (-1 when unknown).
+    ''' </summary>
     Public igFeedItemCitations() As Integer
     Public igMaxCitations As Integer
     Public igFeedItemFeedID() As Integer
@@ -124,8 +127,9 @@ Module modSingleFeedAnalysis
             ReDim dgFeedItemDate(igMaxItemsInOneFeed)
             ReDim igFeedItemID(igMaxItemsInOneFeed)
             ReDim igFeedItemFeedID(igMaxItemsInOneFeed)
-            ReDim igFeedItemCitations(igMaxItemsInOneFeed)
         End If
+        ' Counts already loaded by item ID are kept.
+        If igFeedItemCitations Is Nothing Then ReDim igFeedItemCitations(igMaxItemsInOneFeed)
 
         If Not File.Exists(sItemListFileNameAndPath) Then
             'Whatever next?
@@ -220,7 +224,6 @@ Module modSingleFeedAnalysis
             ReDim Preserve dgFeedItemDate(igMaxItemsInOneFeed)
             ReDim Preserve igFeedItemID(igMaxItemsInOneFeed)
             ReDim Preserve igFeedItemFeedID(igMaxItemsInOneFeed)
-            ReDim Preserve igFeedItemCitations(igMaxItemsInOneFeed)
         End If
 
         If Not bgFeedBanned(iFeedID) Then
@@ -239,7 +242,9 @@ Module modSingleFeedAnalysis
             dgFeedItemDate(igSingleFeedItemCount) = dItemDate
             igFeedItemID(igSingleFeedItemCount) = iItemID
             igFeedItemFeedID(igSingleFeedItemCount) = iFeedID
-            igFeedItemCitations(igSingleFeedItemCount) = iCitations
+            ' Kept by item ID, the way every reader and Citations.txt use it.
+            If iItemID > UBound(igFeedItemCitations) Then ReDim Preserve igFeedItemCitations(iItemID + igMaxItemsInOneFeed)
+            igFeedItemCitations(iItemID) = iCitations
         End If
 
     End Sub

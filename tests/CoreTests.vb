@@ -38,6 +38,7 @@ Public Class CoreTests
         igLastFeedItemIDUsed = 0
         igFeedOfItem = Nothing
         igFeedIndexItemList = Nothing
+        igFeedItemCitations = Nothing
         LoadFeedDataFromRssindex()
         LoadRSSIndexingOptionsFile(True, False)
         LoadTimeSeriesGlobalArrays(0)
@@ -402,6 +403,50 @@ Public Class CoreTests
         ' q's authors follow p's: q's bob is feed 4 and its alice feed 3.
         Assert.Equal("4 alice 3", sFeeds)
         Assert.Contains("combined with the above project(s): q", File.ReadAllText(sData & "/p + q/about.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub ProjectFilesSaveAndLoadBackTheSameValues()
+        TestDialogs.Reset()
+        Dim sData As String = s_MakeProject(d_TwoDays())
+        Dim sReloaded As String, sOptions As String, sSubproject As String
+        Dim bPorter As Boolean = bgPorterWordStemming, bPlurals As Boolean = bgBasicStemmingNoPlurals
+        TestDialogs.Ui(Sub()
+                           IndexProject(sData)
+                           ' rssindex.txt, with a backup
+                           sgFeedName(2) = "robert"
+                           SaveFeedDataToFileAndBackup()
+                           ' genderinfo.txt
+                           ReDim igFeedGender(igFeedCount + 1)
+                           igFeedGender(1) = FEMALE : igFeedGender(2) = MALE
+                           SaveGenderInformationToFile(sgRSSDataFolder & sgActiveProject & "genderinfo.txt")
+                           ' indexing options.txt
+                           bgPorterWordStemming = True : bgBasicStemmingNoPlurals = False
+                           SaveRSSIndexingOptionsFile()
+                           bgPorterWordStemming = False : bgBasicStemmingNoPlurals = True
+                           ' Reopen the project as the program does.
+                           OpenProject(sData)
+                           LoadGlobalCitationFile()
+                           bgFeedGenderLoaded = False
+                           LoadGenderInformation(False)
+                           sOptions = bgPorterWordStemming & " " & bgBasicStemmingNoPlurals
+                           bgPorterWordStemming = bPorter : bgBasicStemmingNoPlurals = bPlurals
+                           sReloaded = sgFeedName(2) & " " & igFeedGender(1) & "," & igFeedGender(2) & " " &
+                               String.Join(",", igOrderedTimeSeriesItemCount.Skip(1).Take(2)) & " " & fgOrderedTimeSeriesFileDate(2) & " " &
+                               String.Join(",", igFeedItemCitations.Skip(1).Take(4))
+                           ' A subproject .dat file of posts 1 and 4
+                           sgSubprojectFolder = sgRSSDataFolder & sgActiveProject & "subprojects"
+                           SaveSelectedSubprojectItemIDsToFile({0, 1, 4}, 2, sgSubprojectFolder & "\sub.dat", True)
+                           bgSubProjectSelected = False
+                           LoadSelectedSubprojectItemIDsFromFile(sgSubprojectFolder & "\sub.dat")
+                           sSubproject = bgSubProjectSelected & " " & sgSubProjectName & " " & String.Join(",", igSubProjectItemSelected.Take(5)) & " " & String.Join(",", igSubProjectDailyItemCount.Skip(1).Take(2))
+                           bgSubProjectSelected = False
+                       End Sub)
+        Assert.Empty(TestDialogs.Seen)
+        Assert.True(File.Exists(sData & "/p/rssindex.txt.bak"))
+        Assert.Equal("True False", sOptions)
+        Assert.Equal("robert -1,1 2,2 -41425 -1,3,-1,-1", sReloaded)
+        Assert.Equal("True sub 0,-1,0,0,-1 1,1", sSubproject)
     End Sub
 
 End Class
