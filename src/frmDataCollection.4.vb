@@ -19,6 +19,8 @@ Partial Public Class frmDataCollection
         cboAccessMethod.Items.Clear()
         cboAccessMethod.Items.AddRange(New Object() {"Developer bearer token", "Academic bearer token"})
         cboAccessMethod_SelectedIndexChanged(sender, e)
+        ' The boxes' default texts, set as the form was made, left only the last one's button on.
+        EnableMainSearchButtons()
         twitter.bgTwitter2TimelineRemoveRetweets = chkRemoveRetweetsFromOtherUsers.Checked
         If sgYouTubeV3BrowserKey <> "" Then txtYouTubeV3ApiKey.Text = sgYouTubeV3BrowserKey
     End Sub
