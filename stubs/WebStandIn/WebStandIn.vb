@@ -1,5 +1,6 @@
 ' WebStandIn: a plain stand-in for the web services that the program calls, for runs and tests on a
-' machine without them. It is not those services. It listens on 127.0.0.1 and answers the requests
+' machine without them. It is not those services. It listens on the given port (any host name, so
+' that it also serves as the http_proxy; use it at http://127.0.0.1:<port>/) and answers the requests
 ' the program makes of the Twitter API (v2 search, timelines, users; v1.1 status; OAuth 1.0a PIN
 ' sign-in), the YouTube Data API v3 (search, commentThreads), Reddit's JSON listings and the TikTok
 ' Research API (token, video query, comment list), computing each answer from the tab-separated
