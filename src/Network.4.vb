@@ -241,12 +241,12 @@ Partial Public Class Network
                 Do Until sPajek Is Nothing
 
                     Dim sLine As String()
-                    sLine = Split(sPajek)
+                    sLine = Split(Trim(sPajek))
 
-                    ' Split with no separator splits on single spaces. Only lines giving three or
-                    ' more pieces are read, and the empty pieces from repeated spaces are skipped
-                    ' below.
-                    If UBound(sLine) > 1 Then
+                    ' Split with no separator splits on single spaces. Only lines giving two or
+                    ' more pieces (a source and a target) are read, and the empty pieces from
+                    ' repeated spaces are skipped below.
+                    If UBound(sLine) > 0 Then
 
                         i = 0
                         iSourceIndex = 0
@@ -640,8 +640,8 @@ LoadNetworkFromPajekFileFError:
     Private Sub prdPrintDocument_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles prdPrintDocument.PrintPage
 
         ' Arrows are drawn before nodes so the nodes cover the line ends.
-        Call DrawArrows(e.Graphics, 0, igPrinterOffsetY)
-        Call DrawNodes(e.Graphics, 0, igPrinterOffsetY)
+        Call DrawArrows(e.Graphics, igPrinterOffsetX, igPrinterOffsetY)
+        Call DrawNodes(e.Graphics, igPrinterOffsetX, igPrinterOffsetY)
 
     End Sub
 

@@ -26,7 +26,7 @@ Partial Public Class Network
         Me.Cursor = Cursors.WaitCursor
         If bDontGetLabelsIfAnyLabelExists Then
             For iNode = 1 To igNodeCount
-                If s_NodeNameOnly(iNode) <> "" Then
+                If sgNodeName(iNode).IndexOf(vbTab) >= 0 AndAlso s_NodeNameOnly(iNode) <> "" Then
                     Me.Cursor = Cursors.Default
                     Exit Sub    'one node has a label so get out in this mode of operation
                 End If
@@ -48,7 +48,7 @@ Partial Public Class Network
     Private Function b_NoLabelsExist() As Boolean
         Dim iNode As Integer
         For iNode = 1 To igNodeCount
-            If s_NodeNameOnly(iNode) <> "" Then
+            If sgNodeName(iNode).IndexOf(vbTab) >= 0 AndAlso s_NodeNameOnly(iNode) <> "" Then
                 Return False
             End If
         Next iNode
@@ -69,7 +69,8 @@ Partial Public Class Network
     ''' usable title comes back, the node keeps its old entry.
     ''' </summary>
     Private Sub GetLabelFromNodeFromWebPage(ByVal iNode As Integer, ByVal bOverrideCurrentLabel As Boolean)
-        If bOverrideCurrentLabel = False AndAlso s_NodeNameOnly(iNode) <> "" Then Exit Sub    'No need to do anything if there is already a node label
+        ' A label is the text after the tab; a name without a tab is only an address
+        If bOverrideCurrentLabel = False AndAlso sgNodeName(iNode).IndexOf(vbTab) >= 0 AndAlso s_NodeNameOnly(iNode) <> "" Then Exit Sub    'No need to do anything if there is already a node label
         Dim sWebAddress As String = s_NodeURLOnly(iNode)
         If sWebAddress = "" Then Exit Sub  'return if this node has no URL
         Dim ePrevDownloadEncoding As System.Text.Encoding = httpClass.egDownloadTextEncoding

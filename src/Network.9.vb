@@ -168,6 +168,7 @@ Partial Public Class Network
     Private Sub mnuPutUnconnectedNodesInCorners_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPutUnconnectedNodesInCorners.Click
         'place unconnected nodes in the corners of the network
         PutUnconnectedNodesInCorners()
+        Invalidate()
     End Sub
 
     Public Sub MoveDisconnectedNodesToNetworkMiddle()
