@@ -438,6 +438,8 @@ Module ssthEmotionDetectionTagged
         InitialiseNegatingWordList(bOverrideAllLoadedData)
         InitialiseIdiomLookupTable(bOverrideAllLoadedData, sEmotion)
         InitialiseQuestionWords(bOverrideAllLoadedData)
+        ' The word list lets the tagger shorten stretched words such as "loooove" to a known word.
+        InitialiseDictionary(bgOpenFilesInUTF8, bOverrideAllLoadedData)
     End Sub
 
     '*** ---------------------------------------------------------------------------------------------------------------------
@@ -1359,7 +1361,9 @@ Module ssthEmotionDetectionTagged
                 End If
                 ExtractDataFromFeedItemHeading(t, dDate, iItemID, iFeed, iCitations, False, sName, "")
             Else
-                strBuffer &= t & vbCrLf
+                ' Lines are joined with a space: the tagger ends words and emoticons only at a
+                ' space, so a line break would stick to the last word of the line.
+                strBuffer &= t & " "
             End If
             t = oSR.ReadLine
         Loop
