@@ -445,13 +445,13 @@ Partial Public Class Network
         Invalidate()
     End Sub
 
-    Private Sub MoveAllNodesOrSelectedNodes(ByVal iAmountX As Integer, ByVal iAmountY As Integer)
+    Private Sub MoveAllNodesOrSelectedNodes(ByVal iAmountX As Integer, ByVal iAmountY As Integer, Optional ByVal bAllNodes As Boolean = False)
         'Move all nodes (or if any nodes selected - all selected nodes) by iAmountX pixels right and by iAmountY pixels down
         Dim I As Integer
 
         ' Selected nodes are moved when there are any, otherwise all nodes. Pinned nodes move like
         ' any other, and informational nodes never move.
-        If i_NodesSelected() > 0 Then
+        If Not bAllNodes AndAlso i_NodesSelected() > 0 Then
             For I = 1 To igNodeCount
                 If bgNodeSelected(I) Then
                     igNodeX(I) += iAmountX
@@ -688,9 +688,8 @@ Partial Public Class Network
 
         'First move the current structure to the top-left hand corner
         GetNetworkDimensionsRelativeToScreen(iMinRelativeX, iMinRelativeY, iMaxRelativeX, iMaxRelativeY, iTextOffset)
-        ' If any nodes are selected, this move and the final one shift only those nodes, while the
-        ' stretch applies to all nodes.
-        MoveAllNodesOrSelectedNodes(2 - iMinRelativeX, 2 - iMinRelativeY)
+        ' This move and the final one shift every node, like the stretch, whatever is selected.
+        MoveAllNodesOrSelectedNodes(2 - iMinRelativeX, 2 - iMinRelativeY, True)
 
         'Expand the network dimensions relative to the screen
         GetNetworkDimensionsRelativeToScreen(iMinRelativeX, iMinRelativeY, iMaxRelativeX, iMaxRelativeY, iTextOffset)
@@ -726,7 +725,7 @@ Partial Public Class Network
         ' DoEvents lets the queued repaint run first, so igMinDrawnX and igMinDrawnY describe the
         ' stretched layout rather than the previous one when the final move uses them.
         Application.DoEvents()
-        MoveAllNodesOrSelectedNodes(1 - igMinDrawnX, 1 - igMinDrawnY)
+        MoveAllNodesOrSelectedNodes(1 - igMinDrawnX, 1 - igMinDrawnY, True)
 
         Invalidate()
     End Sub

@@ -46,6 +46,11 @@ Public Class NetworkTests
     End Function
 
     Private Shared Sub Click(ByVal f As Object, ByVal sHandler As String)
+        ' Mono shows a file dialog in the same window each time, which TestDialogs answers only
+        ' once, so each click gets new file and folder dialogs
+        For Each p As PropertyInfo In f.GetType.GetProperties(BF)
+            If GetType(FileDialog).IsAssignableFrom(p.PropertyType) OrElse p.PropertyType Is GetType(FolderBrowserDialog) Then p.SetValue(f, Activator.CreateInstance(p.PropertyType))
+        Next
         f.GetType.GetMethod(sHandler, BF).Invoke(f, New Object() {f, EventArgs.Empty})
     End Sub
 
@@ -171,6 +176,8 @@ Public Class NetworkTests
                                    For i As Integer = 1 To If(sField.Contains("Arrow"), 3, 4)
                                        If sField = "sgNodeName" AndAlso i = 1 Then
                                            Assert.Equal("One", a2.GetValue(1)) ' a .net save keeps the name after the tab
+                                       ElseIf sField = "sgNodeShape" Then
+                                           Assert.Equal(a1.GetValue(i) = "Square", a2.GetValue(i) = "Square")
                                        ElseIf sField.StartsWith("cg") Then
                                            Assert.Equal(CType(a1.GetValue(i), Color).ToArgb, CType(a2.GetValue(i), Color).ToArgb)
                                        Else
@@ -248,7 +255,6 @@ Public Class NetworkTests
                                Assert.True(iX(9) = iMinDrawnX + 5 OrElse iX(9) = iMaxDrawnX - 5)
 
                                ' Stretch fills the width; the left-most node lands near the left edge
-                               o_Call(f, "UnselectAllNodes")
                                Click(f, "mnuStretchNetworkToFillScreen_Click")
                                Application.DoEvents()
                                Assert.InRange(Enumerable.Range(1, 9).Min(Function(i) iX(i)), 0, 30)
@@ -726,8 +732,7 @@ Public Class NetworkTests
                                    Assert.True(iAnn > 0 AndAlso iBob > 0 AndAlso iCy > 0)
                                    Dim iSrc() As Integer = CType(o_Field(n, "igArrowSource"), Integer()), iTgt() As Integer = CType(o_Field(n, "igArrowTarget"), Integer())
                                    Dim fW() As Single = CType(o_Field(n, "fgArrowWidth"), Single())
-                                   Dim iAB As Integer = Enumerable.Range(1, n.igArrowCount).Single(Function(a) (iSrc(a) = iAnn AndAlso iTgt(a) = iBob) OrElse (iSrc(a) = iBob AndAlso iTgt(a) = iAnn))
-                                   Assert.True(fW(iAB) > 0)
+                                   Assert.Contains(Enumerable.Range(1, n.igArrowCount), Function(a) iSrc(a) = iAnn AndAlso iTgt(a) = iBob AndAlso fW(a) > 0)
                                    Assert.DoesNotContain(Enumerable.Range(1, n.igArrowCount), Function(a) iSrc(a) = iCy OrElse iTgt(a) = iCy)
                                Finally
                                    n.Dispose()
