@@ -174,6 +174,7 @@ Partial Public Class Network
         sgGraphName = sGraphName
         igNodeCount = iNodeCount
         igArrowCount = 0
+        igArrowInfoCount = 0
         For i = 1 To iNodeCount
             sgNodeName(i) = sNodeName(i)
             sgNodeInfo(i) = ""

@@ -365,10 +365,10 @@ Partial Public Class Network
         If iNearestMouseDownNode > 0 Then
 
             ' Move node (set coordinate to coordinate of the mouse up) 
-            If igMouseDownX <> 0 AndAlso igMouseDownY <> 0 AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
-                ' The node jumps to the release point, so even a click without dragging moves it
-                ' slightly. A node at (100,100) pressed and released at (105,103) ends at
-                ' (105,103).
+            If igMouseDownX <> 0 AndAlso igMouseDownY <> 0 AndAlso e.Button = Windows.Forms.MouseButtons.Left AndAlso (e.X <> igMouseDownX OrElse e.Y <> igMouseDownY) Then
+                ' A drag moves the node to the release point, while a click leaves it in place
+                ' and selected. A node at (100,100) pressed at (101,101) and released at (105,103)
+                ' ends at (105,103).
                 igNodeX(iNearestMouseDownNode) = e.X
                 igNodeY(iNearestMouseDownNode) = e.Y
 
@@ -882,7 +882,9 @@ Partial Public Class Network
         End If
 
 
-        ' Load nodeinformation if it exists
+        ' Load nodeinformation if it exists, after dropping that of the network loaded before
+        Array.Clear(sgNodeInfo, 0, sgNodeInfo.Length)
+        igArrowInfoCount = 0
         LoadNodeInfo(s_ChopFileNameExtension(sFileName) & ".NodeInfo.txt")
 
         ' Load arrow information if it exists

@@ -136,6 +136,12 @@ Public Class NetworkTests
                                    Next
                                    Assert.True(bDark, "label not drawn")
                                End Using
+
+                               ' The next network loaded keeps none of this one's node or arrow information
+                               TestDialogs.Answer(s_Write(sFolder, "other.net", DIAMOND))
+                               Click(f, "mnuLoadPajekOrWebNetwork_Click")
+                               Assert.Null(CType(o_Field(f, "sgNodeInfo"), String())(1))
+                               Assert.Equal(0, f.igArrowInfoCount)
                            Finally
                                f.Dispose()
                            End Try
@@ -443,6 +449,12 @@ Public Class NetworkTests
                                Mouse("frmNetwork_MouseUp", 50, 300)
                                Assert.Equal({50, 300}, {iX(1), iY(1)})
                                Assert.Contains("About last clicked node #1", f.txtNodeInfoBox.Text)
+
+                               ' A click on a node selects it and leaves it in place
+                               Mouse("frmNetwork_MouseDown", 301, 151)
+                               Mouse("frmNetwork_MouseUp", 301, 151)
+                               Assert.Equal({4}, Enumerable.Range(1, 5).Where(Function(i) bSel(i)).ToArray)
+                               Assert.Equal({300, 150}, {iX(4), iY(4)})
 
                                ' Drag a rectangle round nodes 2 and 3
                                Mouse("frmNetwork_MouseDown", 180, 80)
