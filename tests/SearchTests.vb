@@ -19,6 +19,7 @@ Public Class SearchTests
         sData = Path.Combine(Path.GetTempPath(), "searchtest" & Guid.NewGuid.ToString("N"))
         Dim sProject As String = Path.Combine(sData, "p")
         Directory.CreateDirectory(Path.Combine(sProject, "time series"))
+        Directory.CreateDirectory(Path.Combine(sProject, "reports"))
         File.WriteAllText(Path.Combine(sProject, "rssindex.txt"),
             "1" & vbTab & "alice" & vbTab & "60" & vbTab & "fruit" & vbTab & "Alice Smith" & vbTab & "UK" & vbCrLf &
             "2" & vbTab & "bob" & vbTab & "60" & vbTab & "veg" & vbTab & "Bob Jones" & vbTab & "US" & vbCrLf &
@@ -121,6 +122,20 @@ Public Class SearchTests
         Return File.ReadAllText(Path.Combine(sData, "p", "reports", sName))
     End Function
 
+    ''' <summary>A new file in a temporary folder, in the program's own path form.</summary>
+    Private Shared Function s_TempFile(ByVal sName As String, Optional ByVal sText As String = Nothing) As String
+        Dim sFolder As String = Path.Combine(Path.GetTempPath(), "searchtestfiles" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(sFolder)
+        If sText IsNot Nothing Then File.WriteAllText(Path.Combine(sFolder, sName), sText)
+        Return Path.Combine(sFolder, sName)
+    End Function
+
+    ''' <summary>Opening the reports folder warns once a run where no file browser is at hand: this takes that warning first.</summary>
+    Private Shared Sub TakeReportsFolderWarning()
+        TestDialogs.Ui(Sub() ViewReports())
+        TestDialogs.Reset()
+    End Sub
+
     <Fact>
     Public Sub SearchListsMatchesPageByPageWithChartsAndSummary()
         Dim frm As frmSearch = frm_OpenSearch()
@@ -208,6 +223,181 @@ Public Class SearchTests
                        End Sub)
         Assert.Equal({"1,2,3,4,5,6,7,8,9,10,11,12,13,14,15", "2,5,7,8,12,15", "1,3,4,6,9,10,11,13,14", "2,5,7,8,12,15", "1,3,12", "3,6,10,13", "2", "1", "1,2,3,4,5,6,7,8,9,10,11,12,13,14"}, sHits.ToArray)
         Assert.True(bCancel)
+    End Sub
+
+    <Fact>
+    Public Sub SaveTabWritesTextsFrequenciesAndANewProjectFromTheMatches()
+        Dim frm As frmSearch = frm_OpenSearch()
+        TakeReportsFolderWarning()
+        TestDialogs.Answer("all.txt")
+        TestDialogs.Ui(Sub()
+                           frm.txtSearch.Text = "apple"
+                           frm.chkSaveToFile.Checked = True
+                           Handle(frm, "cmdSearch_Click")
+                           TestDialogs.Answer("OK", "No")
+                           frm.chkSaveWordFreqs.Checked = True
+                           frm.chkMakeListOfMatchFrequencies.Checked = True
+                           frm.Search(False)
+                           frm.chkSaveWordFreqs.Checked = False
+                           frm.chkMakeListOfMatchFrequencies.Checked = False
+                           frm.txtSearch.Text = "tea"
+                           frm.txtRandomTweetsToSave.Text = "2"
+                           frm.chkSaveToFileRandom.Checked = True
+                           frm.chkMakeNewProjectFromItems.Checked = True
+                           frm.Search(False)
+                       End Sub)
+        Dim sAllTexts As String = s_Report("all.txt")
+        For Each sText In {"red apple pie is lovely", "green apple tart is awful", "apple pie again for tea"}
+            Assert.Contains(sText, sAllTexts)
+        Next
+        Assert.DoesNotContain("cherry", sAllTexts)
+        ' Word frequencies: "pie" is in 3 texts, 2 of them matches.
+        Assert.Contains(vbLf & "pie" & vbTab & "3" & vbTab & "2" & vbTab & "2", s_Report("apple__freqs.txt"))
+        Assert.Contains("Frequency" & vbTab & "First seen" & vbTab & "Text", s_Report("apple__ItemFreqs.txt"))
+        Assert.Equal(3, s_Report("tea__Rand 2 Texts.txt").Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries).Length)
+        ' The new project holds the 4 tea texts and their 3 authors only.
+        Assert.Contains("with 4 matching tweets", File.ReadAllText(Path.Combine(sData, "p.tea", "about.txt")))
+        Assert.Equal(3, File.ReadAllLines(Path.Combine(sData, "p.tea", "rssindex.txt")).Length)
+    End Sub
+
+    <Fact>
+    Public Sub MiningAssociationsRanksWordsByChiSquareAgainstTheRestOrAReferenceSet()
+        Dim frm As frmSearch = frm_OpenSearch()
+        TakeReportsFolderWarning()
+        Dim sProject As String = "", sReference As String = ""
+        Dim sReferenceSet As String = s_TempFile("reference.txt", "Texts" & vbTab & "1000" & vbLf & "tea" & vbTab & "10" & vbLf & "for" & vbTab & "500" & vbLf)
+        TestDialogs.Answer(sReferenceSet)
+        TestDialogs.Ui(Sub()
+                           frm.txtSearch.Text = "tea"
+                           Handle(frm, "cmdWordFrequenciesForAllMatches_Click")
+                           sProject = frm.txtWordFrequencyOfMatches.Text
+                           Handle(frm, "cmdLoadWordFrequencyReferenceSet_Click")
+                           Handle(frm, "cmdWordFrequenciesForAllMatches_Click")
+                           sReference = frm.txtWordFrequencyOfMatches.Text
+                           igVocabInComparisonCorpusCount = Nothing
+                           frm.WordFrequenciesForDailyMatches()
+                       End Sub)
+        Dim sRows() As String = sProject.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.StartsWith("Word", sRows(0))
+        ' "tea" is in all 4 matches and no other text; "for" is in the 4 and in 1 other text.
+        Assert.StartsWith("tea", sRows(1))
+        Assert.StartsWith("for", sRows(2))
+        Assert.Equal({"100.0%", "0.0%", "4", "4"}, sRows(1).Split(vbTab).Skip(1).Take(4).ToArray)
+        Assert.Contains("GenPc", sReference)
+        Assert.Contains(TestDialogs.Seen, Function(s) s.StartsWith("Reference set loaded: 2 words"))
+        Dim sTeaRow As String = sReference.Split({vbCrLf}, StringSplitOptions.None).First(Function(r) r.StartsWith("tea "))
+        Assert.Equal("10", sTeaRow.Split(vbTab)(5))
+        Assert.Equal(3, Directory.GetFiles(Path.Combine(sData, "p", "reports"), "Mine Assoc*d*_*.txt").Length)
+    End Sub
+
+    <Fact>
+    Public Sub CowordComparisonCountsTheWordsOfEachQuerysMatches()
+        Dim frm As frmSearch = frm_OpenSearch()
+        TakeReportsFolderWarning()
+        Dim bEnabled As Boolean
+        TestDialogs.Answer("Assoc.txt")
+        TestDialogs.Ui(Sub()
+                           frm.txtMinFreqForWordCounts.Text = "1"
+                           frm.txtMaxFreqForWordCounts.Text = "10000"
+                           frm.txtCowordList.Text = " apple , tea ,"
+                           bEnabled = frm.cmdCalculateCowordFrequencies.Enabled
+                           Handle(frm, "cmdCalculateCowordFrequencies_Click")
+                       End Sub)
+        Assert.True(bEnabled)
+        ' "pie" is in 2 of the 6 apple texts and 2 of the 4 tea texts, and in 3 texts in all.
+        Dim sDiff() As String = s_Report("Assoc apple-tea_diffp.txt").Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.Contains("apple [6 total matches]", sDiff(0))
+        Assert.Contains("tea [4 total matches]", sDiff(0))
+        Dim sPie() As String = sDiff.First(Function(r) r.StartsWith("pie" & vbTab)).Split(vbTab)
+        Assert.Equal({"3", "2", "0.333333", "2", "0.500000"}, sPie.Skip(1).Take(5).Select(Function(v) v.Replace(",", "")).ToArray)
+        Assert.True(File.Exists(Path.Combine(sData, "p", "reports", "Assoc - apple01vAll.log")))
+    End Sub
+
+    <Fact>
+    Public Sub MaleVersusFemaleComparesEachQueryBetweenTheAuthorsGenders()
+        Dim frm As frmSearch = frm_OpenSearch()
+        TakeReportsFolderWarning()
+        TestDialogs.Answer("Gender.txt")
+        TestDialogs.Ui(Sub()
+                           frm.txtMinFreqForWordCounts.Text = "1"
+                           frm.txtMaxFreqForWordCounts.Text = "10000"
+                           frm.chkAssociationMiningMaleVsFemale.Checked = True
+                           frm.txtCowordList.Text = "apple"
+                           Handle(frm, "cmdCalculateCowordFrequencies_Click")
+                       End Sub)
+        ' The male author wrote 1 apple text, the female authors 5.
+        Dim sHeader As String = File.ReadAllLines(Directory.GetFiles(Path.Combine(sData, "p", "reports"), "Gender apple apple*_diffp.txt").Single)(0)
+        Assert.Contains("apple <M> [1 total matches]", sHeader)
+        Assert.Contains("apple <F> [5 total matches]", sHeader)
+    End Sub
+
+    <Fact>
+    Public Sub SpamIsMarkedHiddenSavedLoadedAndLeftOutOfANewProject()
+        Dim frm As frmSearch = frm_OpenSearch()
+        Dim iCounts As New List(Of Integer)
+        Dim sShown As String = ""
+        TestDialogs.Ui(Sub()
+                           Dim fCount As Func(Of Integer) = Function() CInt(GetType(frmSearch).GetMethod("i_CountSpam", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing))
+                           frm.txtSearch.Text = "pills"
+                           Handle(frm, "cmdMarkSearchResultsAsSpam_Click")
+                           iCounts.Add(fCount())
+                           Handle(frm, "cmdMarkDuplicateTweetsAsSpam_Click")
+                           iCounts.Add(fCount())
+                           frm.optHideSpamFromSearchResults.Checked = True
+                           sShown = s_Search(frm, "")
+                           Handle(frm, "cmdSaveSpamList_Click")
+                           TestDialogs.Answer("Yes")
+                           Handle(frm, "cmdMarkAllTweetsInProjectAsNotSpam_Click")
+                           iCounts.Add(fCount())
+                           TestDialogs.Answer("Yes")
+                           Handle(frm, "cmdLoadSpamList_Click")
+                           iCounts.Add(fCount())
+                           frm.txtSearch.Text = "apple"
+                           Handle(frm, "cmdMarkVisibleSearchResultsAsSpam_Click")
+                           iCounts.Add(fCount())
+                           Handle(frm, "cmdMarkVisibleSearchResultsAsNotSpam_Click")
+                           Handle(frm, "cmdHowManySpam_Click")
+                           Handle(frm, "cmdMakeSpamFreeNewProject_Click")
+                       End Sub)
+        ' Posts 7 and 15 match "pills" (post 8, the same text, is left blank by the index); a page
+        ' shows 3 texts.
+        Assert.Equal({2, 2, 0, 2, 5}, iCounts.ToArray)
+        Assert.Equal("1,2,3,4,5,6,8,9,10,11,12,13,14", sShown)
+        Assert.Contains(TestDialogs.Seen, Function(s) s.StartsWith("2 spam out of 15"))
+        Assert.True(File.Exists(Path.Combine(sData, "p", "subprojects", "Spam.dat")))
+        Assert.Contains("with 13 matching tweets", File.ReadAllText(Path.Combine(sData, "p.spam-free", "about.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub WataSavesRandomTextsForEachWordOfAList()
+        Dim frm As frmSearch = frm_OpenSearch()
+        TakeReportsFolderWarning()
+        Dim sList As String = s_TempFile("words.txt", "apple" & vbLf & "tea" & vbLf)
+        TestDialogs.Answer(sList, "1", "1", "2", "2", "No")
+        TestDialogs.Ui(Sub()
+                           frm.txtSearch.Text = ""
+                           Handle(frm, "cmdWATA_Click")
+                       End Sub)
+        Dim sRows() As String = File.ReadAllLines(s_ChopFileNameExtension(sList) & "Wata.txt")
+        Assert.StartsWith("Word/Query" & vbTab, sRows(0))
+        Assert.Equal({"apple", "apple", "tea", "tea"}, sRows.Skip(1).Select(Function(r) r.Split(vbTab)(0)).ToArray)
+        Assert.All(sRows.Skip(3), Sub(r) Assert.Contains("tea", r.Substring(4)))
+    End Sub
+
+    <Fact>
+    Public Sub WordFrequencyMatrixSavesCoOccurrencesAndOpensTheNetwork()
+        Dim frm As frmSearch = frm_OpenSearch()
+        Dim sNet As String = s_TempFile("Matrix.net")
+        TestDialogs.Answer("apple|pie|tea", sNet)
+        TestDialogs.Ui(Sub()
+                           frm.txtSearch.Text = ""
+                           frmSearch.DefInstance.MakeWordFreqMatrix()
+                       End Sub)
+        ' apple and pie share 2 texts, apple and tea 2, pie and tea 2.
+        Dim sMatrix() As String = File.ReadAllLines(s_ChopFileNameExtension(sNet) & " matrix.txt")
+        Assert.Contains(sMatrix, Function(r) r.StartsWith("apple" & vbTab & "0" & vbTab & "2" & vbTab & "2"))
+        Assert.True(File.Exists(s_ChopFileNameExtension(sNet) & "TFNormalised.net"))
+        Assert.Contains(Application.OpenForms.Cast(Of Form), Function(f) TypeOf f Is Network)
     End Sub
 
 End Class
