@@ -168,6 +168,7 @@ Partial Public Class Network
     Private Sub mnuPutUnconnectedNodesInCorners_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPutUnconnectedNodesInCorners.Click
         'place unconnected nodes in the corners of the network
         PutUnconnectedNodesInCorners()
+        Invalidate()
     End Sub
 
     Public Sub MoveDisconnectedNodesToNetworkMiddle()
@@ -768,7 +769,7 @@ Partial Public Class Network
                 End If
             Next
 
-            ColourNodes(iColour, iFirstColour)
+            ColourNodes(iColour, iUniqueItems)
             If iExtractionType = 4 Then
                 'add a colour key?
                 If MsgBox("Do you want to add a TLD key? This will override any existing key.", MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then
