@@ -84,6 +84,8 @@ Public Module TestDialogs
 
     ''' <summary>Answers the topmost open modal dialog, one a tick, each once.</summary>
     Private Sub tmrAnswer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrAnswer.Tick
+        ' A dialog form may be shown again (Mono reuses a file dialog's form): each showing is answered.
+        hAnswered.RemoveWhere(Function(f) f.IsDisposed OrElse Not f.Visible)
         Dim frmTop As Form = Nothing
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If f.Modal AndAlso f.Visible AndAlso Not hAnswered.Contains(f) Then frmTop = f
