@@ -449,4 +449,81 @@ Public Class CoreTests
         Assert.Equal("True sub 0,-1,0,0,-1 1,1", sSubproject)
     End Sub
 
+    <Fact>
+    Public Sub PorterStemmingReducesWordsToTheirStems()
+        Dim sWords() As String = {"caresses", "ponies", "agreed", "hopping", "filing", "happy", "relational", "rational", "hopeful", "goodness", "adjustment", "adoption", "generalization", "controlling"}
+        Dim sStems() As String = {"caress", "poni", "agre", "hop", "file", "happi", "relat", "ration", "hope", "good", "adjust", "adopt", "gener", "control"}
+        Assert.Equal(sStems, sWords.Select(Function(w) s_PorterAlgorithm(w)).ToArray)
+        Dim sPhrase As String = "running dogs"
+        PorterAlgorithmWordList(sPhrase)
+        Assert.Equal("run dog", sPhrase)
+    End Sub
+
+    <Fact>
+    Public Sub ChiSquareOfATwoByTwoTableWithAndWithoutYatesCorrection()
+        ' Expected counts 12, 18, 28, 42 and every difference 2.
+        Assert.Equal(0.7937, twitter.f_ChiSq(10, 20, 30, 40, False, False), 4)
+        Assert.Equal(0.4464, twitter.f_ChiSq(10, 20, 30, 40, False, True), 4)
+        ' An expected count under 5 switches the correction on only when asked to.
+        Assert.Equal(twitter.f_ChiSq(2, 8, 8, 82, False, True), twitter.f_ChiSq(2, 8, 8, 82, True, False), 6)
+        Assert.NotEqual(twitter.f_ChiSq(2, 8, 8, 82, False, True), twitter.f_ChiSq(2, 8, 8, 82, False, False), 6)
+        ' An empty row gives 0.
+        Assert.Equal(0.0, twitter.f_ChiSq(0, 0, 5, 7, False, False))
+        ' The smallest frequency that can be significant at p = 0.05.
+        Dim iMin As Integer = i_ChisquaredMinimumFrequencyForPotentiallySignificantResult(200, 20, False)
+        Assert.True(twitter.f_ChiSq(iMin, 0, 20 - iMin, 180, False, False) > 3.841)
+        Assert.False(twitter.f_ChiSq(iMin - 1, 0, 21 - iMin, 180, False, False) > 3.841)
+    End Sub
+
+    <Fact>
+    Public Sub TrieStoresEachStringOnceAndSortsKeepPairsTogether()
+        Dim sKeys(10) As String, iLess(10) As Integer, iMore(10) As Integer, iCount As Integer
+        Dim iPositions As New List(Of Integer)
+        For Each s In {"pear", "apple", "plum", "apple", "fig"}
+            iPositions.Add(i_GetTriePositionForString(s, sKeys, iLess, iMore, iCount))
+        Next
+        Assert.Equal({1, 2, 3, 2, 4}, iPositions.ToArray)
+        Assert.Equal(3, i_StringIsInTrie("plum", sKeys, iLess, iMore, iCount))
+        Assert.Equal(0, i_StringIsInTrie("kiwi", sKeys, iLess, iMore, iCount))
+        Assert.Equal(-1, i_GetTriePositionForString("kiwi", sKeys, iLess, iMore, iCount, True))
+        Assert.Equal(4, iCount)
+        ' Sorting strings carries their numbers; sorting numbers carries their strings.
+        Dim sWords() As String = {"", "pear", "apple", "plum", "fig"}
+        Dim iNumbers() As Integer = {0, 1, 2, 3, 4}
+        QuickSortStringsWithNumbers(sWords, iNumbers, 1, 4)
+        Assert.Equal({"apple", "fig", "pear", "plum"}, sWords.Skip(1).ToArray)
+        Assert.Equal({2, 4, 1, 3}, iNumbers.Skip(1).ToArray)
+        ' Day files are listed in date order from their negated dates: 30 May, 31 May, 1 June.
+        Dim fDates() As Double = {0, -41425, -41426, -41424}
+        Dim sDays() As String = {"", "2013.5.31", "2013.6.1", "2013.5.30"}
+        QuickSortNumbersWithStrings(sDays, fDates, 1, 3)
+        Assert.Equal({"2013.5.30", "2013.5.31", "2013.6.1"}, sDays.Skip(1).ToArray)
+        Dim iMain() As Integer = {0, 5, 3, 9, 3}, iSecond() As Integer = {0, 50, 30, 90, 31}
+        QuickSortNumbersWithNumbers(iMain, iSecond, 1, 4)
+        Assert.Equal({3, 3, 5, 9}, iMain.Skip(1).ToArray)
+        Assert.Equal({50, 90}, iSecond.Skip(3).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub ItemHeadersAndDayFileNamesGiveTheirDatesAndIDs()
+        Dim dDate As Date, iItem, iFeed, iCites As Integer, sInfo As String = "", sDateText As String = ""
+        ExtractDataFromFeedItemHeading("<!--itemstart 31057 700 31/05/2013 00:49:02--><--Cites 56--><!--Info 1.0 GBP-->", dDate, iItem, iFeed, iCites, True, sInfo, sDateText)
+        Assert.Equal({31057, 700, 56}, {iItem, iFeed, iCites})
+        Assert.Equal("1.0 GBP", sInfo)
+        Assert.Equal("31/05/2013 00:49:02", sDateText)
+        Assert.Equal(New Date(2013, 5, 31), dDate)
+        ' A one-digit day, no citations and no feed ID: the item is its own feed.
+        ExtractDataFromFeedItemHeading("<!--itemstart 8 1/06/2013 10:00:00-->", dDate, iItem, iFeed, iCites, True, sInfo, sDateText)
+        Assert.Equal({8, 8, -1}, {iItem, iFeed, iCites})
+        Assert.Equal(New Date(2013, 6, 1), dDate)
+        Assert.Equal("", sInfo)
+        ' The heading written back reads the same.
+        Assert.Equal("<!--itemstart 31057 700 31/05/2013 00:49:02--><--Cites 56--><!--Info 1.0 GBP-->",
+                     s_MakeFeedItemHeading(New Date(2013, 5, 31, 0, 49, 2), 31057, 700, 56, "1.0 GBP"))
+        ' Day file names, with either folder separator and with a time.
+        Assert.Equal(New Date(2013, 5, 31), d_GetDateFromFileName("/data/p/time series/2013.5.31.xml"))
+        Assert.Equal(New Date(2013, 5, 31), d_GetDateFromFileName("C:\data\p\time series\2013.5.31.xml"))
+        Assert.Equal(New Date(2007, 2, 3, 17, 30, 0), d_GetDateFromFileName("C:\data\2007.2.3.17.30.xml"))
+    End Sub
+
 End Class
