@@ -39,6 +39,8 @@ Public Class CoreTests
         igFeedOfItem = Nothing
         igFeedIndexItemList = Nothing
         igFeedItemCitations = Nothing
+        bgFeedGenderLoaded = False
+        bgSubProjectSelected = False
         LoadFeedDataFromRssindex()
         LoadRSSIndexingOptionsFile(True, False)
         LoadTimeSeriesGlobalArrays(0)
@@ -330,7 +332,10 @@ Public Class CoreTests
                            f = New frmVariousFeedOperations
                            f.txtSearch.Text = "today -wine"
                            f.chkSaveToFile.Checked = True
-                           TestDialogs.Answer(sOut & "/found", "No", "Cancel")
+                           ' Genders known, so that saving the texts asks for no name lists.
+                           ReDim igFeedGender(igFeedCount + 1)
+                           bgFeedGenderLoaded = True
+                           TestDialogs.Answer(sOut & "/found")
                            f.cmdSearch.PerformClick()
                            f = New frmVariousFeedOperations
                            f.txtSearch.Text = "today -wine"
