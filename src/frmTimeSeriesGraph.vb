@@ -519,6 +519,8 @@ Friend Class frmTimeSeriesGraph
         'identify data point being indicated by the mouse pointer
         Dim iDataPoint As Integer
         Dim sPointDetails As String
+        ' The graph is drawn in the form's client pixels, and MousePosition is on the screen.
+        Dim ptMouse As Point = PointToClient(MousePosition)
 
         If igGraphDataPoints = 0 Then
             Exit Sub
@@ -526,7 +528,7 @@ Friend Class frmTimeSeriesGraph
 
         ' The vertical band spans both the count graph and the sentiment graph drawn
         ' igGraphEmoYOffset below it, plus 80 pixels for the axis labels.
-        If MousePosition.X > igGraphMinXPos And MousePosition.X < igGraphMaxXPos And MousePosition.Y > igGraphMinYPos And MousePosition.Y < (igGraphMaxYPos + igGraphEmoYOffset + 80) Then
+        If ptMouse.X > igGraphMinXPos And ptMouse.X < igGraphMaxXPos And ptMouse.Y > igGraphMinYPos And ptMouse.Y < (igGraphMaxYPos + igGraphEmoYOffset + 80) Then
 
             iDataPoint = i_DataPointOnGraph()
             If iDataPoint > 0 And iDataPoint <= igGraphDataPoints Then
@@ -774,19 +776,21 @@ Friend Class frmTimeSeriesGraph
         ' Maps the mouse X position onto a 1-based point index, with Int(... + 1.5) rounding to
         ' the nearest point. For example, with the range 100..1000 and 10 points, X = 550 gives
         ' 450/900 * 9 + 1.5 = 6, so point 6.
-        i_DataPointOnGraph = Int((MousePosition.X - igGraphMinXPos) / (igGraphMaxXPos - igGraphMinXPos) * (igGraphDataPoints - 1) + 1.5)
+        i_DataPointOnGraph = Int((PointToClient(MousePosition).X - igGraphMinXPos) / (igGraphMaxXPos - igGraphMinXPos) * (igGraphDataPoints - 1) + 1.5)
     End Function
 
     Private Sub frmTimeSeriesGraph_Click(sender As Object, e As EventArgs) Handles Me.Click
         'identify data point being indicated by the mouse pointer
         Dim iDataPoint As Integer
         Dim sPointDetails As String
+        ' The graph is drawn in the form's client pixels, and MousePosition is on the screen.
+        Dim ptMouse As Point = PointToClient(MousePosition)
 
         If igGraphDataPoints = 0 Then
             Exit Sub
         End If
 
-        If MousePosition.X > igGraphMinXPos And MousePosition.X < igGraphMaxXPos And MousePosition.Y > igGraphMinYPos And MousePosition.Y < (igGraphMaxYPos + igGraphEmoYOffset + 80) Then
+        If ptMouse.X > igGraphMinXPos And ptMouse.X < igGraphMaxXPos And ptMouse.Y > igGraphMinYPos And ptMouse.Y < (igGraphMaxYPos + igGraphEmoYOffset + 80) Then
 
             iDataPoint = i_DataPointOnGraph()
             If iDataPoint > 0 And iDataPoint <= igGraphDataPoints Then

@@ -89,7 +89,6 @@ Partial Friend Class frmTimeSeriesScanning
     Private Sub cboFirstDate_Validating(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles cboFirstDate.Validating
         Dim Cancel As Boolean = eventArgs.Cancel
         txtFirstDayToConsider.Text = Format(cboFirstDate.SelectedIndex + 1)
-        txtFirstDayToConsider.Text = cboFirstDate.Text
         eventArgs.Cancel = Cancel
     End Sub
 

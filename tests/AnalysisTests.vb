@@ -35,6 +35,8 @@ Public Class AnalysisTests
         File.WriteAllText(sFolder & "IdiomLookupTable.txt", "over the moon" & vbTab & "4" & vbLf)
         File.WriteAllText(sFolder & "QuestionWords.txt", "what" & vbLf)
         File.WriteAllText(sFolder & "Dictionary.txt", "it" & vbLf & "love" & vbLf)
+        File.WriteAllText(sFolder & "SlangLookupTable.txt", "luv" & vbTab & "love" & vbLf)
+        File.WriteAllText(sFolder & "IronyTerms.txt", "yeah right" & vbLf)
     End Sub
 
     ''' <summary>Sentiment of a text as "positive,negative", tagged and scored as the detection does.</summary>
@@ -43,6 +45,86 @@ Public Class AnalysisTests
         Dim sRationale As String = "", sTranslation As String = ""
         ssthEmotionDetectionTagged.DetectEmotionInText(ssthShortInformalTextTagging.s_ParseAndTagComment(sText), iPos, iNeg, sRationale, sTranslation)
         Return iPos & "," & iNeg
+    End Function
+
+    Private Shared sData As String
+
+    ''' <summary>
+    ''' Opens the test project as the wizard opens one, making and indexing it on first use: ten
+    ''' days of posts by four English and two Spanish authors, with "earthquake" in six posts on
+    ''' day 6, sentiment detected with small lexicons.
+    ''' </summary>
+    Private Shared Sub OpenProject()
+        TestDialogs.Reset()
+        If sData Is Nothing Then
+            sData = NewFolder()
+            Dim sEnglish() As String = {"I love this sunny weather", "The food was really good today", "I hate waiting for the bus", "What a nice day in the park",
+                                        "This is so sad", "We had a great time with friends", "Reading a book about history and science", "See you tomorrow at the market :)"}
+            Dim sSpanish() As String = {"me gusta mucho la comida de hoy", "el tren llega tarde otra vez", "que dia tan bonito en la playa", "vamos a la fiesta con los amigos", "mañana hay un partido de futbol"}
+            Dim sQuake() As String = {"There was an earthquake this morning", "The earthquake shook the whole city", "Earthquake damage is awful",
+                                      "Everyone is talking about the earthquake", "I felt the earthquake at work", "Earthquake news everywhere, so sad"}
+            Dim sAuthors() As String = {"", "alice", "bob", "carol", "dave", "juan", "maria"}
+            Directory.CreateDirectory(sData & "anaproj/time series")
+            Dim sbIndex As New System.Text.StringBuilder
+            For iFeed As Integer = 1 To 6
+                sbIndex.Append(iFeed & vbTab & "http://twitter.com/" & sAuthors(iFeed) & vbTab & "60" & vbTab & "q" & vbTab & sAuthors(iFeed) & vbCrLf)
+            Next
+            File.WriteAllText(sData & "anaproj/rssindex.txt", sbIndex.ToString)
+            Dim iItem As Integer
+            For iDay As Integer = 1 To 10
+                Dim sb As New System.Text.StringBuilder
+                Dim sDate As String = Format(iDay, "00") & "/03/2023 1"
+                For iFeed As Integer = 1 To 6
+                    iItem += 1
+                    sb.Append("<!--itemstart " & iItem & " " & iFeed & " " & sDate & iFeed & ":00:00-->" & vbCrLf & If(iFeed <= 4, sEnglish((iDay + iFeed) Mod 8), sSpanish((iDay + iFeed) Mod 5)) & vbCrLf)
+                Next
+                If iDay = 6 Then
+                    For i As Integer = 0 To 5
+                        iItem += 1
+                        sb.Append("<!--itemstart " & iItem & " " & (i Mod 4) + 1 & " " & sDate & "7:00:00-->" & vbCrLf & sQuake(i) & vbCrLf)
+                    Next
+                End If
+                File.WriteAllText(sData & "anaproj/time series/2023.3." & iDay & ".xml", sb.ToString)
+            Next
+            Directory.CreateDirectory(sData & "SentiStrength_Data")
+            WriteLexicons(sData & "SentiStrength_Data/")
+            LoadProject()
+            bgIndexUpToLastDay = True
+            IndexWholeProject(mdiMain.DefInstance, True)
+            ssthEmotionDetectionTagged.DetectSentimentAndCountCitationsInAllTexts(True, True, True, "", mdiMain.DefInstance, Nothing, Nothing)
+        End If
+        LoadProject()
+    End Sub
+
+    ''' <summary>The loading steps of frmWizard.OpenSelectedProject for the test project.</summary>
+    Private Shared Sub LoadProject()
+        sgRSSDataFolder = sData
+        sgActiveProject = "anaproj\"
+        sgTimeSeriesDirectory = sgRSSDataFolder & sgActiveProject & "time series\"
+        sgTimeSeriesDateSortedDirectory = sgRSSDataFolder & sgActiveProject & "time series date sorted\"
+        igOrderedTimeSeriesFileCount = 0
+        igLastFeedItemIDUsed = 0
+        bgSubProjectSelected = False
+        LoadFeedDataFromRssindex()
+        LoadRSSIndexingOptionsFile(True, False)
+        LoadTimeSeriesGlobalArrays(0)
+        LoadTimeSeriesFileListIntoGlobalVariables(0)
+        InitialiseVocabulary(sgRSSDataFolder & sgActiveProject & "vocabulary", 10000, False, True)
+        ssthEmotionDetectionTagged.sgSentiStrengthFolder = sgRSSDataFolder & "SentiStrength_Data\"
+        sgReportsFolder = sgRSSDataFolder & sgActiveProject & "reports"
+        sgSubprojectFolder = sgRSSDataFolder & sgActiveProject & "subprojects"
+        sgItemAndFeedIDFolder = sgRSSDataFolder & sgActiveProject & "Item and Feed IDs"
+        Directory.CreateDirectory(sgReportsFolder)
+        If File.Exists(sgRSSDataFolder & sgActiveProject & "vocabulary.txt") Then
+            LoadFeedIDsOfAllItemsFromFile()
+            If File.Exists(sgItemAndFeedIDFolder & "\sentiment.txt") Then LoadSentimentStrengths(sgItemAndFeedIDFolder & "\sentiment.txt")
+            TestDialogs.Ui(Sub() frmSearch.DefInstance.InitialiseDateControlFromIndex())
+        End If
+    End Sub
+
+    ''' <summary>The tab-separated row of a file whose first field is sKey.</summary>
+    Private Shared Function s_Row(ByVal sFile As String, ByVal sKey As String) As String
+        Return File.ReadAllLines(sFile).FirstOrDefault(Function(l) l.Split(CChar(vbTab))(0) = sKey)
     End Function
 
     <Fact>
@@ -77,6 +159,7 @@ Public Class AnalysisTests
             iCount(i) = If(i = 6, 12, If(i = 7, 10, 2))
             fProportion(i) = iCount(i) / 100.0!
         Next
+        OpenProject()
         TestDialogs.Ui(Sub()
                            Dim frm As frmTimeSeriesScanning = frmTimeSeriesScanning.DefInstance
                            Dim fRelative, fAbsolute, fChi As Single
@@ -123,6 +206,7 @@ Public Class AnalysisTests
 
     <Fact>
     Public Sub GraphSmoothsAndBucketsTheDailySeries()
+        OpenProject()
         TestDialogs.Ui(Sub()
                            Dim frm As frmTimeSeriesGraph = frmTimeSeriesGraph.DefInstance
                            SetField(frm, "igGraphDataPoints", 4)
@@ -137,6 +221,92 @@ Public Class AnalysisTests
                            frm.txtTimeSeriesBucketSize.Text = "8"
                            Invoke(frm, "cmdBucketTimeSeries_Click", frm, EventArgs.Empty)
                            Assert.Equal(New Double() {0, 13, 13, 12, 12}, CType(GetField(frm, "fgGraphYValues"), Double()))
+                           frm.Close()
+                       End Sub)
+    End Sub
+    <Fact>
+    Public Sub GraphTimeSeriesCountsAQueryDailyShowsADayAndSavesTheSeries()
+        OpenProject()
+        Dim sSaved As String = sgReportsFolder & "/quake series.txt"
+        TestDialogs.Ui(Sub()
+                           Dim frm As frmTimeSeriesGraph = frmTimeSeriesGraph.DefInstance
+                           ' Without plural stemming (the indexing default) as with it, the graph is of the query's matches.
+                           bgBasicStemmingNoPlurals = False
+                           frm.txtSearch.Text = "earthquake"
+                           frm.chkSaveTimeSeriesToFile.Checked = True
+                           TestDialogs.Answer(sSaved)
+                           Invoke(frm, "cmdSearch_Click", frm.cmdSearch, EventArgs.Empty)
+                           Dim fCounts() As Double = CType(GetField(frm, "fgGraphYValues"), Double())
+                           ' As a percentage of each day's posts.
+                           Assert.Equal(New Double() {0, 0, 0, 0, 0, 0, 50, 0, 0, 0, 0}, fCounts)
+                           ' Day 6's line: 6 matches of 12 posts, and the saved series with its sentiment files.
+                           Assert.StartsWith("6" & vbTab & "12" & vbTab, frm.txtDailyCounts.Text.Split({vbCrLf, vbLf}, StringSplitOptions.None)(6))
+                           Assert.Equal(frm.txtDailyCounts.Text.Split({vbCrLf}, StringSplitOptions.None)(6), File.ReadAllLines(sSaved)(6))
+                           Assert.True(File.Exists(sgReportsFolder & "/quake series_neg.txt"))
+                           Assert.Contains("Sentiment", File.ReadAllText(sgReportsFolder & "/quake series_joined_emo.txt"))
+
+                           ' Save Emo data to files: the positive and negative 1-5 counts per day.
+                           Invoke(frm, "cmdSaveEmoDataToFiles_Click", frm, EventArgs.Empty)
+                           Dim sNeg() As String = File.ReadAllLines(sgReportsFolder & "/earthquake.neg.txt")
+                           Assert.StartsWith("NegSentiment" & vbTab & "1", sNeg(0))
+                           Assert.StartsWith("PosSentiment" & vbTab & "1", File.ReadAllText(sgReportsFolder & "/earthquake.pos.txt"))
+                           ' Of day 6's twelve posts, "awful" scores -4 and "so sad" -3.
+                           Assert.EndsWith(vbTab & "10" & vbTab & "0" & vbTab & "1" & vbTab & "1" & vbTab & "0", sNeg(6))
+
+                           ' Clicking day 6 on the graph shows that day's matches in the search window.
+                           frm.Location = New System.Drawing.Point(200, 10)
+                           Application.DoEvents()
+                           Dim iX As Integer = 100 + CInt((1000 - 100) * 5 / 9)
+                           Cursor.Position = frm.PointToScreen(New System.Drawing.Point(iX, 300))
+                           Invoke(frm, "frmTimeSeriesGraph_Click", frm, EventArgs.Empty)
+                           Assert.Equal(5, frmSearch.DefInstance.cboFirstDate.SelectedIndex)
+                           Assert.Equal("earthquake", frmSearch.DefInstance.txtSearch.Text)
+                           frm.Close()
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TimeSeriesScanningFindsTheSpikeWordReportsTopStoriesAndMergesDays()
+        OpenProject()
+        Dim sScan As String = sgReportsFolder & "/scan.txt"
+        TestDialogs.Ui(Sub()
+                           Dim frm As frmTimeSeriesScanning = frmTimeSeriesScanning.DefInstance
+                           frm.cboFirstDate.SelectedIndex = 0
+                           Invoke(frm, "cboFirstDate_Validating", frm.cboFirstDate, New System.ComponentModel.CancelEventArgs)
+                           Assert.Equal("1", frm.txtFirstDayToConsider.Text)
+                           frm.optSpikeTest.Checked = True
+                           frm.chkCalculatePerFeed.Checked = False
+                           frm.txtSpikeSizeOverAverageSize.Text = "3"
+                           frm.txtMinSpikeSize.Text = "0.2"
+                           TestDialogs.Answer(sScan)
+                           Invoke(frm, "cmdTimeSeriesFileForAllWordsMatchingConditions_Click", frm, EventArgs.Empty)
+                           ' Only "earthquake" rises from nothing to half of day 6's posts.
+                           Dim sRows() As String = File.ReadAllLines(sgReportsFolder & "/scan.proportion of Items containing word.txt").
+                               SkipWhile(Function(l) Not l.StartsWith("ID" & vbTab)).Skip(1).ToArray
+                           Assert.Single(sRows)
+                           Dim sRow() As String = sRows(0).Split(CChar(vbTab))
+                           Assert.Equal("earthquake", sRow(7))
+                           Assert.Equal("6", sRow(6))
+                           Assert.Equal("0.500000", sRow(8 + 5))
+                           Assert.Contains("earthquake", File.ReadAllLines(sgReportsFolder & "/scan.proportion of Items containing word.clusters+time.txt")(1))
+
+                           ' The chi-square scan reporting totals makes its top stories from the totals file.
+                           frm.optChiTest.Checked = True
+                           frm.txtMinChiSquare.Text = "10"
+                           frm.optReportFeedsPerDayContainingEachWord.Checked = True
+                           TestDialogs.Answer(sgReportsFolder & "/chi.txt")
+                           Invoke(frm, "cmdTimeSeriesFileForAllWordsMatchingConditions_Click", frm, EventArgs.Empty)
+                           Assert.Contains("earthquake", File.ReadAllLines(sgReportsFolder & "/chi.total Items containing word.clusters+time.txt")(1))
+
+                           ' Edit Time Series File: days joined in pairs from the chosen first day.
+                           frm.txtDaysToJoinTogether.Text = "2"
+                           Dim sFile As String = sgReportsFolder & "/chi.total Items containing word.txt"
+                           TestDialogs.Answer(sFile)
+                           Invoke(frm, "cmdEditTimeSeriesFile_Click", frm, EventArgs.Empty)
+                           Dim sMerged() As String = File.ReadAllLines(sFile.Substring(0, sFile.Length - 3) & "merged.txt").
+                               SkipWhile(Function(l) Not l.StartsWith("ID" & vbTab)).ToArray
+                           Assert.Equal("2023.3.6-2023.3.7", sMerged(0).Split(CChar(vbTab))(11))
+                           Assert.Equal("3.000000", sMerged(1).Split(CChar(vbTab))(11))
                            frm.Close()
                        End Sub)
     End Sub
