@@ -144,7 +144,7 @@ Partial Friend Class mdiMain
             ofdOpenFile.Filter = "Text (*.txt)|*.txt"
             ' The folder is taken without a trailing backslash, which is the form
             ' Directory.GetFiles accepts.
-            Dim sFolder As String = ofdOpenFile.FileName.Substring(0, ofdOpenFile.FileName.LastIndexOf("\"))
+            Dim sFolder As String = s_FolderOfFile(ofdOpenFile.FileName)
             If MsgBox("Backup rssindex.txt and files in " & ofdOpenFile.FileName & " as they are about to be deleted or changed", MsgBoxStyle.OkCancel) = MsgBoxResult.Cancel Then Exit Sub
             RenumberFeedIDsConsecutivePerFile(sFolder)
         End If
@@ -278,7 +278,7 @@ Partial Friend Class mdiMain
         If ofdOpenFile.ShowDialog() = Windows.Forms.DialogResult.OK Then
             If Not ofdOpenFile.FileName = "" Then
                 ofdOpenFile.Filter = "Text (*.txt)|*.txt"
-                Dim sFolder As String = ofdOpenFile.FileName.Substring(0, ofdOpenFile.FileName.LastIndexOf("\") + 1)
+                Dim sFolder As String = s_FolderOfFile(ofdOpenFile.FileName) & "\"
                 If MsgBox("Please backup files in " & ofdOpenFile.FileName & " as they are about to be changed", MsgBoxStyle.OkCancel) = MsgBoxResult.Cancel Then Exit Sub
                 SwapItemAndFeedIDsInTimeSeriesFiles(sFolder)
             End If
@@ -292,7 +292,7 @@ Partial Friend Class mdiMain
         If ofdOpenFile.ShowDialog() = Windows.Forms.DialogResult.OK Then
             If Not ofdOpenFile.FileName = "" Then
                 ofdOpenFile.Filter = "Text (*.txt)|*.txt"
-                Dim sFolder As String = ofdOpenFile.FileName.Substring(0, ofdOpenFile.FileName.LastIndexOf("\") + 1)
+                Dim sFolder As String = s_FolderOfFile(ofdOpenFile.FileName) & "\"
                 If MsgBox("Please backup files in " & sFolder & " as they are about to be changed", MsgBoxStyle.OkCancel) = MsgBoxResult.Cancel Then Exit Sub
                 MakeItemIDsConsecutiveInTimeSeriesFiles(sFolder)
             End If

@@ -154,11 +154,13 @@ DiaErr1:
                         If Left(sLine, 14) = "<!--itemstart " Then
                             Dim bFeedVariablesOK As Boolean
                             Dim sFeedURL As String
+                            Dim sItemDateText As String = ""
                             bFeedVariablesOK = True
-                            modSingleFeedAnalysis.ExtractDataFromFeedItemHeading(sLine, dFeedDate, iStartTokenNumber, iEndTokenNumber, iTotalItems, bFeedVariablesOK, sFeedURL, "")
+                            modSingleFeedAnalysis.ExtractDataFromFeedItemHeading(sLine, dFeedDate, iStartTokenNumber, iEndTokenNumber, iTotalItems, bFeedVariablesOK, sFeedURL, sItemDateText)
                             ' Shifts the end token number by the same feed-id offset as the index.
                             iEndTokenNumber = iEndTokenNumber + iTotalLinesInMergedProject
-                            PrintLine(2, modSingleFeedAnalysis.s_MakeFeedItemHeading(dFeedDate, iStartTokenNumber, iEndTokenNumber, iTotalItems, sFeedURL, ""))
+                            ' The heading keeps its own date text, time included.
+                            PrintLine(2, modSingleFeedAnalysis.s_MakeFeedItemHeading(dFeedDate, iStartTokenNumber, iEndTokenNumber, iTotalItems, sFeedURL, sItemDateText))
                         Else
                             PrintLine(2, sLine)
                         End If

@@ -408,6 +408,8 @@ Public Class CoreTests
         ' q's authors follow p's: q's bob is feed 4 and its alice feed 3.
         Assert.Equal("4 alice 3", sFeeds)
         Assert.Contains("combined with the above project(s): q", File.ReadAllText(sData & "/p + q/about.txt"))
+        ' Added posts keep their time of day.
+        Assert.Contains("31/05/2013 15:00:00", File.ReadAllText(sData & "/p + q/time series plain text/2013.5.31.xml"))
     End Sub
 
     <Fact>
