@@ -19,7 +19,8 @@ Partial Friend Class frmSearch
             If UBound(sgFilesToDelete) < 0 Then Exit Sub
             Dim i As Integer
             For i = 0 To UBound(sgFilesToDelete)
-                System.IO.File.Delete(sgFilesToDelete(i))
+                ' Only days already turned into plain text go; the others are still to be indexed.
+                If IO.File.Exists(sgRSSDataFolder & sgActiveProject & "time series plain text\" & s_GetFileNameOfFile(sgFilesToDelete(i))) Then System.IO.File.Delete(sgFilesToDelete(i))
             Next i
         Catch ex As Exception
 

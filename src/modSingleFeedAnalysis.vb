@@ -886,11 +886,11 @@ Module modSingleFeedAnalysis
 
         'Now actually go through and process the remaining files
         Dim iFileIndex As Integer
-        ' Processing resumes after the first iTargetFileCount source files. Both lists must
-        ' therefore come out in the same order, and earlier target files must match those source
-        ' files one for one.
-        For iFileIndex = iTargetFileCount + 1 To iFileCount - iNumberOfMostRecentFilesToIgnore
-            mdiMain.DefInstance.Text = Format(iFileIndex - iTargetFileCount, "") & "/" & Format(iFileCount - iTargetFileCount - 1, "") & " filtering out unwanted chars"
+        ' Each source file without a target file of the same name is processed, so the source
+        ' folder may hold only the days not yet processed.
+        For iFileIndex = 1 To iFileCount - iNumberOfMostRecentFilesToIgnore
+            If File.Exists(sTargetFeedDirectory & sItemFileNames(iFileIndex) & ".xml") Then Continue For
+            mdiMain.DefInstance.Text = Format(iFileIndex, "") & "/" & Format(iFileCount, "") & " filtering out unwanted chars"
             Application.DoEvents()
             ' This counts the headers seen in this file. Text before the first header is collected
             ' but discarded when that header arrives.
@@ -898,7 +898,7 @@ Module modSingleFeedAnalysis
             If bgFilterNonASCIIFromTimeSeriesFile Then
                 FilterNonAsciiOutOfFile(sSourceFeedDirectory & sItemFileNames(iFileIndex) & ".xml", TextProcessing.bgIndexWordsContainingNonUKASCIICharacters)
             End If
-            mdiMain.DefInstance.Text = Format(iFileIndex - iTargetFileCount, "") & "/" & Format(iFileCount - iTargetFileCount - 1, "") & " preparing de-tagged text"
+            mdiMain.DefInstance.Text = Format(iFileIndex, "") & "/" & Format(iFileCount, "") & " preparing de-tagged text"
             Application.DoEvents()
             Dim fs As New StreamReader(sSourceFeedDirectory & sItemFileNames(iFileIndex) & ".xml")
             ' The target file is overwritten, not appended to. It is written without a byte order

@@ -533,4 +533,27 @@ Public Class CoreTests
         Assert.Equal(New Date(2007, 2, 3, 17, 30, 0), d_GetDateFromFileName("C:\data\2007.2.3.17.30.xml"))
     End Sub
 
+    <Fact>
+    Public Sub PostsCollectedAfterOpeningTheSearchWindowAreIndexedLater()
+        TestDialogs.Reset()
+        Dim d As New Dictionary(Of String, String)
+        For i = 1 To 3
+            d("2013.6." & i) = "<!--itemstart " & i & " 1 " & Format(i, "00") & "/06/2013 10:00:00-->" & vbCrLf & "day" & Chr(96 + i) & " common" & vbCrLf
+        Next
+        Dim sData As String = s_MakeProject(d)
+        Dim sHits As String
+        TestDialogs.Ui(Sub()
+                           ' The newest day is held back, and the search window tidies the date-sorted folder.
+                           igDaysBeforeFeedToCollect = 1 : igDaysAfterFeedToCollect = 0
+                           IndexProject(sData, "p", False)
+                           igDaysBeforeFeedToCollect = 8 : igDaysAfterFeedToCollect = 2
+                           GetType(frmSearch).GetMethod("EmptyUnusedFoldersIfNecessary", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frmSearch.DefInstance, Nothing)
+                           ' New posts arrive and the project is indexed again.
+                           File.WriteAllText(sData & "/p/time series/2013.6.4.xml", "<!--itemstart 1 2 04/06/2013 09:00:00-->" & vbCrLf & "dayd common" & vbCrLf)
+                           IndexProject(sData, "p", True)
+                           sHits = s_Search("common") & " " & s_Search("dayc") & " " & s_Search("dayd")
+                       End Sub)
+        Assert.Equal("1,2,3,4 3 4", sHits)
+    End Sub
+
 End Class
