@@ -179,8 +179,7 @@ Friend Class frmTimeSeriesGraph
         Dim iNegTotal As Integer
         Dim iSubjectiveTotal As Integer
         ' True means the main graph plots total posts per day rather than matches. It is cleared
-        ' only below: by the plural-stemming branch when there is a query or filter, or by a topic
-        ' or URL filter.
+        ' below when there is a query or filter, or by a topic or URL filter.
         Dim bDoTimeSeriesAnalysis As Boolean = True
         Dim iMinItemsInPeriod As Integer
         Dim lUseFeedID As Integer
@@ -204,9 +203,9 @@ Friend Class frmTimeSeriesGraph
 
         If bgBasicStemmingNoPlurals Then
             Call RemoveAllPlurals(s_FullString)
-            If Not s_FullString = "" OrElse frmSearch.DefInstance.b_AnySearchFilterSet() Then
-                bDoTimeSeriesAnalysis = False
-            End If
+        End If
+        If Not s_FullString = "" OrElse frmSearch.DefInstance.b_AnySearchFilterSet() Then
+            bDoTimeSeriesAnalysis = False
         End If
 
         If bgPorterWordStemming = True Then
