@@ -51,6 +51,9 @@ Module modSingleFeedAnalysis
     Public sgFeedItemText() As String
     Public dgFeedItemDate() As Date
     Public igFeedItemID() As Integer
+    ''' <summary>
+    ''' Citation counts indexed by item ID, as Citations.txt holds them (-1 when unknown).
+    ''' </summary>
     Public igFeedItemCitations() As Integer
     Public igMaxCitations As Integer
     Public igFeedItemFeedID() As Integer
@@ -124,8 +127,9 @@ Module modSingleFeedAnalysis
             ReDim dgFeedItemDate(igMaxItemsInOneFeed)
             ReDim igFeedItemID(igMaxItemsInOneFeed)
             ReDim igFeedItemFeedID(igMaxItemsInOneFeed)
-            ReDim igFeedItemCitations(igMaxItemsInOneFeed)
         End If
+        ' Counts already loaded by item ID are kept.
+        If igFeedItemCitations Is Nothing Then ReDim igFeedItemCitations(igMaxItemsInOneFeed)
 
         If Not File.Exists(sItemListFileNameAndPath) Then
             'Whatever next?
@@ -220,7 +224,6 @@ Module modSingleFeedAnalysis
             ReDim Preserve dgFeedItemDate(igMaxItemsInOneFeed)
             ReDim Preserve igFeedItemID(igMaxItemsInOneFeed)
             ReDim Preserve igFeedItemFeedID(igMaxItemsInOneFeed)
-            ReDim Preserve igFeedItemCitations(igMaxItemsInOneFeed)
         End If
 
         If Not bgFeedBanned(iFeedID) Then
@@ -239,7 +242,9 @@ Module modSingleFeedAnalysis
             dgFeedItemDate(igSingleFeedItemCount) = dItemDate
             igFeedItemID(igSingleFeedItemCount) = iItemID
             igFeedItemFeedID(igSingleFeedItemCount) = iFeedID
-            igFeedItemCitations(igSingleFeedItemCount) = iCitations
+            ' Kept by item ID, the way every reader and Citations.txt use it.
+            If iItemID > UBound(igFeedItemCitations) Then ReDim Preserve igFeedItemCitations(iItemID + igMaxItemsInOneFeed)
+            igFeedItemCitations(iItemID) = iCitations
         End If
 
     End Sub
@@ -896,8 +901,9 @@ Module modSingleFeedAnalysis
             mdiMain.DefInstance.Text = Format(iFileIndex - iTargetFileCount, "") & "/" & Format(iFileCount - iTargetFileCount - 1, "") & " preparing de-tagged text"
             Application.DoEvents()
             Dim fs As New StreamReader(sSourceFeedDirectory & sItemFileNames(iFileIndex) & ".xml")
-            ' The target file is overwritten, not appended to.
-            Dim sr As New StreamWriter(sTargetFeedDirectory & sItemFileNames(iFileIndex) & ".xml", False, System.Text.Encoding.UTF8)
+            ' The target file is overwritten, not appended to. It is written without a byte order
+            ' mark, so that readers using FileOpen and LineInput see the first header as it is.
+            Dim sr As New StreamWriter(sTargetFeedDirectory & sItemFileNames(iFileIndex) & ".xml", False, New System.Text.UTF8Encoding(False))
             sLine = fs.ReadLine
 
             Do Until sLine Is Nothing
@@ -939,12 +945,11 @@ Module modSingleFeedAnalysis
             'Deal with final (or only) item
             If iLastFileInTargetProcessed > 0 And (sHeaderLine <> "") Then
                 'We have processed the first item so process the next header line and results of the last item
-                ExtractDataFromFeedItemHeading(sHeaderLine, dItemDate, iItemID, iFeedID, iCitations, False, sExtraInfo)
+                ExtractDataFromFeedItemHeading(sHeaderLine, dItemDate, iItemID, iFeedID, iCitations, False, sExtraInfo, sItemDateText)
                 If VB.Len(sItem) < 100000 And Not bgFeedBanned(iFeedID) Then
                     igLastFeedItemIDUsed += 1
-                    ' For the last item the date text is not passed, so s_MozdehDateTime writes
-                    ' its header date.
-                    sr.WriteLine(s_MakeFeedItemHeading(dItemDate, igLastFeedItemIDUsed, iFeedID, iCitations, sExtraInfo))
+                    ' As for the other items, the header's original date text is kept.
+                    sr.WriteLine(s_MakeFeedItemHeading(dItemDate, igLastFeedItemIDUsed, iFeedID, iCitations, sExtraInfo, sItemDateText))
                     sr.WriteLine(s_StripTagsFromFeedItem(sItem))
                 Else
                     Debug.WriteLine(sHeaderLine & Str(VB.Len(sItem)))
@@ -1534,7 +1539,6 @@ Module modSingleFeedAnalysis
         Dim sSourceFeedFile As String
         Dim sSourceFileName As String
         Dim iFileProcessed As Integer
-        Dim iPositionInName As Integer
 
         ' A missing source folder is created, which then yields no files.
         If Not Directory.Exists(sSourceTimeSeriesFolder) Then Directory.CreateDirectory(sSourceTimeSeriesFolder)
@@ -1543,12 +1547,7 @@ Module modSingleFeedAnalysis
         For Each sSourceFeedFile In sFeedFilenames
             iFileProcessed += 1
             'Work out the file name out of the full path and name
-            iPositionInName = InStrRev(sSourceFeedFile, "\")
-            If iPositionInName > 0 Then
-                sSourceFileName = sSourceFeedFile.Substring(iPositionInName)
-            Else
-                sSourceFileName = sSourceFeedFile
-            End If
+            sSourceFileName = s_GetFileNameOfFile(sSourceFeedFile)
             mdiMain.DefInstance.Text = "Date sorting" & Str(iFileProcessed) & "/" & Format(sFeedFilenames.Length, "") & ": " & sSourceFileName
             Application.DoEvents()
             CopyRSSItemsInFileToFilesWithCorrectDate(sSourceFeedFile, sTargetTimeSeriesFolder, iDaysBeforeFileToInclude, iDaysAfterFileToInclude)
@@ -1571,8 +1570,8 @@ Module modSingleFeedAnalysis
     ''' <summary>
     ''' Items are appended, so existing date files keep their content. File names come from the item
     ''' date without zero padding: 2001.5.3.xml by day, 2001.5.1.xml with bgSplitByMonth and
-    ''' 2001.1.1.xml with bgSplitByYear. Each item is written as one line: its header followed by
-    ''' its text lines joined by spaces.
+    ''' 2001.1.1.xml with bgSplitByYear. Each item is written as read: its header line, then its
+    ''' text lines, which is the layout MakeTagFreeFeedSeriesAndRemoveNonAscii reads.
     ''' </summary>
     Public Sub CopyRSSItemsInFileToFilesWithCorrectDate(ByRef sSourceTimeSeriesFile As String, ByRef sTargetTimeSeriesFolder As String, ByRef iDaysBeforeFileToInclude As Integer, ByRef iDaysAfterFileToInclude As Integer)
         'Passed a single time series file, puts the items in the right place by date
@@ -1592,7 +1591,7 @@ Module modSingleFeedAnalysis
 
         dExpectedDate = d_GetDateFromFileName(sSourceTimeSeriesFile)
 
-        sItem = s_GetNextFeedItem(sSourceTimeSeriesFile)
+        sItem = s_GetNextFeedItem(sSourceTimeSeriesFile, True)
         Do Until sItem = ""
             dActualDateOfItem = d_DateOfItem(sItem, dExpectedDate)
             ' An item with no readable date is filed under the source file's date. With
@@ -1647,7 +1646,7 @@ Module modSingleFeedAnalysis
                 'Now add the item into the file
                 swgCopyFileWriter.WriteLine(sItem)
             End If
-            sItem = s_GetNextFeedItem(sSourceTimeSeriesFile)
+            sItem = s_GetNextFeedItem(sSourceTimeSeriesFile, True)
         Loop
 
 
@@ -1678,7 +1677,7 @@ CopyAllRSSItemsToFileWithCorrectDateR_error:
         Dim sTimeText As String
         Dim sFileNameNoDirectoryPath As String
 
-        sFileNameNoDirectoryPath = VB.Mid(sFileName, InStrRev(sFileName, "\") + 1)
+        sFileNameNoDirectoryPath = s_GetFileNameOfFile(sFileName)
         sFileNameNoDirectoryPath = VB.Left(sFileNameNoDirectoryPath, Len(sFileNameNoDirectoryPath) - 4)
         sFileNameNoDirectoryPath = VB.Replace(sFileNameNoDirectoryPath, ".", "/")
 
