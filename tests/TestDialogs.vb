@@ -29,7 +29,8 @@ Public Module TestDialogs
     ''' <summary>
     ''' Queues answers, in order: a message box takes the button named ("OK", "Yes", "No",
     ''' "Cancel"…), an InputBox the text, a file or folder dialog the path. With the queue empty a
-    ''' message box gets its first button, an InputBox its default and a file dialog Cancel.
+    ''' message box gets its first button, an InputBox its default and a file dialog Cancel. A
+    ''' colour, font or print dialog takes "OK" or else Cancel.
     ''' </summary>
     Public Sub Answer(ParamArray sAnswers() As String)
         SyncLock qAnswers
@@ -109,6 +110,11 @@ Public Module TestDialogs
                     GetType(FolderBrowserDialog).GetField("selectedPath", BF).SetValue(dlg, sAnswer)
                     frmTop.DialogResult = DialogResult.OK
                 End If
+            ElseIf Not TypeOf dlg Is FileDialog Then
+                ' A colour, font or print dialog: its OK button when answered "OK", else Cancel.
+                Dim sButton As String = If(sAnswer = "OK", "OK", "Cancel")
+                Dim btn As Button = frmTop.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text = sButton)
+                If btn IsNot Nothing Then Click(frmTop, btn) Else frmTop.DialogResult = If(sAnswer = "OK", DialogResult.OK, DialogResult.Cancel)
             Else
                 If sAnswer Is Nothing Then
                     Click(frmTop, CType(GetType(FileDialog).GetField("cancelButton", BF).GetValue(dlg), Button))
