@@ -433,6 +433,19 @@ Public Class MenusTests
         Assert.Equal({"ChiSqSigned", "-9.000", "7.000"}, Col(sgReportsFolder & "\merged0.txt", 10))
     End Sub
 
+    <Fact>
+    Public Sub YouTubeTitlesFromASeparateFile_AreAddedToTheVideosPosts()
+        s_NewProject()
+        Directory.CreateDirectory(sData & "p/time series plain text")
+        Dim sPost As String = "<!--itemstart 1 1 01/03/2023 10:00:00--><--Cites 0--><!--Info abcdefghijk|-->"
+        File.WriteAllText(sData & "p/time series plain text/2023.3.1.xml", sPost & vbLf & "great video" & vbLf & sPost.Replace("abcdefghijk", "zzzzzzzzzzz") & vbLf & "other" & vbLf)
+        File.WriteAllText(sData & "titles.txt", "ID	URL	a	b	c	Title" & vbLf & "1	https://www.youtube.com/watch?v=abcdefghijk	a	b	c	Cats &amp; dogs" & vbLf)
+        TestDialogs.Answer(sData & "titles.txt", "2", "6")
+        Click(Function(m) m.mnuYouTubeVideoTitlesAddFromSeparateFile)
+        Assert.Equal({sPost.Replace("|-->", "|Cats & dogs-->"), "great video", sPost.Replace("abcdefghijk", "zzzzzzzzzzz"), "other"}, Lines(sData & "p/time series plain text/2023.3.1.xml"))
+        Assert.StartsWith("1 titleschanged and 1 not changed", TestDialogs.Seen.Last)
+    End Sub
+
     ' ---- Rules ----
 
     <Fact>
