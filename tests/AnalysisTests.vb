@@ -250,8 +250,8 @@ Public Class AnalysisTests
                            Dim sNeg() As String = File.ReadAllLines(sgReportsFolder & "/earthquake.neg.txt")
                            Assert.StartsWith("NegSentiment" & vbTab & "1", sNeg(0))
                            Assert.StartsWith("PosSentiment" & vbTab & "1", File.ReadAllText(sgReportsFolder & "/earthquake.pos.txt"))
-                           ' Of day 6's twelve posts, "awful" scores -4 and "so sad" -3.
-                           Assert.EndsWith(vbTab & "10" & vbTab & "0" & vbTab & "1" & vbTab & "1" & vbTab & "0", sNeg(6))
+                           ' Of day 6's six matches, "awful" scores -4 and the closing "so sad" -3.
+                           Assert.EndsWith(vbTab & "4" & vbTab & "0" & vbTab & "1" & vbTab & "1" & vbTab & "0", sNeg(6))
 
                            ' Clicking day 6 on the graph shows that day's matches in the search window.
                            frm.Location = New System.Drawing.Point(200, 10)
