@@ -241,8 +241,9 @@ Module modClassificationOfFeeds
                             End If
                         Next iBigram2
                     Next iBigram1
-                    ' The class name and the quoted snippet close each sparse row.
-                    Print(223, Format(7921) & " " & sClassName(iItemClass) & ", ")
+                    ' The class name and the quoted snippet close each sparse row. An item below the
+                    ' minimum similarity (a negative class) is written as class 0.
+                    Print(223, Format(7921) & " " & sClassName(Math.Max(iItemClass, 0)) & ", ")
                     If Len(sItemText) > 100 Then
                         PrintLine(223, Format(7922) & " " & Chr(34) & Left(sItemText, 100) & Chr(34) & " }")
                     Else
@@ -255,7 +256,7 @@ Module modClassificationOfFeeds
                     Next iClassCount
                     ' The class label follows the similarities in the same order as the header
                     ' attributes.
-                    Print(223, sClassName(iItemClass) & ", ")
+                    Print(223, sClassName(Math.Max(iItemClass, 0)) & ", ")
                     If Len(sItemText) > 100 Then
                         PrintLine(223, Chr(34) & Left(sItemText, 100) & Chr(34))
                     Else

@@ -310,4 +310,84 @@ Public Class AnalysisTests
                            frm.Close()
                        End Sub)
     End Sub
+    <Fact>
+    Public Sub GeneralClassificationListsKnownBlogsLoadsAClassificationAndSavesFeedStatistics()
+        OpenProject()
+        Dim sBlogs As String = sgReportsFolder & "/spanish feeds.txt"
+        Dim sClasses As String = sgReportsFolder & "/feed classes.txt"
+        File.WriteAllText(sClasses, "1" & vbTab & "1" & vbTab & "english" & vbCrLf & "5" & vbTab & "2" & vbTab & "spanish" & vbCrLf & "6" & vbTab & "2" & vbCrLf)
+        TestDialogs.Ui(Sub()
+                           Dim frm As frmClassification = frmClassification.DefInstance
+                           frm.txtKnownBlogs.Text = "juan" & vbCrLf & "maria" & vbCrLf
+                           TestDialogs.Answer(sBlogs)
+                           Invoke(frm, "cmdListFeedURLsMatchingKnownBlogs_Click", frm, EventArgs.Empty)
+                           Assert.Equal({"5" & vbTab & "http://twitter.com/juan", "6" & vbTab & "http://twitter.com/maria"}, File.ReadAllLines(sBlogs))
+                           Assert.Equal(4, File.ReadAllLines(sBlogs & ".not.txt").Length)
+
+                           TestDialogs.Answer(sClasses)
+                           Invoke(frm, "cmdLoadFeedClassification_Click", frm, EventArgs.Empty)
+                           Assert.Contains("3 classifications loaded in 2 different classes.", TestDialogs.Seen)
+
+                           frm.chkRSSID.Checked = True
+                           frm.chkDomainNameInList.Checked = True
+                           frm.chkLoadedFeedClassifications.Checked = True
+                           TestDialogs.Answer(sgReportsFolder & "/feeds.arff")
+                           Invoke(frm, "cmdSaveBlogStatistics_Click", frm, EventArgs.Empty)
+                           Dim sArff() As String = File.ReadAllLines(sgReportsFolder & "/feeds.arff")
+                           Assert.Contains("@attribute Classification { ""Unknown"", ""english"", ""spanish"" }", sArff)
+                           Dim sData() As String = sArff.SkipWhile(Function(l) l <> "@data").Skip(1).ToArray
+                           Assert.Equal({"1, ""other"", ""english""", "2, ""other"", ?", "3, ""other"", ?", "4, ""other"", ?", "5, ""other"", ""spanish""", "6, ""other"", ""spanish"""}, sData)
+                           frm.Close()
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub LanguageClassificationLearnsFromItemsAndClassifiesTextItemsAndFeeds()
+        OpenProject()
+        ' Alice's posts are the English training items and Juan's the Spanish ones.
+        Dim sTraining As String = sgReportsFolder & "/languages.txt"
+        Dim sb As New System.Text.StringBuilder
+        For iItem As Integer = 1 To igLastFeedItemIDUsed
+            If igFeedOfItem(iItem) = 1 Then sb.Append(iItem & vbTab & "1" & vbTab & "english" & vbCrLf)
+            If igFeedOfItem(iItem) = 5 Then sb.Append(iItem & vbTab & "2" & vbTab & "spanish" & vbCrLf)
+        Next
+        File.WriteAllText(sTraining, sb.ToString)
+        Dim sItems As String = sgReportsFolder & "/item languages.txt"
+        Dim sFeeds As String = sgReportsFolder & "/feed languages.txt"
+        TestDialogs.Ui(Sub()
+                           igLanguageClassLast = 0
+                           TestDialogs.Answer("Yes", sTraining)
+                           Dim frm As frmLanguageClassification = frmLanguageClassification.DefInstance
+                           Assert.Equal({"0:none", "1:english", "2:spanish"}, frm.cboLanguageClasses.Items.Cast(Of String).ToArray)
+
+                           frm.txtMinimumBigramSize.Text = "3"
+                           frm.txtLanguageText.Text = "el perro come la comida en la playa con los amigos"
+                           Invoke(frm, "cmdClassifyText_Click", frm, EventArgs.Empty)
+                           Assert.Contains("Your text seems to be in spanish", TestDialogs.Seen)
+
+                           ' Every item, with an ARFF file of bigram proportions.
+                           frm.txtFromID.Text = "1"
+                           frm.chkReportResultsAsARFF.Checked = True
+                           TestDialogs.Answer(sItems)
+                           Invoke(frm, "cmdClassifyAllIDsInTheAboveRange_Click", frm, EventArgs.Empty)
+                           For iItem As Integer = 1 To igLastFeedItemIDUsed
+                               If igFeedOfItem(iItem) = 6 Then Assert.Equal("2", s_Row(sItems, iItem.ToString).Split(CChar(vbTab))(1))
+                           Next
+                           Dim sArff() As String = File.ReadAllLines(sgReportsFolder & "/item languages.arff")
+                           Assert.Equal("@attribute language { none, english, spanish }", sArff(1 + 90 * 90))
+                           Assert.Contains(" 8100 spanish, 8101 ""mañana hay un partido de futbol"" }", sArff.Last(Function(l) l.Contains("mañana")))
+
+                           TestDialogs.Answer(sFeeds)
+                           Invoke(frm, "cmdClassifyFeeds_Click", frm, EventArgs.Empty)
+                           Assert.StartsWith("6" & vbTab & "2" & vbTab, s_Row(sFeeds, "6"))
+                           Assert.StartsWith("2" & vbTab & "1" & vbTab, s_Row(sFeeds, "2"))
+
+                           ' One subproject feed list per language.
+                           TestDialogs.Answer(sFeeds, sgSubprojectFolder & "/feedlists/english", sgSubprojectFolder & "/feedlists/spanish")
+                           Invoke(frm, "cmdConvertClassificationFileToFeedLists_Click", frm, EventArgs.Empty)
+                           Assert.Contains("2 classifications saved.", TestDialogs.Seen)
+                           Assert.Equal(8 + 4, New FileInfo(sgSubprojectFolder & "/feedlists/spanish.dat").Length)
+                           frm.Close()
+                       End Sub)
+    End Sub
 End Class
