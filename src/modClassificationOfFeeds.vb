@@ -168,7 +168,9 @@ Module modClassificationOfFeeds
                 PrintLine(223, "@relation language_bigrams")
                 For iBigram1 = 0 To MAX_VALID_LETTER_CODE
                     For iBigram2 = 0 To MAX_VALID_LETTER_CODE
-                        PrintLine(223, "@attribute " & Chr(iBigram1) & Chr(iBigram2) & " numeric")
+                        ' Each attribute is named by its two letters: codes 0-25 are a-z and 26-89
+                        ' the accented letters 192-255.
+                        PrintLine(223, "@attribute " & ChrW(iBigram1 + If(iBigram1 < 26, 97, 166)) & ChrW(iBigram2 + If(iBigram2 < 26, 97, 166)) & " numeric")
                     Next iBigram2
                 Next iBigram1
                 ' The nominal class list starts with class 0, so every value returned as a class
@@ -237,17 +239,18 @@ Module modClassificationOfFeeds
                             ' The comparison is strict, so an item with no bigrams writes no pairs
                             ' and never divides by a zero iItemBigramCount.
                             If iItemBigramArray(iBigram1, iBigram2) > iMinBigramCount Then
-                                Print(223, Format(iBigram1 * MAX_VALID_LETTER_CODE + iBigram2) & " " & Format(iItemBigramArray(iBigram1, iBigram2) / iItemBigramCount, "0.000") & ", ")
+                                Print(223, Format(iBigram1 * (MAX_VALID_LETTER_CODE + 1) + iBigram2) & " " & Format(iItemBigramArray(iBigram1, iBigram2) / iItemBigramCount, "0.000") & ", ")
                             End If
                         Next iBigram2
                     Next iBigram1
-                    ' The class name and the quoted snippet close each sparse row. An item below the
-                    ' minimum similarity (a negative class) is written as class 0.
-                    Print(223, Format(7921) & " " & sClassName(Math.Max(iItemClass, 0)) & ", ")
+                    ' The class name and the quoted snippet, the two attributes after the 90 x 90
+                    ' bigrams, close each sparse row. An item below the minimum similarity (a
+                    ' negative class) is written as class 0.
+                    Print(223, Format((MAX_VALID_LETTER_CODE + 1) ^ 2) & " " & sClassName(Math.Max(iItemClass, 0)) & ", ")
                     If Len(sItemText) > 100 Then
-                        PrintLine(223, Format(7922) & " " & Chr(34) & Left(sItemText, 100) & Chr(34) & " }")
+                        PrintLine(223, Format((MAX_VALID_LETTER_CODE + 1) ^ 2 + 1) & " " & Chr(34) & Left(sItemText, 100) & Chr(34) & " }")
                     Else
-                        PrintLine(223, Format(7922) & " " & Chr(34) & sItemText & Chr(34) & " }")
+                        PrintLine(223, Format((MAX_VALID_LETTER_CODE + 1) ^ 2 + 1) & " " & Chr(34) & sItemText & Chr(34) & " }")
                     End If
                 Case 2
                     'No text, but similarities
