@@ -64,7 +64,12 @@ Public Module TestDialogs
                                 tmrAnswer = New System.Windows.Forms.Timer With {.Interval = 100}
                                 tmrAnswer.Start()
                                 evReady.Set()
-                                Application.Run()
+                                ' A plain message loop: when the run ends and this thread is aborted, no
+                                ' form is closed (the main window would ask "Are you sure?" and End).
+                                Do
+                                    Application.DoEvents()
+                                    Thread.Sleep(2)
+                                Loop
                             End Sub)
         t.IsBackground = True
         t.SetApartmentState(ApartmentState.STA)
