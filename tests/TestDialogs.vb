@@ -98,7 +98,8 @@ Public Module TestDialogs
         Next
         If frmTop Is Nothing Then Return
         Dim frmTopDialog As Form = frmTop
-        Dim sAnswer As String = s_NextAnswer()
+        ' One of the program's own forms is answered by the test's handler and takes no queued answer.
+        Dim sAnswer As String = If(frmTop.GetType IsNot GetType(Form) AndAlso frmTop.GetType.Name <> "MessageBoxForm" AndAlso frmTop.GetType.Name <> "DialogForm", Nothing, s_NextAnswer())
         If frmTop.GetType.Name = "MessageBoxForm" Then
             Seen.Add(CStr(frmTop.GetType.GetField("msgbox_text", BF).GetValue(frmTop)))
             Dim btns() As Button = CType(frmTop.GetType.GetField("buttons", BF).GetValue(frmTop), Button())
