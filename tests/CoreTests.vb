@@ -38,6 +38,9 @@ Public Class CoreTests
         igLastFeedItemIDUsed = 0
         igFeedOfItem = Nothing
         igFeedIndexItemList = Nothing
+        igFeedItemCitations = Nothing
+        bgFeedGenderLoaded = False
+        bgSubProjectSelected = False
         LoadFeedDataFromRssindex()
         LoadRSSIndexingOptionsFile(True, False)
         LoadTimeSeriesGlobalArrays(0)
@@ -296,6 +299,261 @@ Public Class CoreTests
                            sScores = bgEmoLoaded & " " & String.Join(",", igItemPosEmo) & " " & String.Join(",", igItemNegEmo)
                        End Sub)
         Assert.Equal("True 0,3,0,0,1 0,-1,0,0,-4", sScores)
+    End Sub
+
+
+    <Fact>
+    Public Sub VariousFeedOperationsWindowButtonsMakeTheirFilesAndProjects()
+        TestDialogs.Reset()
+        Dim sData As String = s_MakeProject(d_TwoDays())
+        Dim sOut As String = sData & "/out"
+        Directory.CreateDirectory(sOut & "/ts")
+        File.WriteAllText(sOut & "/feeds.txt", "2" & vbCrLf)
+        File.WriteAllText(sOut & "/words.txt", "n" & vbTab & "word" & vbCrLf & "1" & vbTab & "apple" & vbCrLf & "2" & vbTab & "wine" & vbCrLf)
+        File.WriteAllText(sOut & "/page.html", "<html><head><title>apple</title></head><body><p>Apples and Wine, apple pie</p></body></html>")
+        Dim sLastIDs As String
+        TestDialogs.Ui(Sub()
+                           IndexProject(sData)
+                           ' Each window's save and open dialogs are used once.
+                           Dim f As New frmVariousFeedOperations
+                           TestDialogs.Answer(sData & "/p/Item and Feed IDs/item word counts")
+                           f.cmdMeasureWordsPerItem.PerformClick()
+                           f.txtMinWordsNeeded.Text = "3"
+                           TestDialogs.Answer("p.noblank")
+                           f.cmdMakeNewProjectWithoutBlankItems.PerformClick()
+                           TestDialogs.Answer("Yes", sOut & "/feeds.txt")
+                           f.cmdProduceNewProjectFromFeedList.PerformClick()
+                           igOrderedTimeSeriesLastItemTodayID(2) = 0
+                           f.cmdFixBadItemIDsInTimeSeriesFile.PerformClick()
+                           sLastIDs = String.Join(",", igOrderedTimeSeriesLastItemTodayID.Take(3))
+                           f = New frmVariousFeedOperations
+                           TestDialogs.Answer("Yes", sOut & "/counts")
+                           f.cmdCountItemsByFeed.PerformClick()
+                           f = New frmVariousFeedOperations
+                           f.txtSearch.Text = "today -wine"
+                           f.chkSaveToFile.Checked = True
+                           ' Genders known, so that saving the texts asks for no name lists.
+                           ReDim igFeedGender(igFeedCount + 1)
+                           bgFeedGenderLoaded = True
+                           TestDialogs.Answer(sOut & "/found")
+                           f.cmdSearch.PerformClick()
+                           f = New frmVariousFeedOperations
+                           f.txtSearch.Text = "today -wine"
+                           f.chkMakeTimeSeriesFilesFromItems.Checked = True
+                           TestDialogs.Answer(sOut & "/ts/index")
+                           f.cmdSearch.PerformClick()
+                           f.AnnotateWordsInWebPage(sOut & "/words.txt", 1, sOut & "/page.html")
+                       End Sub)
+        ' Measure words per item
+        Assert.Equal({"5", "2", "2", "3"}, File.ReadAllLines(sData & "/p/Item and Feed IDs/item word counts.txt"))
+        ' New project without blank items: posts of 3 words or more
+        Dim sNoBlank As String = File.ReadAllText(sData & "/p.noblank/time series plain text/2013.5.30.xml") & File.ReadAllText(sData & "/p.noblank/time series plain text/2013.5.31.xml")
+        Assert.Contains("apples and bananas fresh today", sNoBlank)
+        Assert.Contains("elderberry wine today", sNoBlank)
+        Assert.DoesNotContain("cherries", sNoBlank)
+        ' New project from a feed list: bob's posts
+        Dim sBob As String = File.ReadAllText(sData & "/1/time series plain text/2013.5.30.xml") & File.ReadAllText(sData & "/1/time series plain text/2013.5.31.xml")
+        Assert.Contains("cherries today", sBob)
+        Assert.Contains("elderberry wine today", sBob)
+        Assert.DoesNotContain("apples", sBob)
+        ' Fix bad item IDs
+        Assert.Equal("0,2,4", sLastIDs)
+        ' Count items by feed
+        Assert.Equal("1" & vbTab & "http://twitter.com/alice" & vbTab & "alice" & vbTab & "2", File.ReadAllLines(sOut & "/counts.overall feed totals.txt")(1))
+        Assert.Equal({"Total Items" & vbTab & "Day", "2" & vbTab & "2013.5.30", "2" & vbTab & "2013.5.31"}, File.ReadAllLines(sOut & "/counts.items per day.txt"))
+        ' Search and save: today -wine finds posts 1 and 2
+        Dim sFound As String = File.ReadAllText(sOut & "/found.txt")
+        Assert.Contains("000001", sFound)
+        Assert.Contains("000002", sFound)
+        Assert.DoesNotContain("000004", sFound)
+        Assert.Equal(3, File.ReadAllLines(sOut & "/foundfeeds.txt").Length)
+        Dim sTs As String = File.ReadAllText(sOut & "/ts/2013.5.30.xml")
+        Assert.Contains("apples and bananas fresh today", sTs)
+        Assert.Contains("cherries today", sTs)
+        Assert.False(File.Exists(sOut & "/ts/2013.5.31.xml"))
+        ' Annotate words in a web page: words in the body, plurals included
+        Dim sAnnotated As String = File.ReadAllText(sOut & "/page.html.annotated.html")
+        Assert.Contains("<title>apple</title>", sAnnotated)
+        Assert.Contains(">Apples</span>", sAnnotated)
+        Assert.Contains(">Wine</span>", sAnnotated)
+        Assert.Contains(">apple</span> pie", sAnnotated)
+        Assert.Equal({"Word" & vbTab & "Times found in page", "apple" & vbTab & "2", "wine" & vbTab & "1"}, File.ReadAllLines(sOut & "/page.html.annotated.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub MergingProjectsMakesANewProjectWithBothProjectsPosts()
+        TestDialogs.Reset()
+        Dim sData As String = s_MakeProject(d_TwoDays())
+        Dim d As New Dictionary(Of String, String)
+        d("2013.5.31") = "<!--itemstart 1 2 31/05/2013 15:00:00-->" & vbCrLf & "grapes from q" & vbCrLf
+        d("2013.6.1") = "<!--itemstart 2 1 01/06/2013 08:00:00-->" & vbCrLf & "honeydew from q" & vbCrLf
+        s_MakeProject(d, "q", sData)
+        Dim sHits As String, sFeeds As String
+        TestDialogs.Ui(Sub()
+                           IndexProject(sData, "q")
+                           IndexProject(sData, "p")
+                           TestDialogs.ModalFormHandler = Sub(frm As Form)
+                                                              Dim fs As frmProjectSelection = CType(frm, frmProjectSelection)
+                                                              fs.cboChoices.SelectedItem = "q"
+                                                              fs.cmdOK.PerformClick()
+                                                          End Sub
+                           ' The defaults: Yes to the posts, the name "p + q" and the folder of posts.
+                           MergeRSSProjects()
+                           ' Opening the new project indexes it.
+                           IndexProject(sData, "p + q")
+                           sHits = s_Search("today") & " " & s_Search("grapes") & " " & s_Search("honeydew") & " " & s_Search("durian")
+                           sFeeds = igFeedCount & " " & sgFeedName(3) & " " & igFeedOfItem(igLastFeedItemIDUsed)
+                       End Sub)
+        Assert.Equal("1,2,4 5 6 3", sHits)
+        ' q's authors follow p's: q's bob is feed 4 and its alice feed 3.
+        Assert.Equal("4 alice 3", sFeeds)
+        Assert.Contains("combined with the above project(s): q", File.ReadAllText(sData & "/p + q/about.txt"))
+        ' Added posts keep their time of day.
+        Assert.Contains("31/05/2013 15:00:00", File.ReadAllText(sData & "/p + q/time series plain text/2013.5.31.xml"))
+    End Sub
+
+    <Fact>
+    Public Sub ProjectFilesSaveAndLoadBackTheSameValues()
+        TestDialogs.Reset()
+        Dim sData As String = s_MakeProject(d_TwoDays())
+        Dim sReloaded As String, sOptions As String, sSubproject As String
+        Dim bPorter As Boolean = bgPorterWordStemming, bPlurals As Boolean = bgBasicStemmingNoPlurals
+        TestDialogs.Ui(Sub()
+                           IndexProject(sData)
+                           ' rssindex.txt, with a backup
+                           sgFeedName(2) = "robert"
+                           SaveFeedDataToFileAndBackup()
+                           ' genderinfo.txt
+                           ReDim igFeedGender(igFeedCount + 1)
+                           igFeedGender(1) = FEMALE : igFeedGender(2) = MALE
+                           SaveGenderInformationToFile(sgRSSDataFolder & sgActiveProject & "genderinfo.txt")
+                           ' indexing options.txt
+                           bgPorterWordStemming = True : bgBasicStemmingNoPlurals = False
+                           SaveRSSIndexingOptionsFile()
+                           bgPorterWordStemming = False : bgBasicStemmingNoPlurals = True
+                           ' Reopen the project as the program does.
+                           OpenProject(sData)
+                           LoadGlobalCitationFile()
+                           bgFeedGenderLoaded = False
+                           LoadGenderInformation(False)
+                           sOptions = bgPorterWordStemming & " " & bgBasicStemmingNoPlurals
+                           bgPorterWordStemming = bPorter : bgBasicStemmingNoPlurals = bPlurals
+                           sReloaded = sgFeedName(2) & " " & igFeedGender(1) & "," & igFeedGender(2) & " " &
+                               String.Join(",", igOrderedTimeSeriesItemCount.Skip(1).Take(2)) & " " & fgOrderedTimeSeriesFileDate(2) & " " &
+                               String.Join(",", igFeedItemCitations.Skip(1).Take(4))
+                           ' A subproject .dat file of posts 1 and 4
+                           sgSubprojectFolder = sgRSSDataFolder & sgActiveProject & "subprojects"
+                           SaveSelectedSubprojectItemIDsToFile({0, 1, 4}, 2, sgSubprojectFolder & "\sub.dat", True)
+                           bgSubProjectSelected = False
+                           LoadSelectedSubprojectItemIDsFromFile(sgSubprojectFolder & "\sub.dat")
+                           sSubproject = bgSubProjectSelected & " " & sgSubProjectName & " " & String.Join(",", igSubProjectItemSelected.Take(5)) & " " & String.Join(",", igSubProjectDailyItemCount.Skip(1).Take(2))
+                           bgSubProjectSelected = False
+                       End Sub)
+        Assert.Empty(TestDialogs.Seen)
+        Assert.True(File.Exists(sData & "/p/rssindex.txt.bak"))
+        Assert.Equal("True False", sOptions)
+        Assert.Equal("robert -1,1 2,2 -41425 -1,3,-1,-1", sReloaded)
+        Assert.Equal("True sub 0,-1,0,0,-1 1,1", sSubproject)
+    End Sub
+
+    <Fact>
+    Public Sub PorterStemmingReducesWordsToTheirStems()
+        Dim sWords() As String = {"caresses", "ponies", "agreed", "hopping", "filing", "happy", "relational", "rational", "hopeful", "goodness", "adjustment", "adoption", "generalization", "controlling"}
+        Dim sStems() As String = {"caress", "poni", "agre", "hop", "file", "happi", "relat", "ration", "hope", "good", "adjust", "adopt", "gener", "control"}
+        Assert.Equal(sStems, sWords.Select(Function(w) s_PorterAlgorithm(w)).ToArray)
+        Dim sPhrase As String = "running dogs"
+        PorterAlgorithmWordList(sPhrase)
+        Assert.Equal("run dog", sPhrase)
+    End Sub
+
+    <Fact>
+    Public Sub ChiSquareOfATwoByTwoTableWithAndWithoutYatesCorrection()
+        ' Expected counts 12, 18, 28, 42 and every difference 2.
+        Assert.Equal(0.7937, twitter.f_ChiSq(10, 20, 30, 40, False, False), 4)
+        Assert.Equal(0.4464, twitter.f_ChiSq(10, 20, 30, 40, False, True), 4)
+        ' An expected count under 5 switches the correction on only when asked to.
+        Assert.Equal(twitter.f_ChiSq(2, 8, 8, 82, False, True), twitter.f_ChiSq(2, 8, 8, 82, True, False), 6)
+        Assert.NotEqual(twitter.f_ChiSq(2, 8, 8, 82, False, True), twitter.f_ChiSq(2, 8, 8, 82, False, False), 6)
+        ' An empty row gives 0.
+        Assert.Equal(0.0, twitter.f_ChiSq(0, 0, 5, 7, False, False))
+        ' The smallest frequency that can be significant at p = 0.05.
+        Dim iMin As Integer = i_ChisquaredMinimumFrequencyForPotentiallySignificantResult(200, 20, False)
+        Assert.True(twitter.f_ChiSq(iMin, 0, 20 - iMin, 180, False, False) > 3.841)
+        Assert.False(twitter.f_ChiSq(iMin - 1, 0, 21 - iMin, 180, False, False) > 3.841)
+    End Sub
+
+    <Fact>
+    Public Sub TrieStoresEachStringOnceAndSortsKeepPairsTogether()
+        Dim sKeys(10) As String, iLess(10) As Integer, iMore(10) As Integer, iCount As Integer
+        Dim iPositions As New List(Of Integer)
+        For Each s In {"pear", "apple", "plum", "apple", "fig"}
+            iPositions.Add(i_GetTriePositionForString(s, sKeys, iLess, iMore, iCount))
+        Next
+        Assert.Equal({1, 2, 3, 2, 4}, iPositions.ToArray)
+        Assert.Equal(3, i_StringIsInTrie("plum", sKeys, iLess, iMore, iCount))
+        Assert.Equal(0, i_StringIsInTrie("kiwi", sKeys, iLess, iMore, iCount))
+        Assert.Equal(-1, i_GetTriePositionForString("kiwi", sKeys, iLess, iMore, iCount, True))
+        Assert.Equal(4, iCount)
+        ' Sorting strings carries their numbers; sorting numbers carries their strings.
+        Dim sWords() As String = {"", "pear", "apple", "plum", "fig"}
+        Dim iNumbers() As Integer = {0, 1, 2, 3, 4}
+        QuickSortStringsWithNumbers(sWords, iNumbers, 1, 4)
+        Assert.Equal({"apple", "fig", "pear", "plum"}, sWords.Skip(1).ToArray)
+        Assert.Equal({2, 4, 1, 3}, iNumbers.Skip(1).ToArray)
+        ' Day files are listed in date order from their negated dates: 30 May, 31 May, 1 June.
+        Dim fDates() As Double = {0, -41425, -41426, -41424}
+        Dim sDays() As String = {"", "2013.5.31", "2013.6.1", "2013.5.30"}
+        QuickSortNumbersWithStrings(sDays, fDates, 1, 3)
+        Assert.Equal({"2013.5.30", "2013.5.31", "2013.6.1"}, sDays.Skip(1).ToArray)
+        Dim iMain() As Integer = {0, 5, 3, 9, 3}, iSecond() As Integer = {0, 50, 30, 90, 31}
+        QuickSortNumbersWithNumbers(iMain, iSecond, 1, 4)
+        Assert.Equal({3, 3, 5, 9}, iMain.Skip(1).ToArray)
+        Assert.Equal({50, 90}, iSecond.Skip(3).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub ItemHeadersAndDayFileNamesGiveTheirDatesAndIDs()
+        Dim dDate As Date, iItem, iFeed, iCites As Integer, sInfo As String = "", sDateText As String = ""
+        ExtractDataFromFeedItemHeading("<!--itemstart 31057 700 31/05/2013 00:49:02--><--Cites 56--><!--Info 1.0 GBP-->", dDate, iItem, iFeed, iCites, True, sInfo, sDateText)
+        Assert.Equal({31057, 700, 56}, {iItem, iFeed, iCites})
+        Assert.Equal("1.0 GBP", sInfo)
+        Assert.Equal("31/05/2013 00:49:02", sDateText)
+        Assert.Equal(New Date(2013, 5, 31), dDate)
+        ' A one-digit day, no citations and no feed ID: the item is its own feed.
+        ExtractDataFromFeedItemHeading("<!--itemstart 8 1/06/2013 10:00:00-->", dDate, iItem, iFeed, iCites, True, sInfo, sDateText)
+        Assert.Equal({8, 8, -1}, {iItem, iFeed, iCites})
+        Assert.Equal(New Date(2013, 6, 1), dDate)
+        Assert.Equal("", sInfo)
+        ' The heading written back reads the same.
+        Assert.Equal("<!--itemstart 31057 700 31/05/2013 00:49:02--><--Cites 56--><!--Info 1.0 GBP-->",
+                     s_MakeFeedItemHeading(New Date(2013, 5, 31, 0, 49, 2), 31057, 700, 56, "1.0 GBP"))
+        ' Day file names, with either folder separator and with a time.
+        Assert.Equal(New Date(2013, 5, 31), d_GetDateFromFileName("/data/p/time series/2013.5.31.xml"))
+        Assert.Equal(New Date(2013, 5, 31), d_GetDateFromFileName("C:\data\p\time series\2013.5.31.xml"))
+        Assert.Equal(New Date(2007, 2, 3, 17, 30, 0), d_GetDateFromFileName("C:\data\2007.2.3.17.30.xml"))
+    End Sub
+
+    <Fact>
+    Public Sub PostsCollectedAfterOpeningTheSearchWindowAreIndexedLater()
+        TestDialogs.Reset()
+        Dim d As New Dictionary(Of String, String)
+        For i = 1 To 3
+            d("2013.6." & i) = "<!--itemstart " & i & " 1 " & Format(i, "00") & "/06/2013 10:00:00-->" & vbCrLf & "day" & Chr(96 + i) & " common" & vbCrLf
+        Next
+        Dim sData As String = s_MakeProject(d)
+        Dim sHits As String
+        TestDialogs.Ui(Sub()
+                           ' The newest day is held back, and the search window tidies the date-sorted folder.
+                           igDaysBeforeFeedToCollect = 1 : igDaysAfterFeedToCollect = 0
+                           IndexProject(sData, "p", False)
+                           igDaysBeforeFeedToCollect = 8 : igDaysAfterFeedToCollect = 2
+                           GetType(frmSearch).GetMethod("EmptyUnusedFoldersIfNecessary", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frmSearch.DefInstance, Nothing)
+                           ' New posts arrive and the project is indexed again.
+                           File.WriteAllText(sData & "/p/time series/2013.6.4.xml", "<!--itemstart 1 2 04/06/2013 09:00:00-->" & vbCrLf & "dayd common" & vbCrLf)
+                           IndexProject(sData, "p", True)
+                           sHits = s_Search("common") & " " & s_Search("dayc") & " " & s_Search("dayd")
+                       End Sub)
+        Assert.Equal("1,2,3,4 3 4", sHits)
     End Sub
 
 End Class
