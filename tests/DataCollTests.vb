@@ -12,7 +12,7 @@ Public Class DataCollTests
     ''' <summary>Starts the stand-in once, points the program at it and makes a fresh empty project.</summary>
     Private Function s_NewProject() As String
         If server Is Nothing Then
-            sStandInData = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs", "WebStandIn", "data"))
+            sStandInData = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(TestDialogs).Assembly.Location), "..", "..", "..", "..", "stubs", "WebStandIn", "data"))
             Dim iPort As Integer = WebStandIn.WebStandInServer.i_FreePort()
             server = New WebStandIn.WebStandInServer(iPort, sStandInData)
             server.Start()

@@ -8,7 +8,7 @@ Imports System.Reflection
 ''' lookup and date limits.
 ''' </summary>
 Public Class MenusTests
-    Private Shared ReadOnly sTweets As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "menus", "tweets.txt")
+    Private Shared ReadOnly sTweets As String = Path.Combine(Path.GetDirectoryName(GetType(TestDialogs).Assembly.Location), "data", "menus", "tweets.txt")
     Private Shared server As WebStandIn.WebStandInServer
     Private Shared sData As String
     Private Shared sOldStandIn As String
@@ -100,7 +100,7 @@ Public Class MenusTests
     Private Shared Sub StartWebStandIn(ByVal sUsersTsv As String)
         Dim sWeb As String = sData & "web/"
         Directory.CreateDirectory(sWeb & "twitter")
-        File.Copy(Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs", "WebStandIn", "data", "redirects.tsv")), sWeb & "redirects.tsv")
+        File.Copy(Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(TestDialogs).Assembly.Location), "..", "..", "..", "..", "stubs", "WebStandIn", "data", "redirects.tsv")), sWeb & "redirects.tsv")
         File.WriteAllText(sWeb & "twitter/users.tsv", "id	username	name	location	description	followers	following	tweets	created_at" & vbLf &
             String.Join(vbLf, sUsersTsv.Split(ControlChars.Lf).Select(Function(u) u & "	1	1	1	2015-01-01T00:00:00.000Z")))
         File.WriteAllText(sWeb & "twitter/tweets.tsv", "id	author_id	created_at	lang	place_id	in_reply_to_user_id	retweets	likes	replies	text" & vbLf)

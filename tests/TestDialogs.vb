@@ -54,8 +54,14 @@ Public Module TestDialogs
         If exFailure IsNot Nothing Then Throw New Exception(exFailure.Message, exFailure)
     End Sub
 
+    Private bShuttingDown As Boolean
+
     Private Sub EnsureUiThread()
         If ctlUi IsNot Nothing Then Return
+        ' When the run ends, windows still open may ask whether to close ("Are you sure?" then End):
+        ' from then on every message box gets its last button (No or Cancel).
+        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() bShuttingDown = True
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() bShuttingDown = True
         Dim evReady As New ManualResetEvent(False)
         Dim t As New Thread(Sub()
                                 ctlUi = New Control()
@@ -67,7 +73,12 @@ Public Module TestDialogs
                                 ' A plain message loop: when the run ends and this thread is aborted, no
                                 ' form is closed (the main window would ask "Are you sure?" and End).
                                 Do
-                                    Application.DoEvents()
+                                    Try
+                                        Application.DoEvents()
+                                    Catch ex As Exception
+                                        ' An event handler's failure outside Ui() must not end the loop.
+                                        Console.WriteLine("[ui] " & ex.ToString())
+                                    End Try
                                     Thread.Sleep(2)
                                 Loop
                             End Sub)
@@ -90,6 +101,14 @@ Public Module TestDialogs
 
     ''' <summary>Answers the topmost open modal dialog, one a tick, each once.</summary>
     Private Sub tmrAnswer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrAnswer.Tick
+        Try
+            AnswerTopDialog()
+        Catch ex As Exception
+            Console.WriteLine("[dialog] " & ex.ToString())
+        End Try
+    End Sub
+
+    Private Sub AnswerTopDialog()
         ' A dialog form may be shown again (Mono reuses a file dialog's form): each showing is answered.
         hAnswered.RemoveWhere(Function(f) f.IsDisposed OrElse Not f.Visible)
         Dim frmTop As Form = Nothing
@@ -103,6 +122,7 @@ Public Module TestDialogs
         If frmTop.GetType.Name = "MessageBoxForm" Then
             Seen.Add(CStr(frmTop.GetType.GetField("msgbox_text", BF).GetValue(frmTop)))
             Dim btns() As Button = CType(frmTop.GetType.GetField("buttons", BF).GetValue(frmTop), Button())
+            If bShuttingDown Then sAnswer = btns.Last(Function(b) b IsNot Nothing).Text
             Dim btnChosen As Button = btns.FirstOrDefault(Function(b) b IsNot Nothing AndAlso (sAnswer Is Nothing OrElse b.Text = sAnswer))
             If btnChosen Is Nothing Then
                 ' The queued answer names no button of this message: the first button answers it, and
