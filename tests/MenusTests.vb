@@ -267,8 +267,7 @@ Public Class MenusTests
                                            iShown += 1
                                            frm.BeginInvoke(New MethodInvoker(AddressOf frm.cmdOK.PerformClick))
                                        End Sub
-        ' The date form takes an answer from the queue each time it is shown.
-        TestDialogs.Answer("start", "end", "3", sData & "time.txt")
+        TestDialogs.Answer("3", sData & "time.txt")
         Click(Function(m) m.mnuMakeDateLimitedRawDataFile)
         Assert.Equal({"TweetID", "2", "3", "4"}, Col(sData & "time.txt", 1))
     End Sub
