@@ -42,12 +42,6 @@ Partial Friend Class mdiMain
         mnuSaveRssIndex.Visible = False
         mnuRenameVocabularyAndAllIndexFileExtensions.Visible = False
 
-        ' Under Mono a maximised child window's menu is merged into this one even when the child
-        ' has none, and the merge drops items marked Remove; the main menu's own items stay.
-        For Each mnuTop As MenuItem In mnuMainMenu.MenuItems
-            mnuTop.MergeType = MenuMerge.Add
-        Next
-
         Application.DoEvents()
         frmSearch.DefInstance.Show()
         Application.DoEvents()
