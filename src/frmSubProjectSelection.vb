@@ -210,8 +210,8 @@ ErrorHandler:
         sfdSaveFile.InitialDirectory = sgSubprojectFolder
 		sfdSaveFile.Title = "Select a folder and type a dummy file name in where you wish to save or load your subfolders from."
 		sfdSaveFile.ShowDialog()
-		Dim iBackSlashPos As Integer = InStrRev(sfdSaveFile.FileName, "\")
-		If InStr(sfdSaveFile.FileName, "\") > 0 Then
+		Dim iBackSlashPos As Integer = Math.Max(InStrRev(sfdSaveFile.FileName, "\"), InStrRev(sfdSaveFile.FileName, "/"))
+		If iBackSlashPos > 0 Then
 			' Example "C:\data\x.txt": InStrRev gives 8 and Substring(0, 7) gives "C:\data". The
 			' folder is stored without a trailing backslash, because other code appends "\"
 			' itself.
@@ -986,7 +986,7 @@ ErrorHandler:
                 If ofdOpenFile.FileName <> vbNullString Then
                     ' Example "C:\s\a.dat": InStrRev gives 5, so the name is "a.dat" and the path
                     ' is "C:\s\" with its trailing backslash.
-                    sFileNameOnly = Mid(ofdOpenFile.FileName, InStrRev(ofdOpenFile.FileName, "\") + 1)
+                    sFileNameOnly = s_GetFileNameOfFile(ofdOpenFile.FileName)
                     sPathOnly = ofdOpenFile.FileName.Substring(0, InStrRev(ofdOpenFile.FileName, "\"))
 
                     s_ChooseItemListFileName = ofdOpenFile.FileName
@@ -1013,7 +1013,7 @@ ErrorHandler:
                 ofdOpenFile.InitialDirectory = sgSubprojectFolder & "\feedlists\"
                 ofdOpenFile.ShowDialog()
                 If ofdOpenFile.FileName <> vbNullString Then
-                    sFileNameOnly = Mid(ofdOpenFile.FileName, InStrRev(ofdOpenFile.FileName, "\") + 1)
+                    sFileNameOnly = s_GetFileNameOfFile(ofdOpenFile.FileName)
                     sPathOnly = ofdOpenFile.FileName.Substring(0, InStrRev(ofdOpenFile.FileName, "\"))
 
                     s_ChooseFeedListFileName = ofdOpenFile.FileName

@@ -40,7 +40,7 @@ Module modSubProject
             modSubProject.LoadCountOfFeedsInCurrentSubProjectPerDay(sFileName & ".perday.da2")
 
             'Strip suggested filename from path
-            sgSubProjectName = Mid(sFileName, InStrRev(sFileName, "\") + 1)
+            sgSubProjectName = s_GetFileNameOfFile(sFileName)
             ' The name must have an extension after the last backslash, because Left with a
             ' negative length raises an error. For example, "C:\sp\news.dat" gives "news".
             sgSubProjectName = Left(sgSubProjectName, InStrRev(sgSubProjectName, ".") - 1)
@@ -138,7 +138,6 @@ Module modSubProject
                 FileClose(1)
                 Return False
             End If
-            ReDim igSubProjectItemSelected(iArraySize)
             For iCounter = 1 To iTrueItemsLoadedCount
                 FileGet(1, iValue)
                 If iValue <= iArraySize Then
@@ -200,7 +199,7 @@ Module modSubProject
             modSubProject.LoadCountOfFeedsInCurrentSubProjectPerDay(sFileName & ".perday.da2")
 
             'Strip suggested filename from path
-            sgSubProjectName = Mid(sFileName, InStrRev(sFileName, "\") + 1)
+            sgSubProjectName = s_GetFileNameOfFile(sFileName)
             sgSubProjectName = Left(sgSubProjectName, InStrRev(sgSubProjectName, ".") - 1)
         Else
             sgSubProjectName = ""
@@ -229,7 +228,7 @@ Module modSubProject
                 mdiMain.DefInstance.sfdSaveFile.ShowDialog()
 
                 sFileNameAndPath = mdiMain.DefInstance.sfdSaveFile.FileName
-                iPosOfFolderSeparator = InStrRev(sFileNameAndPath, "\")
+                iPosOfFolderSeparator = Math.Max(InStrRev(sFileNameAndPath, "\"), InStrRev(sFileNameAndPath, "/"))
                 ' A result with no backslash is treated as no file chosen.
                 If iPosOfFolderSeparator < 1 Then
                     If MsgBox("No file name entered! Do you wish to quit without saving?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
