@@ -62,6 +62,7 @@ Public Class StartTests
         bgItemIsSpam = Nothing
         bgSubProjectSelected = False
         sgSubProjectName = ""
+        sgSubprojectFolder = ""
         GetType(modDynamicVocabulary).GetField("igVocalMaxTotalWords", BF).SetValue(Nothing, 0)
         frmIndexingOptions.DefInstance = Nothing
         CloseAllOpenFilesInThisModule()
