@@ -20,6 +20,17 @@ Public Class AnalysisTests
         Return o.GetType.GetField(sName, BF).GetValue(o)
     End Function
 
+    ''' <summary>
+    ''' Lets the dialog answerer see that a file dialog has closed, before the same dialog is shown
+    ''' again.
+    ''' </summary>
+    Private Shared Sub LetDialogsClose()
+        For i As Integer = 1 To 5
+            Threading.Thread.Sleep(50)
+            Application.DoEvents()
+        Next
+    End Sub
+
     Private Shared Function NewFolder() As String
         Dim s As String = Path.Combine(Path.GetTempPath(), "analysis_" & Guid.NewGuid.ToString("N").Substring(0, 8))
         Directory.CreateDirectory(s)
@@ -375,15 +386,19 @@ Public Class AnalysisTests
                            Next
                            Dim sArff() As String = File.ReadAllLines(sgReportsFolder & "/item languages.arff")
                            Assert.Equal("@attribute language { none, english, spanish }", sArff(1 + 90 * 90))
-                           Assert.Contains(" 8100 spanish, 8101 ""mañana hay un partido de futbol"" }", sArff.Last(Function(l) l.Contains("mañana")))
+                           ' The class and snippet follow the 90 x 90 bigram attributes.
+                           Assert.EndsWith(", 8100 spanish, 8101 ""el tren llega tarde otra vez"" }", sArff.Last(Function(l) l.Contains("tren")))
 
+                           LetDialogsClose()
                            TestDialogs.Answer(sFeeds)
                            Invoke(frm, "cmdClassifyFeeds_Click", frm, EventArgs.Empty)
                            Assert.StartsWith("6" & vbTab & "2" & vbTab, s_Row(sFeeds, "6"))
                            Assert.StartsWith("2" & vbTab & "1" & vbTab, s_Row(sFeeds, "2"))
 
-                           ' One subproject feed list per language.
-                           TestDialogs.Answer(sFeeds, sgSubprojectFolder & "/feedlists/english", sgSubprojectFolder & "/feedlists/spanish")
+                           ' One subproject feed list per language; an old English list is replaced after asking.
+                           Directory.CreateDirectory(sgSubprojectFolder & "/feedlists")
+                           File.WriteAllText(sgSubprojectFolder & "/feedlists/english.dat", "")
+                           TestDialogs.Answer(sFeeds, sgSubprojectFolder & "/feedlists/english", "Yes", sgSubprojectFolder & "/feedlists/spanish")
                            Invoke(frm, "cmdConvertClassificationFileToFeedLists_Click", frm, EventArgs.Empty)
                            Assert.Contains("2 classifications saved.", TestDialogs.Seen)
                            Assert.Equal(8 + 4, New FileInfo(sgSubprojectFolder & "/feedlists/spanish.dat").Length)
