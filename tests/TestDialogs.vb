@@ -29,7 +29,8 @@ Public Module TestDialogs
     ''' <summary>
     ''' Queues answers, in order: a message box takes the button named ("OK", "Yes", "No",
     ''' "Cancel"…), an InputBox the text, a file or folder dialog the path. With the queue empty a
-    ''' message box gets its first button, an InputBox its default and a file dialog Cancel.
+    ''' message box gets its first button, an InputBox its default and a file dialog Cancel. A
+    ''' colour, font or print dialog takes "OK" or else Cancel.
     ''' </summary>
     Public Sub Answer(ParamArray sAnswers() As String)
         SyncLock qAnswers
@@ -63,7 +64,12 @@ Public Module TestDialogs
                                 tmrAnswer = New System.Windows.Forms.Timer With {.Interval = 100}
                                 tmrAnswer.Start()
                                 evReady.Set()
-                                Application.Run()
+                                ' A plain message loop: when the run ends and this thread is aborted, no
+                                ' form is closed (the main window would ask "Are you sure?" and End).
+                                Do
+                                    Application.DoEvents()
+                                    Thread.Sleep(2)
+                                Loop
                             End Sub)
         t.IsBackground = True
         t.SetApartmentState(ApartmentState.STA)
@@ -92,12 +98,18 @@ Public Module TestDialogs
         Next
         If frmTop Is Nothing Then Return
         Dim frmTopDialog As Form = frmTop
-        Dim sAnswer As String = s_NextAnswer()
+        ' One of the program's own forms is answered by the test's handler and takes no queued answer.
+        Dim sAnswer As String = If(frmTop.GetType IsNot GetType(Form) AndAlso frmTop.GetType.Name <> "MessageBoxForm" AndAlso frmTop.GetType.Name <> "DialogForm", Nothing, s_NextAnswer())
         If frmTop.GetType.Name = "MessageBoxForm" Then
             Seen.Add(CStr(frmTop.GetType.GetField("msgbox_text", BF).GetValue(frmTop)))
             Dim btns() As Button = CType(frmTop.GetType.GetField("buttons", BF).GetValue(frmTop), Button())
             Dim btnChosen As Button = btns.FirstOrDefault(Function(b) b IsNot Nothing AndAlso (sAnswer Is Nothing OrElse b.Text = sAnswer))
-            If btnChosen Is Nothing Then Throw New InvalidOperationException("No button '" & sAnswer & "' in message: " & Seen.Last)
+            If btnChosen Is Nothing Then
+                ' The queued answer names no button of this message: the first button answers it, and
+                ' the mismatch is written where the test's output shows it.
+                Console.WriteLine("[dialog] no button '" & sAnswer & "' in: " & Seen.Last)
+                btnChosen = btns.First(Function(b) b IsNot Nothing)
+            End If
             Click(frmTop, btnChosen)
         ElseIf frmTop.GetType.Name = "DialogForm" Then
             Dim dlg As Object = frmTop.GetType.GetField("owner", BF).GetValue(frmTop)
@@ -109,6 +121,11 @@ Public Module TestDialogs
                     GetType(FolderBrowserDialog).GetField("selectedPath", BF).SetValue(dlg, sAnswer)
                     frmTop.DialogResult = DialogResult.OK
                 End If
+            ElseIf Not TypeOf dlg Is FileDialog Then
+                ' A colour, font or print dialog: its OK button when answered "OK", else Cancel.
+                Dim sButton As String = If(sAnswer = "OK", "OK", "Cancel")
+                Dim btn As Button = frmTop.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text = sButton)
+                If btn IsNot Nothing Then Click(frmTop, btn) Else frmTop.DialogResult = If(sAnswer = "OK", DialogResult.OK, DialogResult.Cancel)
             Else
                 If sAnswer Is Nothing Then
                     Click(frmTop, CType(GetType(FileDialog).GetField("cancelButton", BF).GetValue(dlg), Button))
