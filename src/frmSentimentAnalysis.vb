@@ -216,7 +216,7 @@ Public Class frmSentimentAnalysis
         ' The label is the file name up to its first " - ", trimmed. A name without " - ", or
         ' starting with it, is used whole, extension included. Example: "cats - emo split pos.txt"
         ' gives "cats".
-        Dim sLabel As String = sEmoSplitFile.Substring(sEmoSplitFile.LastIndexOf("\") + 1)
+        Dim sLabel As String = sEmoSplitFile.Substring(sEmoSplitFile.LastIndexOfAny({"\"c, "/"c}) + 1)
         If sLabel.IndexOf(" - ") > 0 Then
             sLabel = sLabel.Substring(0, sLabel.IndexOf(" - "))
             sLabel = sLabel.Trim()
@@ -291,9 +291,10 @@ Public Class frmSentimentAnalysis
         Do While Not sLine Is Nothing AndAlso sLine <> ""
             Dim sData() As String = sLine.Split(vbTab)
             ' Rows whose first field has 5 or fewer characters, or that have fewer than six
-            ' fields, are skipped and not counted as days. Fields 1 to 5 are the counts for
-            ' strengths 1 to 5.
-            If sData(0).Length > 5 AndAlso Not UBound(sData) < 5 Then 'avoid first day
+            ' fields, are skipped and not counted as days, and so is the heading row (Pos or Neg
+            ' and the emotion name, as the graph window writes it). Fields 1 to 5 are the counts
+            ' for strengths 1 to 5.
+            If sData(0).Length > 5 AndAlso Not UBound(sData) < 5 AndAlso Not (sData(0).StartsWith("Pos") OrElse sData(0).StartsWith("Neg")) Then 'avoid first day
                 iDayCount += 1
                 For i = 1 To 5
                     iDailyEmoTotals(iDayCount, i) += Val(sData(i))

@@ -405,4 +405,90 @@ Public Class AnalysisTests
                            frm.Close()
                        End Sub)
     End Sub
+    <Fact>
+    Public Sub SentimentDownloadsLexiconsDetectsReloadsAndReportsWordsFeedsSpikesAndEmotions()
+        OpenProject()
+        Dim iPort As Integer = WebStandIn.WebStandInServer.i_FreePort()
+        Dim server As New WebStandIn.WebStandInServer(iPort, Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs", "WebStandIn", "data")))
+        Dim sWebRoot As String = CStr(MozdehTwitterTimeSeriesAnalysis.My.MySettings.Default("WebStandInAddress"))
+        Dim sLexicons As String = sgRSSDataFolder & "SentiStrength_Data"
+        Dim sIDs As String = sgItemAndFeedIDFolder & "/"
+        For Each sFile As String In Directory.GetFiles(sLexicons, "*.txt")
+            File.Delete(sFile)
+        Next
+        Try
+            server.Start()
+            MozdehTwitterTimeSeriesAnalysis.My.MySettings.Default("WebStandInAddress") = "http://127.0.0.1:" & iPort & "/"
+            TestDialogs.Ui(Sub()
+                               ' The sentiment window opens from the main window once scores exist.
+                               Invoke(mdiMain.DefInstance, "mnuEmotionAnalysis_Click", mdiMain.DefInstance, EventArgs.Empty)
+                               Dim frm As frmSentimentAnalysis = CType(GetField(mdiMain.DefInstance, "frmgSentimentAnalysis"), frmSentimentAnalysis)
+
+                               ' Detect: the lexicons come from the web (English), then every post is scored.
+                               TestDialogs.Answer("1")
+                               Invoke(frm, "cmdDetectSentiment_Click", frm, EventArgs.Empty)
+                               Assert.Contains("excellent" & vbTab & "4", File.ReadAllText(sLexicons & "/SentimentLookupTable.txt"))
+                               Assert.True(File.Exists(sIDs & "sentiment1_bak.txt"))
+                               ' Each post's last word and closing emoticon count: "This is so sad", "... at the market :)".
+                               Assert.Equal("31" & vbTab & "2" & vbTab & "1", s_Row(sIDs & "sentiment.txt", "31"))
+                               Assert.Equal("13" & vbTab & "1" & vbTab & "3", s_Row(sIDs & "sentiment.txt", "13"))
+                               Assert.Equal("Item" & vbTab & "Citations", File.ReadAllLines(sIDs & "Citations.txt")(0))
+                               Assert.Contains("Reclassified sentiment: ", File.ReadAllText(sgRSSDataFolder & sgActiveProject & "about.txt"))
+
+                               ' Reload the dictionaries from a chosen folder.
+                               TestDialogs.Answer(sLexicons)
+                               Invoke(frm, "cmdReloadSentimentDictionaries_Click", frm, EventArgs.Empty)
+                               Assert.Equal(sLexicons & "\", ssthEmotionDetectionTagged.sgSentiStrengthFolder)
+                               Assert.True(File.Exists(sIDs & "sentiment2_bak.txt"))
+
+                               ' Average strength of each word of at least 6 posts, and the same list for spikes.
+                               frm.txtMinWordFreq.Text = "6"
+                               TestDialogs.Answer(sgReportsFolder & "/word emo.txt")
+                               Invoke(frm, "cmdListAverageEmotionStrengthsOfWords_Click", frm, EventArgs.Empty)
+                               Assert.Equal("earthquake" & vbTab & "6" & vbTab & "6" & vbTab & "2" & vbTab & "1.000" & vbTab & "1.833" & vbTab & "1.000" & vbTab & "3.500", s_Row(sgReportsFolder & "/word emo.txt", "earthquake"))
+                               LetDialogsClose()
+                               TestDialogs.Answer(sgReportsFolder & "/emo spikes.txt")
+                               Invoke(frm, "cmdFindSentimentSpikes_Click", frm, EventArgs.Empty)
+                               Assert.Equal(s_Row(sgReportsFolder & "/word emo.txt", "earthquake"), s_Row(sgReportsFolder & "/emo spikes.txt", "earthquake"))
+
+                               ' Average sentiment of each feed.
+                               LetDialogsClose()
+                               TestDialogs.Answer(sgReportsFolder & "/feeds.txt")
+                               Invoke(frm, "cmdListAverageSentimentOfAllFeeds_Click", frm, EventArgs.Empty)
+                               Assert.Equal(7, File.ReadAllLines(sgReportsFolder & "/feeds.txt").Length)
+                               Assert.StartsWith("5" & vbTab & "juan" & vbTab, s_Row(sgReportsFolder & "/feeds.txt", "5"))
+
+                               ' Emotion changes around the peak of a day-by-strength table saved by the graph.
+                               Dim frmGraph As frmTimeSeriesGraph = frmTimeSeriesGraph.DefInstance
+                               frmGraph.txtSearch.Text = "earthquake"
+                               Invoke(frmGraph, "cmdSearch_Click", frmGraph.cmdSearch, EventArgs.Empty)
+                               Invoke(frmGraph, "cmdSaveEmoDataToFiles_Click", frmGraph, EventArgs.Empty)
+                               frmGraph.Close()
+                               Dim sSplit As String = sgReportsFolder & "/split"
+                               Directory.CreateDirectory(sSplit)
+                               File.Copy(sgReportsFolder & "/earthquake.neg.txt", sSplit & "/quake - emo split neg.txt")
+                               TestDialogs.Answer(sSplit)
+                               Invoke(frm, "cmdCheckEmoChanges_Click", frm, EventArgs.Empty)
+                               ' Day 6 holds every match: high-frequency days have four posts at -1, one at -3 and one at -4.
+                               Assert.Equal("quake" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" &
+                                            vbTab & "0.667" & vbTab & "0.000" & vbTab & "0.167" & vbTab & "0.167" & vbTab & "0.000" & vbTab & "1.833",
+                                            String.Join(vbTab, File.ReadAllLines(sSplit & "/emosplit-negResults.txt")(1).Split(CChar(vbTab)).Take(13)))
+                               frm.Close()
+
+                               ' A named emotion from its own lexicon, then loaded back.
+                               File.WriteAllText(sLexicons & "/EmotionAngerLookupTable.txt", "hate" & vbTab & "-4" & vbLf & "awful" & vbTab & "-3" & vbLf)
+                               TestDialogs.Answer("Anger")
+                               Invoke(mdiMain.DefInstance, "mnuDetectEmotionInAllTexts_Click", mdiMain.DefInstance, EventArgs.Empty)
+                               Assert.Equal("Anger", ssthEmotionDetectionTagged.sgEmotionTypeLoaded)
+                               Assert.Equal("39" & vbTab & "1" & vbTab & "3", s_Row(sIDs & "EmotionAnger.txt", "39"))
+                               TestDialogs.Answer("Anger")
+                               Invoke(mdiMain.DefInstance, "mnuLoadEmotionScores_Click", mdiMain.DefInstance, EventArgs.Empty)
+                               Assert.Equal(3, igItemNegEmo(39))
+                           End Sub)
+        Finally
+            server.Stop()
+            MozdehTwitterTimeSeriesAnalysis.My.MySettings.Default("WebStandInAddress") = sWebRoot
+            ssthEmotionDetectionTagged.sgEmotionTypeLoaded = "Sentiment"
+        End Try
+    End Sub
 End Class
