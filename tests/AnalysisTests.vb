@@ -463,7 +463,6 @@ Public Class AnalysisTests
                                frmGraph.txtSearch.Text = "earthquake"
                                Invoke(frmGraph, "cmdSearch_Click", frmGraph.cmdSearch, EventArgs.Empty)
                                Invoke(frmGraph, "cmdSaveEmoDataToFiles_Click", frmGraph, EventArgs.Empty)
-                               frmGraph.Close()
                                Dim sSplit As String = sgReportsFolder & "/split"
                                Directory.CreateDirectory(sSplit)
                                File.Copy(sgReportsFolder & "/earthquake.neg.txt", sSplit & "/quake - emo split neg.txt")
@@ -473,7 +472,6 @@ Public Class AnalysisTests
                                Assert.Equal("quake" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" &
                                             vbTab & "0.667" & vbTab & "0.000" & vbTab & "0.167" & vbTab & "0.167" & vbTab & "0.000" & vbTab & "1.833",
                                             String.Join(vbTab, File.ReadAllLines(sSplit & "/emosplit-negResults.txt")(1).Split(CChar(vbTab)).Take(13)))
-                               frm.Close()
 
                                ' A named emotion from its own lexicon, then loaded back.
                                File.WriteAllText(sLexicons & "/EmotionAngerLookupTable.txt", "hate" & vbTab & "-4" & vbLf & "awful" & vbTab & "-3" & vbLf)
@@ -484,6 +482,8 @@ Public Class AnalysisTests
                                TestDialogs.Answer("Anger")
                                Invoke(mdiMain.DefInstance, "mnuLoadEmotionScores_Click", mdiMain.DefInstance, EventArgs.Empty)
                                Assert.Equal(3, igItemNegEmo(39))
+                               frmGraph.Close()
+                               frm.Close()
                            End Sub)
         Finally
             server.Stop()
