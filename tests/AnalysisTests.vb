@@ -409,7 +409,7 @@ Public Class AnalysisTests
     Public Sub SentimentDownloadsLexiconsDetectsReloadsAndReportsWordsFeedsSpikesAndEmotions()
         OpenProject()
         Dim iPort As Integer = WebStandIn.WebStandInServer.i_FreePort()
-        Dim server As New WebStandIn.WebStandInServer(iPort, Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs", "WebStandIn", "data")))
+        Dim server As New WebStandIn.WebStandInServer(iPort, Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(TestDialogs).Assembly.Location), "..", "..", "..", "..", "stubs", "WebStandIn", "data")))
         Dim sWebRoot As String = CStr(MozdehTwitterTimeSeriesAnalysis.My.MySettings.Default("WebStandInAddress"))
         Dim sLexicons As String = sgRSSDataFolder & "SentiStrength_Data"
         Dim sIDs As String = sgItemAndFeedIDFolder & "/"

@@ -9,7 +9,7 @@ Imports System.Reflection
 ''' </summary>
 Public Class StartTests
     Private Const BF As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static
-    Private Shared ReadOnly sStubs As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs"))
+    Private Shared ReadOnly sStubs As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(TestDialogs).Assembly.Location), "..", "..", "..", "..", "stubs"))
     Private Shared server As WebStandIn.WebStandInServer
     Private Shared sStandInAddress As String
     Private Shared sRoot As String
