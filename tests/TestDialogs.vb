@@ -70,8 +70,8 @@ Public Module TestDialogs
                                 tmrAnswer = New System.Windows.Forms.Timer With {.Interval = 100}
                                 tmrAnswer.Start()
                                 evReady.Set()
-                                ' A plain message loop: when the run ends and this thread is aborted, no
-                                ' form is closed (the main window would ask "Are you sure?" and End).
+                                ' A plain message loop: when the run ends it stops and no form is closed
+                                ' (the main window would ask "Are you sure?" and End).
                                 Do
                                     Try
                                         Application.DoEvents()
@@ -80,7 +80,7 @@ Public Module TestDialogs
                                         Console.WriteLine("[ui] " & ex.ToString())
                                     End Try
                                     Thread.Sleep(2)
-                                Loop
+                                Loop Until bShuttingDown
                             End Sub)
         t.IsBackground = True
         t.SetApartmentState(ApartmentState.STA)
