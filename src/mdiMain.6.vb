@@ -3,6 +3,18 @@ Partial Friend Class mdiMain
     Private gv As frmWordFrequencyAnalysis
 
 
+    ''' <summary>
+    ''' Under Mono a maximized child swaps this window's menu for a copy without the menus marked
+    ''' MenuMerge.Remove (File, Analyse, Subprojects) that is never updated, so a child that opens
+    ''' maximized fills the window docked instead, as the search window does.
+    ''' </summary>
+    Private Sub mdiMain_MdiChildActivate(ByVal sender As Object, ByVal e As EventArgs) Handles Me.MdiChildActivate
+        If Me.ActiveMdiChild IsNot Nothing AndAlso Me.ActiveMdiChild.WindowState = FormWindowState.Maximized Then
+            Me.ActiveMdiChild.WindowState = FormWindowState.Normal
+            Me.ActiveMdiChild.Dock = DockStyle.Fill
+        End If
+    End Sub
+
     Private Sub mdiMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim sMessage As String
 

@@ -20,6 +20,7 @@ run() {
 if [ $# -gt 0 ]; then run "$@"; exit $?; fi
 total=0; errors=0; failed=0; skipped=0; status=0
 run_class() {
+  sleep 3  # lets the X server finish with the last process's windows
   log=$(mktemp)
   run -class "MozdehTests.$1" >"$log" 2>&1 &
   pid=$!
