@@ -408,8 +408,7 @@ Public Class AnalysisTests
     <Fact>
     Public Sub SentimentDownloadsLexiconsDetectsReloadsAndReportsWordsFeedsSpikesAndEmotions()
         OpenProject()
-        Dim iPort As Integer = WebStandIn.WebStandInServer.i_FreePort()
-        Dim server As New WebStandIn.WebStandInServer(iPort, Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(TestDialogs).Assembly.Location), "..", "..", "..", "..", "stubs", "WebStandIn", "data")))
+        Dim server As WebStandIn.WebStandInServer = Nothing
         Dim sWebRoot As String = CStr(MozdehTwitterTimeSeriesAnalysis.My.MySettings.Default("WebStandInAddress"))
         Dim sLexicons As String = sgRSSDataFolder & "SentiStrength_Data"
         Dim sIDs As String = sgItemAndFeedIDFolder & "/"
@@ -417,8 +416,7 @@ Public Class AnalysisTests
             File.Delete(sFile)
         Next
         Try
-            server.Start()
-            MozdehTwitterTimeSeriesAnalysis.My.MySettings.Default("WebStandInAddress") = "http://127.0.0.1:" & iPort & "/"
+            server = StartWebStandIn(sStandInSampleData)
             TestDialogs.Ui(Sub()
                                ' The sentiment window opens from the main window once scores exist.
                                Invoke(mdiMain.DefInstance, "mnuEmotionAnalysis_Click", mdiMain.DefInstance, EventArgs.Empty)
@@ -486,7 +484,7 @@ Public Class AnalysisTests
                                frm.Close()
                            End Sub)
         Finally
-            server.Stop()
+            If server IsNot Nothing Then server.Stop()
             MozdehTwitterTimeSeriesAnalysis.My.MySettings.Default("WebStandInAddress") = sWebRoot
             ssthEmotionDetectionTagged.sgEmotionTypeLoaded = "Sentiment"
         End Try

@@ -57,17 +57,6 @@ Public Class CoreTests
         OpenProject(sData, sProject)
     End Sub
 
-    ''' <summary>The item IDs matching a query, as the search window asks for them (plurals removed first).</summary>
-    Private Shared Function s_Search(ByVal sQuery As String) As String
-        Dim iWordID() As Integer, iWordIDCount As Integer, iItemID() As Integer, iItemIDCount As Integer
-        If bgBasicStemmingNoPlurals Then RemoveAllPlurals(sQuery)
-        GetArrayOfRSSItemsContainingBooleanString(sQuery, iWordID, iWordIDCount, iItemID, iItemIDCount, 0)
-        Dim lst As New List(Of Integer)
-        For i = 1 To iItemIDCount : lst.Add(iItemID(i)) : Next
-        lst.Sort()
-        Return String.Join(",", lst)
-    End Function
-
     Private Shared Function s_Read(ByVal sData As String, ByVal sRelative As String) As String
         Return File.ReadAllText(Path.Combine(sData, sRelative.Replace("\", "/")))
     End Function

@@ -7,23 +7,16 @@ Imports System.Reflection
 ''' </summary>
 Public Class DataCollTests
     Private Shared server As WebStandIn.WebStandInServer
-    Private Shared sStandInData As String
 
     ''' <summary>Starts the stand-in once, points the program at it and makes a fresh empty project.</summary>
     Private Function s_NewProject() As String
-        If server Is Nothing Then
-            sStandInData = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(TestDialogs).Assembly.Location), "..", "..", "..", "..", "stubs", "WebStandIn", "data"))
-            Dim iPort As Integer = WebStandIn.WebStandInServer.i_FreePort()
-            server = New WebStandIn.WebStandInServer(iPort, sStandInData)
-            server.Start()
-            MozdehTwitterTimeSeriesAnalysis.My.MySettings.Default("WebStandInAddress") = "http://127.0.0.1:" & iPort & "/"
-        End If
+        If server Is Nothing Then server = StartWebStandIn(sStandInSampleData)
         Dim sRoot As String = Path.Combine(Path.GetTempPath(), "datacoll" & Guid.NewGuid.ToString("N").Substring(0, 8)) & "/"
         For Each sSub As String In {"raw data", "time series", "latest feed", "reports", "_gender"}
             Directory.CreateDirectory(sRoot & "proj/" & sSub)
         Next
-        File.Copy(Path.Combine(sStandInData, "mozdeh.example", "MaleNames.txt"), sRoot & "proj/_gender/Male Names.txt")
-        File.Copy(Path.Combine(sStandInData, "mozdeh.example", "FemaleNames.txt"), sRoot & "proj/_gender/Female Names.txt")
+        File.Copy(Path.Combine(sStandInSampleData, "mozdeh.example", "MaleNames.txt"), sRoot & "proj/_gender/Male Names.txt")
+        File.Copy(Path.Combine(sStandInSampleData, "mozdeh.example", "FemaleNames.txt"), sRoot & "proj/_gender/Female Names.txt")
         sgRSSDataFolder = sRoot
         sgActiveProject = "proj\"
         sgDataFolder = sRoot & "proj\raw data"

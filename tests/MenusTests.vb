@@ -100,17 +100,14 @@ Public Class MenusTests
     Private Shared Sub StartWebStandIn(ByVal sUsersTsv As String)
         Dim sWeb As String = sData & "web/"
         Directory.CreateDirectory(sWeb & "twitter")
-        File.Copy(Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(TestDialogs).Assembly.Location), "..", "..", "..", "..", "stubs", "WebStandIn", "data", "redirects.tsv")), sWeb & "redirects.tsv")
+        File.Copy(Path.Combine(sStandInSampleData, "redirects.tsv"), sWeb & "redirects.tsv")
         File.WriteAllText(sWeb & "twitter/users.tsv", "id	username	name	location	description	followers	following	tweets	created_at" & vbLf &
             String.Join(vbLf, sUsersTsv.Split(ControlChars.Lf).Select(Function(u) u & "	1	1	1	2015-01-01T00:00:00.000Z")))
         File.WriteAllText(sWeb & "twitter/tweets.tsv", "id	author_id	created_at	lang	place_id	in_reply_to_user_id	retweets	likes	replies	text" & vbLf)
         File.WriteAllText(sWeb & "twitter/places.tsv", "id	full_name	country_code	country	lat	lon" & vbLf)
         If server IsNot Nothing Then server.Stop()
         sOldStandIn = CStr(MozdehTwitterTimeSeriesAnalysis.My.MySettings.Default("WebStandInAddress"))
-        Dim iPort As Integer = WebStandIn.WebStandInServer.i_FreePort()
-        server = New WebStandIn.WebStandInServer(iPort, sWeb)
-        server.Start()
-        MozdehTwitterTimeSeriesAnalysis.My.MySettings.Default("WebStandInAddress") = "http://127.0.0.1:" & iPort & "/"
+        server = TestWebStandIn.StartWebStandIn(sWeb)
         GetType(twitter).GetField("sgTwitterBearerToken", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, "standin-bearer")
     End Sub
 

@@ -9,7 +9,6 @@ Imports System.Reflection
 ''' </summary>
 Public Class StartTests
     Private Const BF As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static
-    Private Shared ReadOnly sStubs As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(TestDialogs).Assembly.Location), "..", "..", "..", "..", "stubs"))
     Private Shared server As WebStandIn.WebStandInServer
     Private Shared sStandInAddress As String
     Private Shared sRoot As String
@@ -48,7 +47,7 @@ Public Class StartTests
         Directory.CreateDirectory(sRoot)
         If bWriteIni Then
             Directory.CreateDirectory(sRoot & "moz_data/SentiStrength_Data")
-            For Each sFile As String In Directory.GetFiles(Path.Combine(sStubs, "WebStandIn", "data", "sentistrength.example", "SentStrength_Data"))
+            For Each sFile As String In Directory.GetFiles(Path.Combine(sStandInSampleData, "sentistrength.example", "SentStrength_Data"))
                 File.Copy(sFile, sRoot & "moz_data/SentiStrength_Data/" & Path.GetFileName(sFile))
             Next
             File.WriteAllText(sRoot & "RSSMonitor.ini", "[Data Files Location]" & vbCrLf & sRoot & "moz_data\" & vbCrLf & vbCrLf)
@@ -110,24 +109,11 @@ Public Class StartTests
     ''' <summary>Points the program at the web stand-in, started once on a free port with its sample data.</summary>
     Private Shared Sub UseWebStandIn()
         If server Is Nothing Then
-            Dim iPort As Integer = WebStandIn.WebStandInServer.i_FreePort()
-            server = New WebStandIn.WebStandInServer(iPort, Path.Combine(sStubs, "WebStandIn", "data"))
-            server.Start()
-            sStandInAddress = "http://127.0.0.1:" & iPort & "/"
+            server = StartWebStandIn(sStandInSampleData)
+            sStandInAddress = CStr(MozdehTwitterTimeSeriesAnalysis.My.MySettings.Default("WebStandInAddress"))
         End If
         MozdehTwitterTimeSeriesAnalysis.My.MySettings.Default("WebStandInAddress") = sStandInAddress
     End Sub
-
-    ''' <summary>The item IDs a query finds in the open project.</summary>
-    Private Shared Function s_Search(ByVal sQuery As String) As String
-        Dim iWordID() As Integer, iWordIDCount As Integer, iItemID() As Integer, iItemIDCount As Integer
-        If bgBasicStemmingNoPlurals Then RemoveAllPlurals(sQuery)
-        GetArrayOfRSSItemsContainingBooleanString(sQuery, iWordID, iWordIDCount, iItemID, iItemIDCount, 0)
-        Dim lst As New List(Of Integer)
-        For i = 1 To iItemIDCount : lst.Add(iItemID(i)) : Next
-        lst.Sort()
-        Return String.Join(",", lst)
-    End Function
 
     ''' <summary>Writes files given as name, content, name, content… ("|" stands for a tab, "/n" for a line end).</summary>
     Private Shared Sub WriteFiles(ByVal sFolder As String, ParamArray sNameThenContent() As String)
