@@ -164,6 +164,8 @@ Partial Public Class frmDataCollection
         Dim iStartDay, iEndDay, iStartMonth, iEndMonth, iStartYear, iEndYear As Integer
         Dim iStepMinutes As Integer = 0
 
+        ' The Tweeters tab sets the type to timelines: a search takes the access method chosen.
+        cboAccessMethod_SelectedIndexChanged(Me, EventArgs.Empty)
         Select Case txtTwitter2Type.Text
             Case "2" : iQueryType = twitter.igTwitterV2ApiQueryTypeAcademic
             Case "3" : iQueryType = twitter.igTwitterV2ApiQueryTypeTimeline
@@ -291,6 +293,8 @@ Partial Public Class frmDataCollection
         LookBusy("Collecting from YouTube")
 
         If optVideoIDs.Checked Then
+            ' GetCommentThreads takes a file with a heading row, as a video search saves.
+            File.WriteAllText(sQueryFile, "VideoID" & vbCrLf & File.ReadAllText(sQueryFile))
             sVideoFile = sQueryFile
             iVideoIDCol = 0
         Else

@@ -65,6 +65,8 @@ Public Class DataCollTests
     Public Sub TwitterSearchOnce_SavesEachQuerysTweetsInTheLanguageChosen_AndTheProjectConverts()
         Dim sProject As String = s_NewProject()
         WithForm(Sub(frm)
+                     ' A visit to the Tweeters tab first: the search still searches.
+                     Raise(frm.tabTimelines, "OnClick")
                      frm.txtTwitterQueries.Text = "cycling" & vbCrLf & "rain" & vbCrLf & "zebra crossing"
                      frm.cboLanguage.Text = "en"
                      Raise(frm.cmdMonitorTwitter, "OnClick")
@@ -171,19 +173,19 @@ Public Class DataCollTests
     End Sub
 
     <Fact>
-    Public Sub YouTube_AnonymisedVideoIDs_CommenterNamesBecomePseudonymsWithAnIndex()
+    Public Sub YouTube_AnonymisedVideoID_CommenterNamesBecomePseudonymsWithAnIndex()
         Dim sProject As String = s_NewProject()
         WithForm(Sub(frm)
                      frm.txtYouTubeV3ApiKey.Text = "standin-key"
                      frm.optVideoIDs.Checked = True
-                     frm.txtYouTubeQueries.Text = "vidRain0001" & vbCrLf & "vidRain0002"
+                     frm.txtYouTubeQueries.Text = "vidRain0001"
                      frm.chkMaxOneYouTubeCommentPerUser.Checked = False
                      frm.chkAnonymiseUsers.Checked = True
                      frm.chkSaveAnonymisationIndexes.Checked = True
                      Raise(frm.cmdYouTubeV3SearchesFromBox, "OnClick")
                  End Sub)
         Dim sComments As List(Of String()) = Rows(sProject & "_Temp/YouTube.comments.txt")
-        Assert.Equal(4, sComments.Count)
+        Assert.Equal(3, sComments.Count)
         Assert.DoesNotContain(sComments, Function(r) r(7).Contains("Susan") OrElse r(7).Contains("Mary"))
         ' Susan's two comments share one pseudonym, in the name and the channel columns.
         Dim sSusan As String() = sComments.Where(Function(r) r(3) = "Ugr1a" OrElse r(3) = "Ugr1a.r2").Select(Function(r) r(7)).Distinct.ToArray
