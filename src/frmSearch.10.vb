@@ -226,6 +226,11 @@ Partial Friend Class frmSearch
         End If
     End Sub
 
+    ''' <summary>Red marks the male v. female comparison as on; it is read when Calculate is clicked.</summary>
+    Private Sub chkAssociationMiningMaleVsFemale_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkAssociationMiningMaleVsFemale.CheckedChanged
+        chkAssociationMiningMaleVsFemale.ForeColor = If(chkAssociationMiningMaleVsFemale.Checked, Color.Red, Color.Black)
+    End Sub
+
     Private Sub txtCowordList_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtCowordList.TextChanged
         cmdCalculateCowordFrequencies.Enabled = (txtCowordList.Text.Trim <> "")
     End Sub

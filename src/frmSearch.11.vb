@@ -283,9 +283,10 @@ Partial Friend Class frmSearch
     End Sub
 
     ''' <summary>
-    ''' Each of these filters changes which texts match, so the next search runs again.
+    ''' Each of these filters changes which texts match (or, for the random sample count, which
+    ''' are saved), so the next search runs again.
     ''' </summary>
-    Private Sub Filter_Changed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cboGender.SelectedIndexChanged, cboSubProject.SelectedIndexChanged, chkFilterOutDuplicates.CheckedChanged, chkHideBlankResults.CheckStateChanged, txtURLPart.TextChanged
+    Private Sub Filter_Changed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cboGender.SelectedIndexChanged, cboSubProject.SelectedIndexChanged, chkFilterOutDuplicates.CheckedChanged, chkHideBlankResults.CheckStateChanged, txtURLPart.TextChanged, txtRandomTweetsToSave.TextChanged
         bgParameterChange = True
     End Sub
 

@@ -1039,7 +1039,7 @@ ErrorHandler:
         If Len(sNewProjectName) < 4 Then
             sNewProjectName = sNewProjectName & Mid(sOldProjectName, Len(sOldProjectName) - 3)
         Else
-            If Not Mid(sNewProjectName, Len(sNewProjectName) - 4) = Mid(sOldProjectName, Len(sOldProjectName) - 4) Then
+            If Not Mid(sNewProjectName, Len(sNewProjectName) - 3) = Mid(sOldProjectName, Len(sOldProjectName) - 3) Then
                 sNewProjectName = sNewProjectName & Mid(sOldProjectName, Len(sOldProjectName) - 3)
             End If
         End If

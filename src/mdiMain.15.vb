@@ -907,13 +907,14 @@ Partial Friend Class mdiMain
     ''' <summary>
     ''' Sets each user's country to the text in iLabelCol of the lines of sFile whose iUserCol
     ''' holds the user (the first line is a header), "None" where that text is blank. Users not in
-    ''' the file keep their country. Returns the number of users given a label.
+    ''' the file keep their country. Returns the number of users given a label, each counted once.
     ''' </summary>
     Private Function i_ReplaceCountriesWithLabelsFromFile(ByVal sFile As String, ByVal iUserCol As Integer, ByVal iLabelCol As Integer) As Integer
         Dim sUsers() As String = Nothing, iUsersLessPtr() As Integer = Nothing, iUsersMorePtr() As Integer = Nothing
         Dim iUsersId() As Integer = Nothing, iUsersCount As Integer
         GetTrieOfUsersInProject(sUsers, iUsersLessPtr, iUsersMorePtr, iUsersId, iUsersCount)
-        Dim iMatched, iPos As Integer
+        Dim iPos As Integer
+        Dim hsMatched As New HashSet(Of Integer)
         Dim sCols() As String
         Dim sr As New IO.StreamReader(sFile)
         Dim sLine As String = sr.ReadLine
@@ -924,13 +925,13 @@ Partial Friend Class mdiMain
                 iPos = Trie.i_GetTriePositionForString(sCols(iUserCol), sUsers, iUsersLessPtr, iUsersMorePtr, iUsersCount, True)
                 If iPos > 0 Then
                     sgFeedCountry(iUsersId(iPos)) = If(sCols(iLabelCol).Trim = "", "None", sCols(iLabelCol).Trim)
-                    iMatched += 1
+                    hsMatched.Add(iUsersId(iPos))
                 End If
             End If
             sLine = sr.ReadLine
         Loop
         sr.Close()
-        Return iMatched
+        Return hsMatched.Count
     End Function
 
     Private Sub mnuReplaceCountryWithOtherUserLabelTemporary_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuReplaceCountryWithOtherUserLabelTemporary.Click

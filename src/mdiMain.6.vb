@@ -331,8 +331,8 @@ Partial Friend Class mdiMain
         If ofdOpenFile.ShowDialog() = Windows.Forms.DialogResult.OK Then
             pf = New PagedFile
             pf.b_LoadAllPageFileData(ofdOpenFile.FileName, True)
-            ' Output always goes to this fixed path, and any earlier file there is overwritten.
-            srdSaveData = New System.IO.StreamWriter("C:\del page file.txt", False)
+            ' Output goes to the reports folder, and any earlier file there is overwritten.
+            srdSaveData = New System.IO.StreamWriter(sgReportsFolder & "\del page file.txt", False)
             pf.PrintPages(srdSaveData)
             srdSaveData.Close()
             ofdOpenFile.Filter = sOrigFilter

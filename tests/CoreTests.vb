@@ -265,13 +265,11 @@ Public Class CoreTests
         Assert.Equal("4:1,6", s_Pages(sDir & "/complete/index.rev.page14.dat"))
         Assert.Equal("40:2", s_Pages(sDir & "/complete/index.rev.page37.dat"))
         Assert.Equal("3:1,2,5", s_Pages(sDir & "/main.page11.dat"))
-        ' Advanced1 > Test page file loading prints the pages.
-        Dim pf As New PagedFile
-        pf.b_LoadAllPageFileData(sDir & "/complete/index.rev.page11.dat")
-        Using sw As New StreamWriter(sDir & "/pages.txt")
-            pf.PrintPages(sw)
-        End Using
-        Assert.Contains("1 [3,3:1,2,5,]", File.ReadAllText(sDir & "/pages.txt"))
+        ' Advanced1 > Test page file loading prints the pages in the reports folder.
+        sgReportsFolder = sDir
+        TestDialogs.Answer(sDir & "/complete/index.rev.page11.dat")
+        TestDialogs.Ui(Sub() mdiMain.DefInstance.mnuTestPageFileLoading.PerformClick())
+        Assert.Contains("1 [3,3:1,2,5,]", File.ReadAllText(sDir & "/del page file.txt"))
     End Sub
 
     <Fact>

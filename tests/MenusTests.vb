@@ -344,10 +344,13 @@ Public Class MenusTests
         Click(Function(m) m.mnuSavedReplacedLabels)
         Assert.Equal({"nurses", "doctors", "USA", "Japan", "None"}, Col(sData & "p/rssindex.txt", 5))
 
-        ' Another profile column (4, the location) as the label, until found again.
+        ' Another profile column (4, the location) as the label, until found again; a user listed
+        ' twice (found by two queries) counts once.
+        File.AppendAllText(sData & "p/TwitterUserInfoFile.txt", "mary	France	Mary Jones	Paris, France	Doctor" & vbLf)
         TestDialogs.Answer("4")
         Click(Function(m) m.mnuReplaceCountryWithOtherUserLabelTemporary)
         Assert.Equal("Paris, France", sgFeedCountry(2))
+        Assert.StartsWith("4 users' countries replaced", TestDialogs.Seen.Last)
         Click(Function(m) m.mnuFindCountryLabelsAgain)
         Assert.Equal({"UK", "France", "USA", "Japan", ""}, sgFeedCountry.Skip(1).Take(5))
 

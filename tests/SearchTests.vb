@@ -230,6 +230,7 @@ Public Class SearchTests
         Dim frm As frmSearch = frm_OpenSearch()
         TakeReportsFolderWarning()
         TestDialogs.Answer("all.txt")
+        Dim bRunsAgain As Boolean
         TestDialogs.Ui(Sub()
                            frm.txtSearch.Text = "apple"
                            frm.chkSaveToFile.Checked = True
@@ -245,6 +246,11 @@ Public Class SearchTests
                            frm.chkSaveToFileRandom.Checked = True
                            frm.chkMakeNewProjectFromItems.Checked = True
                            frm.Search(False)
+                           ' The same search with a new count runs again and saves a new sample.
+                           frm.chkMakeNewProjectFromItems.Checked = False
+                           frm.txtRandomTweetsToSave.Text = "3"
+                           bRunsAgain = frm.bgParameterChange
+                           frm.Search(False)
                        End Sub)
         Dim sAllTexts As String = s_Report("all.txt")
         For Each sText In {"red apple pie is lovely", "green apple tart is awful", "apple pie again for tea"}
@@ -255,6 +261,8 @@ Public Class SearchTests
         Assert.Contains(vbLf & "pie" & vbTab & "3" & vbTab & "2" & vbTab & "2", s_Report("apple__freqs.txt"))
         Assert.Contains("Frequency" & vbTab & "First seen" & vbTab & "Text", s_Report("apple__ItemFreqs.txt"))
         Assert.Equal(3, s_Report("tea__Rand 2 Texts.txt").Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries).Length)
+        Assert.True(bRunsAgain)
+        Assert.Equal(4, s_Report("tea__Rand 3 Texts.txt").Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries).Length)
         ' The new project holds the 4 tea texts and their 3 authors only.
         Assert.Contains("with 4 matching tweets", File.ReadAllText(Path.Combine(sData, "p.tea", "about.txt")))
         Assert.Equal(3, File.ReadAllLines(Path.Combine(sData, "p.tea", "rssindex.txt")).Length)
@@ -318,10 +326,12 @@ Public Class SearchTests
         Dim frm As frmSearch = frm_OpenSearch()
         TakeReportsFolderWarning()
         TestDialogs.Answer("Gender.txt")
+        Dim colTicked As Drawing.Color
         TestDialogs.Ui(Sub()
                            frm.txtMinFreqForWordCounts.Text = "1"
                            frm.txtMaxFreqForWordCounts.Text = "10000"
                            frm.chkAssociationMiningMaleVsFemale.Checked = True
+                           colTicked = frm.chkAssociationMiningMaleVsFemale.ForeColor
                            frm.txtCowordList.Text = "apple"
                            Handle(frm, "cmdCalculateCowordFrequencies_Click")
                        End Sub)
@@ -329,6 +339,7 @@ Public Class SearchTests
         Dim sHeader As String = File.ReadAllLines(Directory.GetFiles(Path.Combine(sData, "p", "reports"), "Gender apple apple*_diffp.txt").Single)(0)
         Assert.Contains("apple <M> [1 total matches]", sHeader)
         Assert.Contains("apple <F> [5 total matches]", sHeader)
+        Assert.Equal(Drawing.Color.Red, colTicked)
     End Sub
 
     <Fact>

@@ -503,11 +503,13 @@ Public Class StartTests
                                                         Press(s.cmdDateRestriction)
                                                         Press(s.cmdCancel)
                                                     End Sub
-        TestDialogs.Answer(sSub & "b", "OK", sSub & "c", "OK", "Yes", "OK", sSub & "late", "OK")
+        ' The copy's name is typed with its extension, the new name without.
+        TestDialogs.Answer(sSub & "b.dat", "OK", sSub & "c", "OK", "Yes", "OK", sSub & "late", "OK")
         Run(Sub() mdiMain.DefInstance.mnuSubprojectsManage_Click(Nothing, EventArgs.Empty))
         Assert.Equal("1,2,3", s_Ids(sSub & "a.dat"))
         Assert.False(File.Exists(sSub & "b.dat"))
         Assert.False(File.Exists(sSub & "c.dat"))
+        Assert.False(File.Exists(sSub & "b.dat.dat"))
         Assert.Equal("3", s_Ids(sSub & "late.dat"))
         Assert.Equal("late", sgSubProjectName)
     End Sub
