@@ -228,7 +228,11 @@ Partial Friend Class frmSearch
 
     ''' <summary>Red marks the male v. female comparison as on; it is read when Calculate is clicked.</summary>
     Private Sub chkAssociationMiningMaleVsFemale_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkAssociationMiningMaleVsFemale.CheckedChanged
-        chkAssociationMiningMaleVsFemale.ForeColor = If(chkAssociationMiningMaleVsFemale.Checked, Color.Red, Color.Black)
+        If chkAssociationMiningMaleVsFemale.Checked = True Then
+            chkAssociationMiningMaleVsFemale.ForeColor = Color.Red
+        Else
+            chkAssociationMiningMaleVsFemale.ForeColor = Color.Black
+        End If
     End Sub
 
     Private Sub txtCowordList_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtCowordList.TextChanged
