@@ -84,55 +84,58 @@ Public Class Anonymiser
         iMaxCol = Math.Max(iCol, iColDuplicate)
         status = New System.IO.StreamReader(sInFile)
         output = New System.IO.StreamWriter(sOutFile)
-        sLine = status.ReadLine()
-        If sLine IsNot Nothing Then
-            ' The header line is copied unchanged and is not anonymised.
-            If bSkipFirstLine Then
-                output.WriteLine(sLine)
-                sLine = status.ReadLine()
+        Try
+            sLine = status.ReadLine()
+            If sLine IsNot Nothing Then
+                ' The header line is copied unchanged and is not anonymised.
+                If bSkipFirstLine Then
+                    output.WriteLine(sLine)
+                    sLine = status.ReadLine()
+                End If
             End If
-        End If
-        Do While sLine IsNot Nothing
-            asFields = sLine.Split(ControlChars.Tab)
-            ' Rows with fewer fields than needed are not written, so the output can be shorter
-            ' than the input.
-            If UBound(asFields) < iMaxCol Then
-                ' bad data
-            Else
-                ' Capacity doubles when full, before the lookup may add a name, e.g. 100000 to
-                ' 200000.
-                If igUsernameCount = igUsernameMax Then
-                    igUsernameMax = igUsernameMax * 2
-                    ReDim Preserve sgUsername(igUsernameMax)
-                    ReDim Preserve igUsernameLessPtr(igUsernameMax)
-                    ReDim Preserve igUsernameMorePtr(igUsernameMax)
-                    ReDim Preserve igUsernameGender(igUsernameMax)
-                End If
-                ' sRemoveText is removed everywhere in the field, not only at the start. It must
-                ' be non-empty and non-null, because String.Replace rejects both.
-                sUsername = asFields(iCol).Replace(sRemoveText, "")
-                If sUsername.IndexOf("http://www.youtube.com/@") >= 0 Then
-                    sUsername = sUsername.Replace("http://www.youtube.com/@", "")
-                End If
+            Do While sLine IsNot Nothing
+                asFields = sLine.Split(ControlChars.Tab)
+                ' Rows with fewer fields than needed are not written, so the output can be shorter
+                ' than the input.
+                If UBound(asFields) < iMaxCol Then
+                    ' bad data
+                Else
+                    ' Capacity doubles when full, before the lookup may add a name, e.g. 100000 to
+                    ' 200000.
+                    If igUsernameCount = igUsernameMax Then
+                        igUsernameMax = igUsernameMax * 2
+                        ReDim Preserve sgUsername(igUsernameMax)
+                        ReDim Preserve igUsernameLessPtr(igUsernameMax)
+                        ReDim Preserve igUsernameMorePtr(igUsernameMax)
+                        ReDim Preserve igUsernameGender(igUsernameMax)
+                    End If
+                    ' sRemoveText is removed everywhere in the field, not only at the start. It must
+                    ' be non-empty and non-null, because String.Replace rejects both.
+                    sUsername = asFields(iCol).Replace(sRemoveText, "")
+                    If sUsername.IndexOf("http://www.youtube.com/@") >= 0 Then
+                        sUsername = sUsername.Replace("http://www.youtube.com/@", "")
+                    End If
 
-                ' The field is stored after the text and prefix are stripped, so the saved index
-                ' holds the stripped form.
-                iUsernameNumber = Trie.i_GetTriePositionForString(sUsername, sgUsername, igUsernameLessPtr, igUsernameMorePtr, igUsernameCount, False)
-                ' A return equal to igUsernameCount is taken as a newly added name. Gender is
-                ' inferred once per distinct name and reused after that.
-                If iUsernameNumber = igUsernameCount Then ' need to infer gender
-                    igUsernameGender(iUsernameNumber) = i_InferGenderFromName(sUsername, sMaleFile, sFemaleFile)
+                    ' The field is stored after the text and prefix are stripped, so the saved index
+                    ' holds the stripped form.
+                    iUsernameNumber = Trie.i_GetTriePositionForString(sUsername, sgUsername, igUsernameLessPtr, igUsernameMorePtr, igUsernameCount, False)
+                    ' A return equal to igUsernameCount is taken as a newly added name. Gender is
+                    ' inferred once per distinct name and reused after that.
+                    If iUsernameNumber = igUsernameCount Then ' need to infer gender
+                        igUsernameGender(iUsernameNumber) = i_InferGenderFromName(sUsername, sMaleFile, sFemaleFile)
+                    End If
+                    asFields(iCol) = "@" & s_GenderedUsernameAndNumber(iUsernameNumber)
+                    ' The duplicate column is overwritten with the same pseudonym, and whatever it
+                    ' held is discarded.
+                    asFields(iColDuplicate) = asFields(iCol)
+                    SaveArrayToFile(asFields, output)
                 End If
-                asFields(iCol) = "@" & s_GenderedUsernameAndNumber(iUsernameNumber)
-                ' The duplicate column is overwritten with the same pseudonym, and whatever it
-                ' held is discarded.
-                asFields(iColDuplicate) = asFields(iCol)
-                SaveArrayToFile(asFields, output)
-            End If
-            sLine = status.ReadLine
-        Loop
-        status.Close()
-        output.Close()
+                sLine = status.ReadLine
+            Loop
+        Finally
+            status.Close()
+            output.Close()
+        End Try
     End Sub
 
     Public Sub AnonymiseBareIDsInEntireFileCol(ByRef sInFile As String, ByVal bSkipFirstLine As Boolean, ByVal iCol As Integer, ByVal bSaveOriginals As Boolean)
@@ -527,12 +530,16 @@ Public Class Anonymiser
                 Case "a" To "z", "0" To "9", "_", "-", "."
                     ' letters, numbers, underscore, dash don't change
                 Case Else
-                    Return i - 1
+                    Exit For
             End Select
         Next i
-        ' The name runs to the end of the text. When the @ is the last character, this equals
-        ' iAtPos.
-        Return sText.Length - 1
+        ' Trailing full stops are not part of the name. When the @ is the last character, this
+        ' equals iAtPos.
+        i -= 1
+        Do While i > iAtPos AndAlso sText.Substring(i, 1) = "."
+            i -= 1
+        Loop
+        Return i
     End Function
 
 End Class
