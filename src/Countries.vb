@@ -88,11 +88,11 @@ Module Countries
             "|" & "Mali" & "|" & "Malta" & "|" & "Marshall Islands" & "|" & "Martinique" & "|" & "Mauritania" & "|" & "Mauritius" & "|" & "Mayotte" & "|" & "Mexico" & "|" & "Moldova" & "|" & "Monaco" & "|" & "Mongolia" &
             "|" & "Montenegro" & "|" & "Montserrat" & "|" & "Morocco" & "|" & "Mozambique" & "|" & "Myanmar" & "|" & "Namibia" & "|" & "Nauru" & "|" & "Nepal" & "|" & "Netherlands" & "|" & "New Caledonia" & "|" & "New Zealand" &
             "|" & "Nicaragua" & "|" & "Niger" & "|" & "Nigeria" & "|" & "Niue" & "|" & "North Korea" & "|" & "North Macedonia" & "|" & "Northern Mariana Islands" & "|" & "Norway" & "|" & "Oman" & "|" & "Pakistan" & "|" & "Palau" &
-            "|" & "Palestine" & "|" & "Panama" & "|" & "Papua New Guinea" & "|" & "Paraguay" & "|" & "Peru" & "|" & "Philippines" & "|" & "Poland" & "|" & "Portugal" & "|" & "Puerto Rico" & "|" & "Qatar" & "|" & "Réunion" &
-            "|" & "Romania" & "|" & "Russia" & "|" & "Rwanda" & "|" & "Saint Helena" & "|" & "Saint Kitts and Nevis" & "|" & "Saint Lucia" & "|" & "Saint Pierre and Miquelon" & "|" & "Saint Vincent and the Grenadines" & "|" & "San Marino" &
-            "|" & "São Tomé and Príncipe" & "|" & "Saudi Arabia" & "|" & "Senegal" & "|" & "Serbia" & "|" & "Seychelles" & "|" & "Sierra Leone" & "|" & "Singapore" & "|" & "Sint Maarten" & "|" & "Slovakia" & "|" & "Slovenia" &
+            "|" & "Palestine" & "|" & "Panama" & "|" & "Papua New Guinea" & "|" & "Paraguay" & "|" & "Peru" & "|" & "Philippines" & "|" & "Poland" & "|" & "Portugal" & "|" & "Puerto Rico" & "|" & "Qatar" &
+            "|" & "Romania" & "|" & "Russia" & "|" & "Rwanda" & "|" & "Réunion" & "|" & "Saint Helena" & "|" & "Saint Kitts and Nevis" & "|" & "Saint Lucia" & "|" & "Saint Pierre and Miquelon" & "|" & "Saint Vincent and the Grenadines" & "|" & "San Marino" &
+            "|" & "Saudi Arabia" & "|" & "Senegal" & "|" & "Serbia" & "|" & "Seychelles" & "|" & "Sierra Leone" & "|" & "Singapore" & "|" & "Sint Maarten" & "|" & "Slovakia" & "|" & "Slovenia" &
             "|" & "Solomon Islands" & "|" & "Somalia" & "|" & "South Africa" & "|" & "South Korea" & "|" & "South Sudan" & "|" & "Spain" & "|" & "Sri Lanka" & "|" & "Sudan" & "|" & "Suriname" & "|" & "Sweden" &
-            "|" & "Switzerland" & "|" & "Syria" & "|" & "Taiwan" & "|" & "Tajikistan" & "|" & "Tanzania" & "|" & "Thailand" & "|" & "Togo" & "|" & "Tokelau" & "|" & "Tonga" & "|" & "Trinidad and Tobago" & "|" & "Tunisia" &
+            "|" & "Switzerland" & "|" & "Syria" & "|" & "São Tomé and Príncipe" & "|" & "Taiwan" & "|" & "Tajikistan" & "|" & "Tanzania" & "|" & "Thailand" & "|" & "Togo" & "|" & "Tokelau" & "|" & "Tonga" & "|" & "Trinidad and Tobago" & "|" & "Tunisia" &
             "|" & "Turkey" & "|" & "Turkmenistan" & "|" & "Turks and Caicos Islands" & "|" & "Tuvalu" & "|" & "U.S. Virgin Islands" & "|" & "Uganda" & "|" & "UK" & "|" & "Ukraine" & "|" & "United Arab Emirates" &
             "|" & "Uruguay" & "|" & "USA" & "|" & "Uzbekistan" & "|" & "Vanuatu" & "|" & "Vatican City" & "|" & "Venezuela" & "|" & "Vietnam" & "|" & "Wallis and Futuna" & "|" & "Western Sahara" & "|" & "Western Samoa" &
             "|" & "Yemen" & "|" & "Zambia" & "|" & "Zimbabwe"
@@ -190,7 +190,7 @@ Module Countries
 
         'http://www.counties.wikinut.com/England-and-Wales/
         Static sUKCounties As String = "Avon" & "|" & "Bedfordshire" & "|" & "Berkshire" & "|" & "Buckinghamshire" & "|" & "Cambridgeshire" & "|" & "Cambridgeshire and Isle of Ely" & "|" & "Cheshire" & "|" &
-           "City of Brighton and Hove" & "|" & "City of Bristol" & "|" & "City of London" & "|" & "Cleveland" & "|" & "County Durham" & "|" & "Cornwall" & "|" & "Cumberland" & "|" &
+           "City of Brighton and Hove" & "|" & "City of Bristol" & "|" & "City of London" & "|" & "Cleveland" & "|" & "Cornwall" & "|" & "County Durham" & "|" & "Cumberland" & "|" &
            "Cumbria" & "|" & "Derbyshire" & "|" & "Devon" & "|" & "Dorset" & "|" & "Durham" & "|" & "East Suffolk" & "|" & "East Sussex" & "|" & "Essex" & "|" & "Gloucestershire" & "|" &
            "Greater London" & "|" & "Greater Manchester" & "|" & "Hampshire" & "|" & "Hereford and Worcester" & "|" & "Herefordshire" & "|" & "Hertfordshire" & "|" & "Humberside" & "|" &
            "Huntingdon and Peterborough" & "|" & "Huntingdonshire" & "|" & "Isle of Ely" & "|" & "Isle of Wight" & "|" & "Kent" & "|" & "Lancashire" & "|" & "Leicestershire" & "|" &
@@ -229,9 +229,9 @@ Module Countries
 
         ' English and German spellings are both listed and both map to "Germany", e.g. "Bavaria"
         ' and "Bayern".
-        Static sGermanStates As String = "North Rhine-Westphalia" & "|" & "Nordrhein-Westfalen" & "|" & "Bavaria" & "|" & "Bayern" & "|" & "Baden-Württemberg" & "|" & "Lower Saxony" & "|" & "Niedersachsen" & "|" &
-                    "Hesse" & "|" & "Hessen" & "|" & "Rhineland-Palatinate" & "|" & "Rheinland-Pfalz" & "|" & "Saxony" & "|" & "Sachsen" & "|" & "Schleswig-Holstein" & "|" &
-                    "Brandenburg" & "|" & "Thuringia" & "|" & "Thüringen" & "|" & "Mecklenburg-Vorpommern" & "|" & "Saarland"
+        Static sGermanStates As String = "Baden-Württemberg" & "|" & "Bavaria" & "|" & "Bayern" & "|" & "Brandenburg" & "|" & "Hesse" & "|" & "Hessen" & "|" & "Lower Saxony" & "|" &
+                    "Mecklenburg-Vorpommern" & "|" & "Niedersachsen" & "|" & "Nordrhein-Westfalen" & "|" & "North Rhine-Westphalia" & "|" & "Rheinland-Pfalz" & "|" & "Rhineland-Palatinate" & "|" &
+                    "Saarland" & "|" & "Sachsen" & "|" & "Saxony" & "|" & "Schleswig-Holstein" & "|" & "Thuringia" & "|" & "Thüringen"
         If saGermanStates Is Nothing Then saGermanStates = sGermanStates.ToLower.Split("|"c)
 
         If modFind.i_FindStringPositionInSortedArray(sName, saGermanStates, 0, UBound(saGermanStates)) >= 0 Then Return "Germany"
@@ -323,12 +323,12 @@ Module Countries
 
         'Germany
         'http://en.wikipedia.org/wiki/List_of_cities_and_towns_in_Germany
-        Static sCitiesGermany As String = "Berlin" & "|" & "Hamburg" & "|" & "Munich" & "|" & "München" & "|" & "Cologne" & "|" & "Köln" & "|" & "Frankfurt am Main" & "|" & "Frankfurt" & "|" &
-           "Stuttgart" & "|" & "Düsseldorf" & "|" & "Dortmund" & "|" & "Essen" & "|" & "Leipzig" & "|" & "Bremen" & "|" & "Dresden" & "|" & "Hanover" & "|" & "Hannover" & "|" & "Nuremberg" & "|" & "Nürnberg" & "|" & _
-           "Duisburg" & "|" & "Bochum" & "|" & "Wuppertal" & "|" & "Bielefeld" & "|" & "Bonn" & "|" & "Münster" & "|" & _
-           "Karlsruhe" & "|" & "Mannheim" & "|" & "Augsburg" & "|" & "Wiesbaden" & "|" & "Gelsenkirchen" & "|" & _
-           "Mönchengladbach" & "|" & "Braunschweig" & "|" & "Chemnitz" & "|" & "Kiel" & "|" & "Aachen" & "|" & "Halle" & "|" & "Saale" & "|" &
-                 "Magdeburg" & "|" & "Freiburg im Breisgau" & "|" & "Krefeld" & "|" & "Lübeck" & "|" & "Oberhausen" & "|" & "Erfurt" & "|" & "Mainz" & "|" & "Rostock"
+        Static sCitiesGermany As String = "Aachen" & "|" & "Augsburg" & "|" & "Berlin" & "|" & "Bielefeld" & "|" & "Bochum" & "|" & "Bonn" & "|" & "Braunschweig" & "|" & "Bremen" & "|" &
+           "Chemnitz" & "|" & "Cologne" & "|" & "Dortmund" & "|" & "Dresden" & "|" & "Duisburg" & "|" & "Düsseldorf" & "|" & "Erfurt" & "|" & "Essen" & "|" & "Frankfurt" & "|" & "Frankfurt am Main" & "|" & "Freiburg im Breisgau" & "|" & _
+           "Gelsenkirchen" & "|" & "Halle" & "|" & "Hamburg" & "|" & "Hannover" & "|" & "Hanover" & "|" & "Karlsruhe" & "|" & _
+           "Kiel" & "|" & "Krefeld" & "|" & "Köln" & "|" & "Leipzig" & "|" & "Lübeck" & "|" & _
+           "Magdeburg" & "|" & "Mainz" & "|" & "Mannheim" & "|" & "Munich" & "|" & "Mönchengladbach" & "|" & "München" & "|" & "Münster" & "|" &
+                 "Nuremberg" & "|" & "Nürnberg" & "|" & "Oberhausen" & "|" & "Rostock" & "|" & "Saale" & "|" & "Stuttgart" & "|" & "Wiesbaden" & "|" & "Wuppertal"
         If saCitiesGermany Is Nothing Then saCitiesGermany = sCitiesGermany.ToLower.Split("|"c)
         If modFind.i_FindStringPositionInSortedArray(sName, saCitiesGermany, 0, UBound(saCitiesGermany)) >= 0 Then Return "Germany"
 
@@ -428,34 +428,40 @@ Module Countries
         Dim sData() As String
 
         oFile = New IO.StreamReader(sFilename)
-        oNewFile = New IO.StreamWriter(sSaveFile)
+        Try
+            oNewFile = New IO.StreamWriter(sSaveFile)
+            Try
 
-        ' The first line is treated as a header whatever it holds; an empty input file gives an
-        ' empty output file.
-        sLine = oFile.ReadLine
-        If Not sLine Is Nothing Then
-            ' its a header row so save it with an extra column header
-            oNewFile.WriteLine(sLine & vbTab & "Country")
-            sLine = oFile.ReadLine
-        End If
+                ' The first line is treated as a header whatever it holds; an empty input file gives an
+                ' empty output file.
+                sLine = oFile.ReadLine
+                If Not sLine Is Nothing Then
+                    ' its a header row so save it with an extra column header
+                    oNewFile.WriteLine(sLine & vbTab & "Country")
+                    sLine = oFile.ReadLine
+                End If
 
-        While Not sLine Is Nothing
-            sData = sLine.Split(vbTab)
-            ' Rows with fewer than iLocationCol + 1 fields are not written, so the output can have
-            ' fewer rows than the input.
-            If Not UBound(sData) < iLocationCol Then
-                ' Surrounding double quotes are trimmed from the field, e.g. "Leeds, UK" in quotes
-                ' becomes Leeds, UK before matching.
-                oNewFile.WriteLine(sLine & vbTab & s_FindCountryInTwitterLocationField(sData(iLocationCol).Trim(""""c)))
-            End If
+                While Not sLine Is Nothing
+                    sData = sLine.Split(vbTab)
+                    ' Rows with fewer than iLocationCol + 1 fields are not written, so the output can have
+                    ' fewer rows than the input.
+                    If Not UBound(sData) < iLocationCol Then
+                        ' Surrounding double quotes are trimmed from the field, e.g. "Leeds, UK" in quotes
+                        ' becomes Leeds, UK before matching.
+                        oNewFile.WriteLine(sLine & vbTab & s_FindCountryInTwitterLocationField(sData(iLocationCol).Trim(""""c)))
+                    End If
 
-            sLine = oFile.ReadLine
-        End While
+                    sLine = oFile.ReadLine
+                End While
 
-        ' Closing the writer flushes its buffer; lines written before Close may not be on disk
-        ' until then.
-        oFile.Close()
-        oNewFile.Close()
+            Finally
+                ' Closing the writer flushes its buffer; lines written before Close may not be on
+                ' disk until then.
+                oNewFile.Close()
+            End Try
+        Finally
+            oFile.Close()
+        End Try
 
     End Sub
     ''' <summary>
