@@ -110,6 +110,8 @@ Module GraphDrawing
         Dim StartPoint As Point
         Dim EndPoint As Point
 
+        'Only draw and label the line if there is a scale
+        If fMaxY = 0 Then Exit Sub
         'This draws a line across the graph ignoring the Y axis
         pPen = New Pen(Color.Black)
         pPen.Width = 1 'MARGINALLY REDUCED TO HELP LOOK
@@ -124,8 +126,6 @@ Module GraphDrawing
         g.DrawLine(pPen, StartPoint, EndPoint)
         pPen.Dispose()
 
-        'Only label the line if there is a scale
-        If fMaxY = 0 Then Exit Sub
         pLabelFont = New Font("San Serif", 8, FontStyle.Bold)
         pSolidBrush = New SolidBrush(Color.Black)
         ' The label is right-aligned 2 pixels left of the graph's left edge, level with the line.
@@ -177,6 +177,7 @@ Module GraphDrawing
             pPen.EndCap = System.Drawing.Drawing2D.LineCap.Square
 
             For iGraphLoopCount = 1 To iGraphDataPoints - 1
+                If fMaxGraphValue = 0 Then Exit For
                 StartPoint.X = iGraphMinX + ((iGraphLoopCount - 1) * (iGraphMaxX - iGraphMinX) / (iGraphDataPoints - 1))
                 EndPoint.X = iGraphMinX + (iGraphLoopCount * (iGraphMaxX - iGraphMinX) / (iGraphDataPoints - 1))
                 StartPoint.Y = iGraphMinY + ((iGraphMaxY - iGraphMinY) * (1 - fGraphYValues(iGraphLineCount, iGraphLoopCount) / fMaxGraphValue))
@@ -189,7 +190,9 @@ Module GraphDrawing
             ' Each line's name is drawn at mid-width in its own colour, one text height lower per
             ' line, as a key.
             g.DrawString(sGraphLineName(iGraphLineCount), pLabelFont, pSolidBrush, CSng(iGraphMinX + (iGraphMaxX - iGraphMinX) / 2), iGraphMinY + g.MeasureString(sGraphLineName(iGraphLineCount), pLabelFont).Height * iGraphLineCount)
+            pSolidBrush.Dispose()
         Next iGraphLineCount
+        pLabelFont.Dispose()
 
         'Now we label the axes
         LabelYAxis(g, iGraphMinX, iGraphMaxX, iGraphMinY, iGraphMaxY, fMaxGraphValue, True)
