@@ -94,7 +94,9 @@ Friend Class GraphStructureAnalysisEnvironment
     ''' </summary>
     Public Sub LoadMatrixFileAndSaveInMemory(ByRef ofdOpen As OpenFileDialog, ByRef sFormCaption As String, ByRef prgProgress As ProgressBar)
         prgProgress.Maximum = 2 : prgProgress.Value = 1
+        Dim i_PreviousMatrix(,) As Integer = igLinkMatrix
         LoadNetworkFromFile(ofdOpen, igLinkMatrix, igLinkSource, igLinkTarget, igLinkValue, igLinkCount, sgNodeLabels, igNodeCount, sgNetworkName, sFormCaption)
+        If igLinkMatrix IsNot i_PreviousMatrix Then igLinkCount = 0
         prgProgress.Maximum = 2 : prgProgress.Value = 2
     End Sub
 
@@ -323,6 +325,7 @@ Friend Class GraphStructureAnalysisEnvironment
             MsgBox("Sorry, can't save node list!" & vbCrLf & exErrMessage.Message)
         End Try
         Try
+            If System.IO.File.Exists(sBinaryFileName) Then Kill(sBinaryFileName)
             FileOpen(1, sBinaryFileName, OpenMode.Binary, OpenAccess.Write)
             For i_Link = 1 To iLinkListCount
                 FilePut(1, iLinkListI(i_Link))
@@ -652,6 +655,8 @@ Friend Class GraphStructureAnalysisEnvironment
         If bCondense Then
             If Right(sFileName, 4) = ".mat" Then
                 swSave = New IO.StreamWriter(Mid(sFileName, 1, Len(sFileName) - 3) & "net", False)
+            ElseIf Right(sFileName, 4) = ".net" Then
+                swSave = New IO.StreamWriter(sFileName, False)
             Else
                 swSave = New IO.StreamWriter(sFileName & ".net", False)
             End If
@@ -737,9 +742,8 @@ Friend Class GraphStructureAnalysisEnvironment
         Loop
         FileClose(1)
         ' The node count is then recounted from the key file, so it equals the number of key lines
-        ' containing a tab, not the highest ID. The key file must have no more such lines than the
-        ' highest ID, or the label index runs past the array. With no key file name the count
-        ' stays 0.
+        ' containing a tab, not the highest ID. The label array grows when the key file has more
+        ' such lines than the highest ID. With no key file name the count stays 0.
         ReDim sNodeLabels(iNodeCount) : iNodeCount = 0
         If sNumAndKeyFileName <> "" Then
             Dim sNumAndKey As New System.IO.StreamReader(sNumAndKeyFileName) 'now loading the number and key list file - standard read
@@ -748,7 +752,8 @@ Friend Class GraphStructureAnalysisEnvironment
                 If s_FileLine.IndexOf(vbTab) >= 0 Then 'just get them all - important - as can be repeats and leading zeros, which may already by in the file
                     ' Labels are placed by line order and the number before the tab is not read,
                     ' so line k must belong to ID k.
-                    iNodeCount += 1 : sNodeLabels(iNodeCount) = s_FileLine.Substring(s_FileLine.IndexOf(vbTab) + 1) 'need to get the message after the first tab
+                    iNodeCount += 1 : If iNodeCount > UBound(sNodeLabels) Then ReDim Preserve sNodeLabels(iNodeCount)
+                    sNodeLabels(iNodeCount) = s_FileLine.Substring(s_FileLine.IndexOf(vbTab) + 1) 'need to get the message after the first tab
                 End If
                 s_FileLine = sNumAndKey.ReadLine()
             Loop
@@ -790,17 +795,17 @@ Friend Class GraphStructureAnalysisEnvironment
                         i_FirstQuotePosition = s_PajekLine.IndexOf(Chr(34))
                         If i_FirstQuotePosition > 0 Then i_LastQuotePosition = s_PajekLine.IndexOf(Chr(34), i_FirstQuotePosition + 1) 'first quote
                         ' A quoted label is taken between the first two quotes. Otherwise the
-                        ' label is everything from the second character after the space.
+                        ' label is everything from the character after the space.
                         If i_FirstQuotePosition > 0 AndAlso i_LastQuotePosition > 0 Then
                             sNodeLabels(Val(Left(s_PajekLine, i_PajekRow - 1))) = s_PajekLine.Substring(i_FirstQuotePosition + 1, i_LastQuotePosition - i_FirstQuotePosition - 1)
                         Else
-                            sNodeLabels(Val(Left(s_PajekLine, i_PajekRow - 1))) = Mid(s_PajekLine, i_PajekRow + 2)
+                            sNodeLabels(Val(Left(s_PajekLine, i_PajekRow - 1))) = Mid(s_PajekLine, i_PajekRow + 1)
                         End If
                     End If
                 End If
                 s_PajekLine = sPajekFile.ReadLine
-                ' End stops the whole application, not just this load.
-                If s_PajekLine Is Nothing Then MsgBox("Can't find *Edges or *Arcs or *Matrix in Pajek file!" & vbCrLf & s_PajekFileName) : End
+                ' A missing section closes the file and stops only this load.
+                If s_PajekLine Is Nothing Then MsgBox("Can't find *Edges or *Arcs or *Matrix in Pajek file!" & vbCrLf & s_PajekFileName) : sPajekFile.Close() : Exit Sub
             Loop
             If InStr(s_PajekLine, "*Arcs") > 0 OrElse InStr(s_PajekLine, "*Edges") > 0 Then
                 ' Initial arc capacity is n² capped at igGsaeDefaultMaxNodes; it doubles when
