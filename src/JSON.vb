@@ -86,7 +86,7 @@ Module JSON
                     Return
                 End If
                 iTemp2 = sText.IndexOf("""", iTemp + 1)
-                If iTemp < 0 Then
+                If iTemp2 < 0 Then
                     'Back out
                     iNodeCount = iNodeCount - 1
                     Return
@@ -215,11 +215,16 @@ Module JSON
             Try
                 wrGETURL = WebRequest.Create(sURL)
                 WResponse = wrGETURL.GetResponse()
-                Dim sr As New System.IO.StreamReader(WResponse.GetResponseStream())
-                sData = sr.ReadToEnd()
-                sr.Close()
+                Using WResponse
+                    Dim sr As New System.IO.StreamReader(WResponse.GetResponseStream())
+                    sData = sr.ReadToEnd()
+                    sr.Close()
+                End Using
                 Return sData
             Catch ex As Exception
+                If TypeOf ex Is WebException AndAlso CType(ex, WebException).Response IsNot Nothing Then
+                    CType(ex, WebException).Response.Close()
+                End If
                 'We ignore 403 forbidden, 404 not found, 414 Request too long and 400 bad request errors
                 'Otherwise wait and try again
                 If ex.Message.IndexOf("404") >= 0 _
@@ -394,7 +399,7 @@ Module JSON
         End If
         iStart = iStart + 1
         GetNextDataPair(sJSON, iStart, sName, sValue)
-        Do While iStart > 0
+        Do While iStart > 0 OrElse sName <> ""
             If sName = "" Then
                 Exit Do
             End If
@@ -487,6 +492,7 @@ Module JSON
                     ' so fields not handled here still show up in the output.
                     sOther = sOther & sName & ","
             End Select
+            If iStart < 0 Then Exit Do
             GetNextDataPair(sJSON, iStart, sName, sValue)
         Loop
         swOut.Write(altmetric_id & vbTab & arxiv_id & vbTab & doi & vbTab & pmid & vbTab & nlmid & vbTab & ssrn & vbTab & _
@@ -514,13 +520,16 @@ Module JSON
         Dim swAltmetricsOut As StreamWriter
         'Open file to save results to
         swAltmetricsOut = New StreamWriter(sResultsFile, False, System.Text.Encoding.UTF8)
-        swAltmetricsOut.WriteLine("AltmetricID" & vbTab & "Doi" & vbTab & "PubDate" & vbTab & "Journal" & vbTab & "Type" & vbTab & "ScopusSubjects" & vbTab & _
-                                       "Mendeley" & vbTab & "CiteULike" & vbTab & "Connotea" & vbTab & _
-                                       "Blogs" & vbTab & "News" & vbTab & "Googleplus" & vbTab & "Twitter" & vbTab & "Facebook" & vbTab & _
-                                       "Video" & vbTab & "Wikipedia" & vbTab & "TotalPosts")
-        ExtractAltmetricUnzippedJsonStream(sRootFolder, swAltmetricsOut, frmSearch)
+        Try
+            swAltmetricsOut.WriteLine("AltmetricID" & vbTab & "Doi" & vbTab & "PubDate" & vbTab & "Journal" & vbTab & "Type" & vbTab & "ScopusSubjects" & vbTab & _
+                                           "Mendeley" & vbTab & "CiteULike" & vbTab & "Connotea" & vbTab & _
+                                           "Blogs" & vbTab & "News" & vbTab & "Googleplus" & vbTab & "Twitter" & vbTab & "Facebook" & vbTab & _
+                                           "Video" & vbTab & "Wikipedia" & vbTab & "TotalPosts")
+            ExtractAltmetricUnzippedJsonStream(sRootFolder, swAltmetricsOut, frmSearch)
 
-        swAltmetricsOut.Close()
+        Finally
+            swAltmetricsOut.Close()
+        End Try
 
     End Sub
     ''' <summary>
@@ -753,7 +762,7 @@ Module JSON
         Dim sName As String
         Dim sValue As String
         GetNextDataPair(sJsonValue, iStart, sName, sValue)
-        Do While iStart > 0
+        Do While iStart > 0 OrElse sName <> ""
             Select Case sName
                 Case "count"
                     count = sValue
@@ -762,6 +771,7 @@ Module JSON
                 Case "pct"
                     pct = sValue
             End Select
+            If iStart < 0 Then Exit Do
             GetNextDataPair(sJsonValue, iStart, sName, sValue)
         Loop
     End Sub
@@ -1142,8 +1152,8 @@ Module JSON
         Dim bJustHadBackslash As Boolean
         Dim sChar As String
         While iCharPos < iMaxLen
-            ' bHadBackslash says whether the previous character was a backslash, so a backslash
-            ' marks only the one character after it.
+            ' bHadBackslash says whether the previous character was an escaping backslash, so a
+            ' backslash marks only the one character after it and an escaped one marks none.
             bHadBackslash = bJustHadBackslash
             bJustHadBackslash = False
             sChar = sJSON.Substring(iCharPos, 1)
@@ -1169,7 +1179,7 @@ Module JSON
                     End If
                 Case "\"
                     'a backslash
-                    bJustHadBackslash = True
+                    bJustHadBackslash = Not bHadBackslash
             End Select
             iCharPos += 1
         End While
