@@ -262,31 +262,34 @@ Module Matrices
         Dim objReader As System.IO.StreamReader
         objReader = New System.IO.StreamReader(sMatrixFile)
 
-        sIn = objReader.ReadLine
-        s = sIn.Split(vbTab)
-        ' Entry 0 of the header is the blank corner cell and entry 0 of each row is the row label,
-        ' so both are skipped.
-        For x = 1 To UBound(s)
-            sColLabels(x) = s(x)
-        Next
-
-
-        ' load data
-        sIn = objReader.ReadLine
-        Do Until sIn Is Nothing
-            If sIn <> "" Then
-                ' Blank lines are skipped without using up a row number.
-                iRow += 1
-                s = sIn.Split(vbTab)
-                For x = 1 To UBound(s)
-                    ' Val reads the leading number and gives 0 for text it cannot read.
-                    fMatrix(iRow, x) = Val(s(x))
-                Next
-            End If
+        Try
             sIn = objReader.ReadLine
-        Loop
+            s = sIn.Split(vbTab)
+            ' Entry 0 of the header is the blank corner cell and entry 0 of each row is the row label,
+            ' so both are skipped.
+            For x = 1 To UBound(s)
+                sColLabels(x) = s(x)
+            Next
 
-        objReader.Close()
+
+            ' load data
+            sIn = objReader.ReadLine
+            Do Until sIn Is Nothing
+                If sIn <> "" Then
+                    ' Blank lines are skipped without using up a row number.
+                    iRow += 1
+                    s = sIn.Split(vbTab)
+                    For x = 1 To UBound(s)
+                        ' Val reads the leading number and gives 0 for text it cannot read.
+                        fMatrix(iRow, x) = Val(s(x))
+                    Next
+                End If
+                sIn = objReader.ReadLine
+            Loop
+
+        Finally
+            objReader.Close()
+        End Try
     End Sub
     ''' <summary>
     ''' This is the Integer overload, and Val's result is converted into the Integer cell.
@@ -309,27 +312,30 @@ Module Matrices
         Dim objReader As System.IO.StreamReader
         objReader = New System.IO.StreamReader(sMatrixFile)
 
-        sIn = objReader.ReadLine
-        s = sIn.Split(vbTab)
-        For x = 1 To UBound(s)
-            sColLabels(x) = s(x)
-        Next
-
-
-        ' load data
-        sIn = objReader.ReadLine
-        Do Until sIn Is Nothing
-            If sIn <> "" Then
-                iRow += 1
-                s = sIn.Split(vbTab)
-                For x = 1 To UBound(s)
-                    iMatrix(iRow, x) = Val(s(x))
-                Next
-            End If
+        Try
             sIn = objReader.ReadLine
-        Loop
+            s = sIn.Split(vbTab)
+            For x = 1 To UBound(s)
+                sColLabels(x) = s(x)
+            Next
 
-        objReader.Close()
+
+            ' load data
+            sIn = objReader.ReadLine
+            Do Until sIn Is Nothing
+                If sIn <> "" Then
+                    iRow += 1
+                    s = sIn.Split(vbTab)
+                    For x = 1 To UBound(s)
+                        iMatrix(iRow, x) = Val(s(x))
+                    Next
+                End If
+                sIn = objReader.ReadLine
+            Loop
+
+        Finally
+            objReader.Close()
+        End Try
     End Sub
     ''' <summary>
     ''' Writes the layout LoadMatrixFromMatrixFile reads: a header of column labels after a leading
@@ -475,6 +481,7 @@ Module Matrices
                 s = Split(sTextLine, vbTab)
                 ' Lines without a query column are skipped.
                 If UBound(s) > 0 Then ' link column only exists for colinks and cositelinks
+                    iSearchType = SEARCH_OTHER
                     IdentifySearchType(s(1), iSearchType, sFrom, sTo)
                     ' Counts per search type decide the matrix type below, and unmatched queries
                     ' that stay SEARCH_OTHER go to slot 0.
@@ -539,6 +546,7 @@ Module Matrices
             If sTextLine <> "" Then
                 s = Split(sTextLine, vbTab)
                 If UBound(s) > 1 Then ' link parameter column only exists for colinks and cositelinks
+                    iSearchType = SEARCH_OTHER
                     IdentifySearchType(s(1), iSearchType, sFrom, sTo)
                     iSearchResults(iSearchType) += 1
                     ' bUseHitCountEstimate selects column 0 instead of column 2.
@@ -1358,7 +1366,8 @@ Module Matrices
                             iRow = i_GetTriePositionForString(s(iNodeColumn), sNodeNames, iNodeNamesLessPtr, iNodeNamesMorePtr, iNodeCount, True)
                             If iRow > 0 Then
                                 ' determine weight
-                                If iWeightValue >= 0 And UBound(s) >= iWeightCol Then
+                                iWeightValue = 1
+                                If iWeightCol >= 0 And UBound(s) >= iWeightCol Then
                                     Try
                                         iWeightValue = Val(s(iWeightCol))
                                     Catch ex As Exception
