@@ -96,6 +96,7 @@ Partial Public Class Network
                 g.FillEllipse(sbbBrush, rectf)
                 g.DrawEllipse(sbpPen, rectf)
             End If
+            sbbBrush.Dispose()
 
             ' NODE: Key Mins and Maxes for node drawn
             If igMinDrawnX > igNodeX(iNode) - fRadiusDrawn Then
@@ -171,6 +172,7 @@ Partial Public Class Network
                         If mnuUseWhiteTextBackround.Checked Then
                             stbTextBrushBackground = New System.Drawing.SolidBrush(Color.White)
                             g.FillRectangle(stbTextBrushBackground, rectf)
+                            stbTextBrushBackground.Dispose()
                         End If
 
                         ' Increase Key X and Y Max dimensions if drawing in the key area 
@@ -214,7 +216,7 @@ Partial Public Class Network
                         If iNode > igNodeCount Then
                             If (iNode = igNodeCount + 1) And bgUseTitle Then
                             Else
-                                KeyDimensionsRecord(rectf.X, rectf.Y, rectf.X + stsStringSize.Width, rectf.Y + stsStringSize.Height)
+                                KeyDimensionsRecord(rectf.X, rectf.Y + (-sngFont.Height - 2), rectf.X + stsStringSize.Width, rectf.Y + (-sngFont.Height - 2) + stsStringSize.Height)
                             End If
                         End If
 
@@ -227,6 +229,7 @@ Partial Public Class Network
                         If mnuUseWhiteTextBackround.Checked Then
                             stbTextBrushBackground = New System.Drawing.SolidBrush(Color.White)
                             g.FillRectangle(stbTextBrushBackground, rectf)
+                            stbTextBrushBackground.Dispose()
                         End If
 
                     End If
@@ -247,8 +250,10 @@ Partial Public Class Network
 
         Next iNode
 
-        ' Release the pen
+        ' Release the pen and text brushes
         sbpPen.Dispose()
+        stbTextBrushName.Dispose()
+        stbTextBrushURL.Dispose()
 
         ' Draw key box and key text
         DrawKeyBox(g)
@@ -702,7 +707,7 @@ Partial Public Class Network
 
         ' Bring up the colour dialog
         cdgColor.AnyColor = False
-        If cdgColor.ShowDialog Then
+        If cdgColor.ShowDialog = DialogResult.OK Then
 
 
             ' Set the colour of the selected nodes
@@ -731,7 +736,7 @@ Partial Public Class Network
 
         Dim iNode As Int32
 
-        If fdgFont.ShowDialog Then
+        If fdgFont.ShowDialog = DialogResult.OK Then
             For iNode = 1 To igNodeCount + igInformationalNodes
                 If bgNodeSelected(iNode) Then
                     fngNodeFont(iNode) = fdgFont.Font
@@ -745,10 +750,11 @@ Partial Public Class Network
 
         'Change the default font to the one selected using the font dialog
 
-        fdgFont.ShowDialog() 'Change font
-        ' Only nodes whose own font is Nothing follow the default. Nodes given a font keep it.
-        fntgDefaultFont = fdgFont.Font
-        Me.Invalidate()
+        If fdgFont.ShowDialog() = DialogResult.OK Then 'Change font
+            ' Only nodes whose own font is Nothing follow the default. Nodes given a font keep it.
+            fntgDefaultFont = fdgFont.Font
+            Me.Invalidate()
+        End If
 
     End Sub
 
