@@ -87,7 +87,9 @@ Partial Public Class Network
 	End Sub
 
 	Private Sub mnuDownloadSelectedNodes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDownloadSelectedNodes.Click
-		Dim iMaxDepth As Int32 = CInt(InputBox("Enter maximum depth of crawl (1=follow just links from nodes, 2=also follow links from pages linked to by selected nodes, etc. Please don't try n>3!", , "1"))
+		Dim sMaxDepth As String = InputBox("Enter maximum depth of crawl (1=follow just links from nodes, 2=also follow links from pages linked to by selected nodes, etc. Please don't try n>3!", , "1")
+		If sMaxDepth = "" Then Exit Sub
+		Dim iMaxDepth As Int32 = CInt(sMaxDepth)
 		Dim sURLMatchText As String = InputBox("Enter string of text that *URLs* must match to be crawled, or leave blank to include all URLs")
 		Dim sPageMatchText As String = InputBox("Enter string of text that *PAGES* must match to be crawled, or leave blank to include all pages")
 		DownloadSelectedNodes(iMaxDepth, sURLMatchText, sPageMatchText)
@@ -165,6 +167,7 @@ Partial Public Class Network
 		Dim i As Int32
 		Dim j As Int32
 		Dim iOldURLCount As Int32
+		Dim iNode As Int32
 		Dim iSourceNodeID() As Int32
 		ReDim iSourceNodeID(iURLsMax)
 
@@ -203,11 +206,18 @@ Partial Public Class Network
 
 							iURLsLevel(iURLsCount) = iURLsLevel(i) + 1
 							iSourceNodeID(iURLsCount) = iURLsNodeID(i)
-							Call AddLinkedNode(iURLsNodeID(i), s_MakeCanonicalURL(zPARSEURL.s_GetPartialURL(WebDownload.sgLink(j))))
-							' The new trie entry is tied to the last node in the network, which is
-							' the node AddLinkedNode appends when the name is new; later links
+							Dim sLinkName As String = s_MakeCanonicalURL(zPARSEURL.s_GetPartialURL(WebDownload.sgLink(j)))
+							Call AddLinkedNode(iURLsNodeID(i), sLinkName)
+							' The new trie entry is tied to the node whose name matches the link,
+							' whether AddLinkedNode appended it or it already existed; later links
 							' found on that page become arrows from this node.
-							iURLsNodeID(iURLsCount) = igNodeCount
+							iURLsNodeID(iURLsCount) = 0
+							For iNode = 1 To igNodeCount
+								If sgNodeName(iNode) = sLinkName Then
+									iURLsNodeID(iURLsCount) = iNode
+									Exit For
+								End If
+							Next iNode
 
 						End If
 					Next j
@@ -550,10 +560,10 @@ Partial Public Class Network
 		dStretchX = Val(InputBox("Enter factor to stretch in the x direction, 1 for no stretch, or -1 to cancel", , "-1"))
 		dStretchY = Val(InputBox("Enter factor to stretch in the y direction, 1 for no stretch, or -1 to cancel", , "-1"))
 
-		' 1000 marks "not yet set"; iMinX still being 1000 after the scan is taken to mean no node
-		' was selected.
-		iMinX = 1000
-		iMinY = 1000
+		' Int32.MaxValue marks "not yet set"; iMinX still being Int32.MaxValue after the scan is
+		' taken to mean no node was selected.
+		iMinX = Int32.MaxValue
+		iMinY = Int32.MaxValue
 
 		' X must stretch by a positive factor, while a Y factor of 0 flattens the selection onto
 		' one line.
@@ -567,7 +577,7 @@ Partial Public Class Network
 				End If
 			Next iNode
 
-			If iMinX = 1000 Then Exit Sub 'No nodes selected
+			If iMinX = Int32.MaxValue Then Exit Sub 'No nodes selected
 
 			If iMinX + dStretchX * (iMaxX - iMinX) > Me.Width - 50 Then
 				If MsgBox("The x coordinate of at least one point will cause it to be stretched off the screen! Are you sure you want to continue?", vbYesNoCancel, (iMinX + dStretchX * (iMaxX - iMinX)).ToString & "=new height: Screen height=" & (Me.Width - 50).ToString) <> vbYes Then
@@ -581,7 +591,7 @@ Partial Public Class Network
 				End If
 			End If
 
-			For iNode = 1 To igNodeCount
+			For iNode = 1 To igNodeCount + igInformationalNodes
 				If bgNodeSelected(iNode) Then
 					' Nodes are stretched away from the selection's top-left corner; for example,
 					' with min X 100 and factor 1.5, a node at 300 moves to 400.
@@ -689,6 +699,7 @@ Partial Public Class Network
 							iNodeCount += 1
 							If iNodeCount > igNodeCount Then
 								MsgBox("More nodes in partition than in network! Giving up!")
+								readFile.Close()
 								Exit Sub
 							End If
 							iNodePartition(iNodeCount) = iPartitionBand
@@ -707,7 +718,7 @@ Partial Public Class Network
 				If iPartitionCount <= 1 Then
 					MsgBox("Less than 2 partitions, nothing to do!")
 
-				ElseIf iPartitionCount = 1 AndAlso MsgBox("There are 2 partitions - do you wish to use shapes instead of colours?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+				ElseIf iPartitionCount = 2 AndAlso MsgBox("There are 2 partitions - do you wish to use shapes instead of colours?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
 					ShapeNodes(iNodePartition, iPartitionCount)
 				ElseIf MsgBox("Do you wish to colour the edges of the nodes instead of the centres?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
 					ColourNodeBoundaries(iNodePartition, iPartitionCount)
