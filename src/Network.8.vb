@@ -355,6 +355,7 @@ Partial Public Class Network
         If igInformationalNodes > 1 OrElse (igInformationalNodes = 1 AndAlso Not bgUseTitle) Then
             If MsgBox("This will override the current key. Continue anyway?", MsgBoxStyle.YesNoCancel) <> MsgBoxResult.Yes Then Exit Sub
         End If
+        If bgUseTitle Then igInformationalNodes = 1 Else igInformationalNodes = 0
         AddKey(False)
         Invalidate()
     End Sub
@@ -403,7 +404,8 @@ Partial Public Class Network
     Private Sub mnuEditKeyEntry_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEditKeyEntry.Click
         Try
             Dim iKeyEntry As Int32
-            iKeyEntry = Val(InputBox("Enter key entry number to edit", "1"))
+            iKeyEntry = Val(InputBox("Enter key entry number to edit", , "1"))
+            If iKeyEntry < 1 Then Exit Sub
             If bgUseTitle Then
                 ' Key entry numbers start at 1 after the title, so with 10 nodes and a title,
                 ' entry 2 is node 13.
@@ -433,7 +435,7 @@ Partial Public Class Network
         Else
             s = igNodeCount + 1
         End If
-        f = s + igInformationalNodes
+        f = igNodeCount + igInformationalNodes
 
         For n = s To f
             igNodeX(n) += iRight
@@ -462,7 +464,7 @@ Partial Public Class Network
         Else
             s = igNodeCount + 1
         End If
-        f = s + igInformationalNodes
+        f = igNodeCount + igInformationalNodes
 
         For n = s To f
             fgNodeSize(n) += fChange
@@ -483,7 +485,7 @@ Partial Public Class Network
         f = s + 1
         ' Each later entry takes the first entry's X and sits 20 pixels below the one before, the
         ' same spacing AddKey uses.
-        For n = f To s + igInformationalNodes
+        For n = f To igNodeCount + igInformationalNodes
             igNodeX(n) = igNodeX(s)
             igNodeY(n) = igNodeY(n - 1) + 20
         Next n
