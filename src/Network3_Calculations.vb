@@ -499,7 +499,7 @@ Partial Public Class Network
     Private Sub mnuReplaceURLsWithTLDs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuReplaceURLsWithTLDs.Click
         Dim iSiteType As Integer
 
-        iSiteType = CInt(InputBox("What do you want to replace URL with? TLD=4 (e.g., .uk), STLD=3 (e.g., .ac.uk), Site=2 (e.g., uni.example), Domain=1 (e.g., www.uni.example), cancel=0, ", "Automatic node colouring", "0"))
+        If Not Integer.TryParse(InputBox("What do you want to replace URL with? TLD=4 (e.g., .uk), STLD=3 (e.g., .ac.uk), Site=2 (e.g., uni.example), Domain=1 (e.g., www.uni.example), cancel=0, ", "Automatic node colouring", "0"), iSiteType) Then Exit Sub
 
         Select Case MsgBox("Replace URLs in Names rather than URLs?", MsgBoxStyle.YesNoCancel)
             Case MsgBoxResult.Yes
@@ -562,7 +562,7 @@ Partial Public Class Network
                 If bUseNodeNames Then
                     sgNodeName(iNode) = s_NodeURLOnly(iNode) & ControlChars.Tab & TLDs.s_NameTLD(sName)
                 Else
-                    sgNodeName(iNode) = ControlChars.Tab & TLDs.s_NameTLD(sName)
+                    sgNodeName(iNode) = TLDs.s_NameTLD(sName) & ControlChars.Tab & s_NodeNameOnly(iNode)
                 End If
             End If
         Next
@@ -588,9 +588,10 @@ Partial Public Class Network
             iFirstInformationalNode = igNodeCount + 1 'So get the first location node after the source node
         End If
 
-        ' Only the informational nodes stored after the igNodeCount ordinary nodes are renamed,
-        ' using their name half. sgNodeName must extend to igNodeCount + igInformationalNodes.
-        Call ReplaceTLDsWithNames(igNodeCount + 1, igNodeCount + igInformationalNodes, True)
+        ' Only the informational nodes stored after the igNodeCount ordinary nodes (and after the
+        ' title node, if used) are renamed, using their name half. sgNodeName must extend to
+        ' igNodeCount + igInformationalNodes.
+        Call ReplaceTLDsWithNames(iFirstInformationalNode, igNodeCount + igInformationalNodes, True)
         Invalidate()
 
     End Sub
