@@ -377,7 +377,7 @@ Partial Public Class Network
 
     Private Sub hsbKModifier_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles hsbKModifier.Scroll
         ' Example: a scroll value of 2500 shows as 0.25.
-        txtFRvalue.Text = hsbKModifier.Value / 10000
+        txtFRvalue.Text = e.NewValue / 10000
     End Sub
 
 #End Region
@@ -604,17 +604,17 @@ Partial Public Class Network
         If bShowMessage Then MsgBox("Dots per inch horizontal (X) " & grf.DpiX & vbNewLine & _
                                     "Form Width (dots) " & Me.Width & ", Form Width (inches) = " & Me.Width / grf.DpiX & vbNewLine & _
                                     "Dots per inch vertical (y) " & grf.DpiY & vbNewLine & _
-                                    "Form Height (dots) " & Me.Height & ", Form Height (inches) = " & Me.Height / grf.DpiX & vbNewLine & vbNewLine & _
+                                    "Form Height (dots) " & Me.Height & ", Form Height (inches) = " & Me.Height / grf.DpiY & vbNewLine & vbNewLine & _
                                     "Min x (dots) " & iMinX & ", Min x (inches) = " & iMinX / grf.DpiX & vbNewLine & _
                                     "Max x (dots) " & iMaxX & ", Max x (inches) = " & iMaxX / grf.DpiX & vbNewLine & _
-                                    "Min y (dots) " & iMinY & ", Min y (inches) = " & iMinY / grf.DpiX & vbNewLine & _
-                                    "Max y (dots) " & iMaxY & ", Max y (inches) = " & iMaxY / grf.DpiX & vbNewLine & vbNewLine & _
+                                    "Min y (dots) " & iMinY & ", Min y (inches) = " & iMinY / grf.DpiY & vbNewLine & _
+                                    "Max y (dots) " & iMaxY & ", Max y (inches) = " & iMaxY / grf.DpiY & vbNewLine & vbNewLine & _
                                     "Actual min and max drawn on screen:" & vbNewLine & _
                                     "x: " & igMinDrawnX.ToString & "-" & igMaxDrawnX.ToString & " pix (" & (igMaxDrawnX - igMinDrawnX).ToString & ")" & vbNewLine & _
                                     "y: " & igMinDrawnY.ToString & "-" & igMaxDrawnY.ToString & " pix (" & (igMaxDrawnY - igMinDrawnY).ToString & ")" & vbNewLine & _
                                     "x: " & (igMinDrawnX / grf.DpiX).ToString & "-" & (igMaxDrawnX / grf.DpiX).ToString & " in (" & ((igMaxDrawnX - igMinDrawnX) / grf.DpiX).ToString & " wide)" & vbNewLine & _
-                                    "y: " & (igMinDrawnY / grf.DpiX).ToString & "-" & (igMaxDrawnY / grf.DpiX).ToString & " in (" & ((igMaxDrawnY - igMinDrawnY) / grf.DpiX).ToString & " high)")
-        ' Disposed only after the message, which reads DpiX from it.
+                                    "y: " & (igMinDrawnY / grf.DpiY).ToString & "-" & (igMaxDrawnY / grf.DpiY).ToString & " in (" & ((igMaxDrawnY - igMinDrawnY) / grf.DpiY).ToString & " high)")
+        ' Disposed only after the message, which reads DpiX and DpiY from it.
         grf.Dispose()
 
         'Send out results
