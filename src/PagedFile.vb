@@ -28,7 +28,7 @@ Public Class PagedFile
     Public igXValuesEnd() As Integer
     Public igXValues() As Integer
 
-    Public igBytesPerInteger As Integer = IntPtr.Size
+    Public igBytesPerInteger As Integer = 4
 
 
     Public Sub PrintPages(ByRef swOutput As StreamWriter)
@@ -59,15 +59,18 @@ Public Class PagedFile
     Public Sub PrintPageObject(ByRef sFilename As String)
 
         Dim swOutput As StreamWriter = New StreamWriter(sFilename)
-        swOutput.WriteLine("Y pages count: " & igYPagesCount)
-        swOutput.WriteLine("X values upper bound: " & UBound(igXValues))
-        swOutput.WriteLine()
-        Dim iY As Integer
-        For iY = 1 To igYPagesCount
-            swOutput.WriteLine(iY & " Y: " & igYValues(iY) & ", x range: " & igXValuesStart(iY) & "-" & igXValuesEnd(iY))
-        Next iY
-        PrintPages(swOutput)
-        swOutput.Close()
+        Try
+            swOutput.WriteLine("Y pages count: " & igYPagesCount)
+            swOutput.WriteLine("X values upper bound: " & UBound(igXValues))
+            swOutput.WriteLine()
+            Dim iY As Integer
+            For iY = 1 To igYPagesCount
+                swOutput.WriteLine(iY & " Y: " & igYValues(iY) & ", x range: " & igXValuesStart(iY) & "-" & igXValuesEnd(iY))
+            Next iY
+            PrintPages(swOutput)
+        Finally
+            swOutput.Close()
+        End Try
 
     End Sub
 
