@@ -336,16 +336,16 @@ Module Reddit
 
             ' The text column falls back in order: comment body, self-post text, post title, then
             ' link title.
-            sText = s_GetTextInMiddle(sJson, """body"": """, """", iStartPosition, iNextPosition)
+            sText = s_GetJsonStringInMiddle(sJson, """body"": """, iStartPosition, iNextPosition)
 
             If sText = "" Then
-                sText = s_GetTextInMiddle(sJson, """selftext"": """, """", iStartPosition, iNextPosition)
+                sText = s_GetJsonStringInMiddle(sJson, """selftext"": """, iStartPosition, iNextPosition)
             End If
             If sText = "" Then
-                sText = s_GetTextInMiddle(sJson, """title"": """, """", iStartPosition, iNextPosition)
+                sText = s_GetJsonStringInMiddle(sJson, """title"": """, iStartPosition, iNextPosition)
             End If
             If sText = "" Then
-                sText = s_GetTextInMiddle(sJson, """link_title"": """, """", iStartPosition, iNextPosition)
+                sText = s_GetJsonStringInMiddle(sJson, """link_title"": """, iStartPosition, iNextPosition)
             End If
             ' The JSON escape \n (two characters) is replaced by a space so each item stays on one
             ' row of the tab file.
@@ -367,6 +367,23 @@ Module Reddit
         Loop
 
     End Sub
+
+    Private Function s_GetJsonStringInMiddle(ByRef sJson As String, ByVal sStartText As String, ByVal iStart As Integer, ByVal iEnd As Integer) As String
+        Dim iPos As Integer = sJson.IndexOf(sStartText, iStart)
+        If iPos < 0 OrElse iPos >= iEnd Then Return ""
+        iPos += sStartText.Length
+        Dim iEndPos As Integer = iPos
+        Do While iEndPos < iEnd
+            If sJson.Chars(iEndPos) = "\"c Then
+                iEndPos += 2
+            ElseIf sJson.Chars(iEndPos) = """"c Then
+                Return sJson.Substring(iPos, iEndPos - iPos)
+            Else
+                iEndPos += 1
+            End If
+        Loop
+        Return ""
+    End Function
 
     Public Sub InitiatePushShiftRedditCommentDownloadedFileParsingLOng(ByRef sFilename As String, ByRef swOut As StreamWriter)
 
@@ -428,7 +445,7 @@ Module Reddit
                     dCurrentDate = dLastDate 'use the date of the previous tweet, because this one cannot be retrieved for some reason
                 End Try
 
-                sBody = s_GetTextInMiddle(sLine, """body"":""", """")
+                sBody = s_GetJsonStringInMiddle(sLine, """body"":""", 0, sLine.Length)
                 If sBody.IndexOf("\n") >= 0 Then sBody = sBody.Replace("\n", " ")
 
                 sSubreddit = s_GetTextInMiddle(sLine, """subreddit"":""", """")
@@ -532,7 +549,7 @@ Module Reddit
                 Catch ex As Exception
                     dCurrentDate = dLastDate 'use the date of the previous tweet, because this one cannot be retrieved for some reason
                 End Try
-                sBody = s_GetTextInMiddle(sLine, """body"":""", """")
+                sBody = s_GetJsonStringInMiddle(sLine, """body"":""", 0, sLine.Length)
                 If sBody.IndexOf("\n") >= 0 Then sBody = sBody.Replace("\n", " ")  'there are almost 400 of these in the file I was working on once (excluding vBlank lines).
 
                 sSubreddit = s_GetTextInMiddle(sLine, """subreddit"":""", """")
@@ -707,13 +724,13 @@ Module Reddit
         oNewWebRequest.Method = "POST"
         oNewWebRequest.ContentLength = arrData.Length
         oNewWebRequest.ContentType = "application/x-www-form-urlencoded"
-        ' Send the data string to the resource by writing it to the Stream 
-        Dim oDataStream As Stream = oNewWebRequest.GetRequestStream()
-        oDataStream.Write(arrData, 0, arrData.Length)
-        oDataStream.Close()
-
-        ' Get the response to the request and read it as a string
         Try
+            ' Send the data string to the resource by writing it to the Stream 
+            Dim oDataStream As Stream = oNewWebRequest.GetRequestStream()
+            oDataStream.Write(arrData, 0, arrData.Length)
+            oDataStream.Close()
+
+            ' Get the response to the request and read it as a string
             Dim oWebResponse As System.Net.WebResponse = oNewWebRequest.GetResponse()
             Dim oResponseStream As Stream = oWebResponse.GetResponseStream()
             Dim oEncode As System.Text.Encoding = System.Text.Encoding.GetEncoding("utf-8")
