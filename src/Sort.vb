@@ -666,15 +666,18 @@ Module Sort
         ' This uses fixed file numbers 1 and 2. FileOpen throws if either number is already
         ' open elsewhere.
         FileOpen(1, sInputFile, OpenMode.Input)         'Open file for input.
-        iRowString = 0
-        Do While Not EOF(1)      'Loop until end of file.
-            sRowString = LineInput(1)
-            If sRowString <> "" Then
-                iRowString += 1
-                sRows(iRowString) = sRowString
-            End If
-        Loop
-        FileClose(1)            'Close file.
+        Try
+            iRowString = 0
+            Do While Not EOF(1)      'Loop until end of file.
+                sRowString = LineInput(1)
+                If sRowString <> "" Then
+                    iRowString += 1
+                    sRows(iRowString) = sRowString
+                End If
+            Loop
+        Finally
+            FileClose(1)            'Close file.
+        End Try
         QuickSortStrings(sRows, 1, iRowString)
         FileOpen(2, sOutputFile, OpenMode.Output)
         For i = 1 To iRowString
@@ -855,7 +858,7 @@ Module Sort
             End If
         Next i
         If bDuplicates Then
-            fSum = fSum / (r - iStartDuplicates + 1)
+            fSum = (fSum + fRanks(iIndexArray(r))) / (r - iStartDuplicates + 1)
             For j = iStartDuplicates To r
                 fRanks(iIndexArray(j)) = fSum
             Next j
