@@ -203,7 +203,7 @@ Module Stats
     ''' </summary>
     Private Function f_IgfKM_log(ByVal fS As Double, ByVal fZ As Double) As Double
 
-        Const ITMAX As Int32 = 199
+        Dim ITMAX As Int32 = 199 + CInt(Math.Min(2 * fZ, Int32.MaxValue - 199))
 
         Dim fCumSum As Double = 1
         Dim fSum As Double = 0
@@ -225,7 +225,7 @@ Module Stats
             V = Math.Exp(fSum - KahanFix)
 
             ' If a term overflows, the partial sum is returned as it stands. The loop also stops
-            ' after 200 terms.
+            ' after a number of terms that grows with fZ.
             If Double.IsInfinity(V) Then
                 Return fCumSum
             End If
@@ -624,7 +624,7 @@ Module Stats
 
     End Function
     ''' <summary>
-    ''' The fourth central moment averaged over n, divided by (SD × (n − 1)/n)^4. Fewer than 2
+    ''' The fourth central moment averaged over n, divided by SD^4 × ((n − 1)/n)². Fewer than 2
     ''' elements give 0, and a zero SD gives NaN.
     ''' </summary>
     Public Function f_SampleKurtosis(ByRef fArr() As Double, ByRef fMean As Double, ByRef fStandardDeviation As Double, ByVal iArrFirst As Int32, ByVal iArrLast As Int32) As Double
@@ -640,7 +640,7 @@ Module Stats
             f_SampleKurtosis += (fArr(I) - fMean) ^ 4
         Next I
         f_SampleKurtosis /= [iN]
-        Return f_SampleKurtosis / (((fStandardDeviation * ([iN] - 1)) / [iN]) ^ 4)
+        Return f_SampleKurtosis / ((fStandardDeviation ^ 4) * ((([iN] - 1) / [iN]) ^ 2))
 
     End Function
     ''' <summary>
@@ -2177,7 +2177,7 @@ NextLine:
                     bNonBlank(iLineCount) = False
                 End If
 
-                If Not iSplitCol < 0 Then
+                If Not iSplitCol < 0 AndAlso iSplitCol <= UBound(sLine) Then
                     '******************* get split bit of sThisLine()
                     If Not sSplitDelimiterUseTextAfter = "" Then
                         ' Only the text after the last delimiter is kept, and exactly one
@@ -2253,7 +2253,7 @@ NextLine:
                 ' Rows whose split was never set keep 0, which this loop, starting at split 1,
                 ' never matches.
                 For iLineCount = 1 To iL
-                    If iSplit(iLineCount) = iSplitMark Then
+                    If iSplit(iLineCount) = iSplitMark AndAlso Not d(c, iLineCount) = iMissingVal Then
                         If bNonBlank(iLineCount) Then
                             iNonBlankSktCount += 1
                             TempNonBlank(iNonBlankSktCount) = d(c, iLineCount) 'net
@@ -2664,7 +2664,7 @@ NextLine:
                     Else
                         If UBound(sb) >= 2 AndAlso Not sb(1) = "" Then
                             sSecondVar = sb(1)
-                            sMean = sb(4)
+                            If UBound(sb) >= 4 Then sMean = sb(4) Else sMean = ""
                         End If
                     End If
 
@@ -2817,7 +2817,7 @@ NextLine:
         iDatesCount = 0
         Dim I As Int32
         For I = 0 To UBound(sSp)
-            If sSp(I).LastIndexOf("-16") = sSp(I).Length - 3 OrElse sSp(I).LastIndexOf("-17") = sSp(I).Length - 3 Then
+            If sSp(I).EndsWith("-16", StringComparison.Ordinal) OrElse sSp(I).EndsWith("-17", StringComparison.Ordinal) Then
                 iSelVar(I) = True
                 iDatesCount += 1
                 sDates(iDatesCount) = sSp(I)
