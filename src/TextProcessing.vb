@@ -268,11 +268,11 @@ Module TextProcessing
 
     ''' <summary>
     ''' sColList is comma-separated. iColList is filled from index 1, so the last listed column is
-    ''' at iColListUbound + 1, and only that column is checked against the line length. Example:
-    ''' "3,1,5" with subtraction gives 2,0,4 and needs at least 5 parts.
+    ''' at iColListUbound + 1, and the largest listed column is checked against the line length.
+    ''' Example: "3,1,5" with subtraction gives 2,0,4 and needs at least 5 parts.
     ''' </summary>
     Public Function i_ExtractColsFomFile(ByRef sSourceFile As String, sColList As String, ByRef sTargetFile As String, Optional bSubtract1FromCols As Boolean = False) As Integer
-        'returns lines not printed, because not long enough, assuming every line is supposed to be as long as the last col
+        'returns lines not printed, because not long enough, assuming every line is supposed to be as long as the largest col
 
         Dim iCounter As Integer
         Dim sLine As String
@@ -280,6 +280,7 @@ Module TextProcessing
         Dim sColListParts As String() = sColList.Split(",")
         Dim iColListUbound As Integer = sColListParts.GetUpperBound(0)
         Dim iLinesNotPrinted As Integer
+        Dim iMaxCol As Integer
         Dim iColList(iColListUbound + 1) As Integer
         Dim SR As System.IO.StreamReader
         Dim SW As System.IO.StreamWriter
@@ -290,6 +291,7 @@ Module TextProcessing
             If bSubtract1FromCols Then
                 iColList(iCounter) -= 1
             End If
+            If iColList(iCounter) > iMaxCol Then iMaxCol = iColList(iCounter)
         Next iCounter
 
         SR = New System.IO.StreamReader(sSourceFile)
@@ -300,7 +302,7 @@ Module TextProcessing
             ' Empty lines are skipped without being counted in the return value.
             If sLine <> "" Then
                 sLineParts = sLine.Split(vbTab)
-                If sLineParts.GetUpperBound(0) >= iColList(iColListUbound + 1) Then
+                If sLineParts.GetUpperBound(0) >= iMaxCol Then
                     For iCounter = 1 To iColListUbound
                         SW.Write(sLineParts(iColList(iCounter)) & vbTab)
                     Next iCounter
@@ -361,34 +363,34 @@ Module TextProcessing
 
         sLine = SR.ReadLine
         While Not sLine Is Nothing And iWordCount < iWords
-            If sLine.IndexOf(ChrW(34)) > 0 Then
+            If sLine.IndexOf(ChrW(34)) >= 0 Then
                 sLine = sLine.Replace(ChrW(34), " ")
             End If
-            If sLine.IndexOf(".") > 0 Then
+            If sLine.IndexOf(".") >= 0 Then
                 sLine = sLine.Replace(".", " ")
             End If
-            If sLine.IndexOf(",") > 0 Then
+            If sLine.IndexOf(",") >= 0 Then
                 sLine = sLine.Replace(",", " ")
             End If
-            If sLine.IndexOf("(") > 0 Then
+            If sLine.IndexOf("(") >= 0 Then
                 sLine = sLine.Replace("(", " ")
             End If
-            If sLine.IndexOf(")") > 0 Then
+            If sLine.IndexOf(")") >= 0 Then
                 sLine = sLine.Replace(")", " ")
             End If
-            If sLine.IndexOf(":") > 0 Then
+            If sLine.IndexOf(":") >= 0 Then
                 sLine = sLine.Replace(":", " ")
             End If
-            If sLine.IndexOf(";") > 0 Then
+            If sLine.IndexOf(";") >= 0 Then
                 sLine = sLine.Replace(";", " ")
             End If
-            If sLine.IndexOf("?") > 0 Then
+            If sLine.IndexOf("?") >= 0 Then
                 sLine = sLine.Replace("?", " ")
             End If
-            If sLine.IndexOf("!") > 0 Then
+            If sLine.IndexOf("!") >= 0 Then
                 sLine = sLine.Replace("!", " ")
             End If
-            If sLine.IndexOf(vbTab) > 0 Then
+            If sLine.IndexOf(vbTab) >= 0 Then
                 sLine = sLine.Replace(vbTab, " ")
             End If
             sWords = sLine.Split(" ")
@@ -400,6 +402,7 @@ Module TextProcessing
                         If iWordCount = 0 Then
                             sFirstWords = sWords(iWordPtr)
                             iWordCount = 1
+                            If iWordCount = iWords Then Exit While
                         Else
                             sFirstWords &= " " & sWords(iWordPtr)
                             iWordCount += 1
@@ -815,7 +818,7 @@ Module TextProcessing
 
         For iFilePtr = 0 To UBound(sFilenameList)
             For iColPtr = 0 To UBound(sColParts)
-                SW.Write(modSiteNameExtractionAndSiteADMs.s_ChopFileNameExtension(modBasicFileOperations.s_GetFileNameOfFile(sFilenameList(iFilePtr).Replace(sTextToRemoveFromFilenames, "")) & "_" & sColParts(iColPtr) & vbTab))
+                SW.Write(modSiteNameExtractionAndSiteADMs.s_ChopFileNameExtension(modBasicFileOperations.s_GetFileNameOfFile(If(sTextToRemoveFromFilenames = "", sFilenameList(iFilePtr), sFilenameList(iFilePtr).Replace(sTextToRemoveFromFilenames, ""))) & "_" & sColParts(iColPtr) & vbTab))
             Next
         Next
         SW.WriteLine()
@@ -1203,7 +1206,7 @@ Module TextProcessing
                                 iIndex = Trie.i_GetTriePositionForStringAndRecordCount(sLineCellParts(iPtr), 1, sTrieWord, iTriePtr, iTrieOrderOfEncounter, iTrieLessPtr, iNonDuplicateCount)
                                 ' Val returns 0 for non-numeric text, so such lines add to Lines
                                 ' but not to the total.
-                                iTrieFrequencyTotal(iIndex) += Val(sLineParts(iFreqCol))
+                                If UBound(sLineParts) >= iFreqCol Then iTrieFrequencyTotal(iIndex) += Val(sLineParts(iFreqCol))
                             End If
                         Next
                     End If
@@ -1363,6 +1366,7 @@ Module TextProcessing
                 sLine = SR.ReadLine
                 sLine = SR.ReadLine
                 sLine = SR.ReadLine
+                If sLine Is Nothing Then Exit While
             End If
             ' A line containing "<" is treated as markup: it is not added, and it ends any
             ' sentence in progress.
@@ -1503,7 +1507,7 @@ Module TextProcessing
         End If
 
         Dim iLength As Integer
-        If (sText.IndexOf(vbTab) > 0) Then
+        If (sText.IndexOf(vbTab) >= 0) Then
             sText = sText.Replace(vbTab, " ")
         End If
         Do Until sText.IndexOf("        ") < 0
@@ -2360,7 +2364,7 @@ Module TextProcessing
                     sWord = Left(sWord, InStr(sWord, "&#160;") - 1)
                 End If
                 If InStr(sWord, "&gt;") > 0 Then
-                    sWord = Mid(sWord, InStrRev(sWord, "&gt;") + 1)
+                    sWord = Mid(sWord, InStrRev(sWord, "&gt;") + 4)
                 End If
             End If
         End If
