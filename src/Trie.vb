@@ -336,7 +336,10 @@ Module Trie
         Dim iIndex As Integer
 
         ' The root is created only for a positive frequency, matching the insert rule below.
-        If iLastElement = 0 And iFrequency > 0 Then
+        If iLastElement = 0 Then
+            If iFrequency <= 0 Then
+                Return (0)
+            End If
             iLastElement = 1
             sArray(iLastElement) = sText
             iCountArray(iLastElement) = iFrequency
