@@ -103,9 +103,9 @@ Public Class WebDownload
         While iTag > 0
             sArgName = zPARSEURL.s_GetTagArgument(iTag, sHTML)
             If sArgName = sName Or sArgName = "DC." + sName Then
-                ' CONTENT is searched from just after the previous NAME match rather than from
+                ' CONTENT is searched from the "<" that opens the matching tag rather than from
                 ' iTag, so a CONTENT written before NAME in the same tag is still reached.
-                Return zPARSEURL.s_FindTagArgument(sHTML, iStart, "META", "CONTENT")
+                Return zPARSEURL.s_FindTagArgument(sHTML, InStrRev(sHTML, "<", iTag), "META", "CONTENT")
             End If
 
             iStart = iTag + 1
@@ -574,7 +574,7 @@ Public Class WebDownload
                 If igPageUsesHTMLBaseCommand Then
                     ' the page includes <base> tag so add this path to the URL
                     If Mid(sURL, 1, 1) = "/" Then
-                        sURL = sgBaseURL & Mid(sURL, 2)
+                        sURL = "http://" & zPARSEURL.s_GetHostFromURL(sgBaseURL) & sURL
                     Else
                         sURL = sgBaseURL & sURL
                     End If
@@ -618,8 +618,8 @@ Public Class WebDownload
 
         If LinkCount < MAX_LINKS Then
             LinkCount = LinkCount + 1
+            sgLink(LinkCount) = sURL
         End If
-        sgLink(LinkCount) = sURL
 
         ' Each parent path from s_DownDirectory is also listed until it returns "". The walk stops
         ' at the first parent already listed, leaving that parent's own parents unchecked.
@@ -641,8 +641,8 @@ Public Class WebDownload
 
                 If LinkCount < MAX_LINKS Then
                     LinkCount = LinkCount + 1
+                    sgLink(LinkCount) = sAugmentedURL
                 End If
-                sgLink(LinkCount) = sAugmentedURL
 
                 sAugmentedURL = zPARSEURL.s_DownDirectory(sAugmentedURL)
             End While
