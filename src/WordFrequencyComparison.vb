@@ -275,7 +275,7 @@ Module WordFrequencyComparison
         End If
 
 
-        If iPruneCount > 1 Then
+        If iPruneCount > 0 Then
             'only bother doing anything if there are things to prune, also pruning zeros takes account of lists of length 1
             'prune zeros from array
             PruneZeroElementsOutOfArray(iWordID, iWordIDCount, False)
