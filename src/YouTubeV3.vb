@@ -540,6 +540,7 @@ Partial Module YouTubeV3
             End If
         Catch ex As Exception
             MsgBox("Can't open results files!", MsgBoxStyle.OkOnly, ex.Message)
+            srIn.Close()
             Exit Sub
         End Try
 
@@ -601,12 +602,13 @@ Partial Module YouTubeV3
             End If
         Catch ex As Exception
             MsgBox("Can't open results files!", MsgBoxStyle.OkOnly, ex.Message)
+            srIn.Close()
             Exit Sub
         End Try
 
         sChannelID = srIn.ReadLine
         Do While sChannelID IsNot Nothing
-            If iIDColumn > 0 Then
+            If iIDColumn >= 0 Then
                 saLine = sChannelID.Split(vbTab)
                 If saLine.Length > iIDColumn Then sChannelID = saLine(iIDColumn)
             End If
@@ -1196,7 +1198,7 @@ Partial Module YouTubeV3
         Dim iCount As Integer
         For iCount = 1 To igCommentCount
             Try
-                If swCommentFile IsNot Nothing Then swCommentFile.WriteLine(sRowStart & vbTab & sVideoID & vbTab & sgCommentID(iCount) & vbTab & sgCommentPublished(iCount) & vbTab & sgCommentUpdated(iCount) & vbTab & sgCommentTextDisplay(iCount) & vbTab & sgCommentAuthorName(iCount) & vbTab & sgCommentAuthorURI(iCount) & vbTab & sgCommentCanReply(iCount) & vbTab & sgCommentTotalReplyCount(iCount) & vbTab & sgCommentisPublic(iCount) & vbTab & sgCommentLikeCount(iCount) & vbTab & sgCommentVewerRating(iCount) & vbTab & igCommentIsReply(iCount) & sgCommentPosterInfo(iCount))
+                If swCommentFile IsNot Nothing Then swCommentFile.WriteLine(sRowStart & vbTab & sVideoID & vbTab & sgCommentID(iCount) & vbTab & sgCommentPublished(iCount) & vbTab & sgCommentUpdated(iCount) & vbTab & sgCommentTextDisplay(iCount) & vbTab & sgCommentAuthorName(iCount) & vbTab & sgCommentAuthorURI(iCount) & vbTab & sgCommentCanReply(iCount) & vbTab & sgCommentTotalReplyCount(iCount) & vbTab & sgCommentisPublic(iCount) & vbTab & sgCommentLikeCount(iCount) & vbTab & sgCommentVewerRating(iCount) & vbTab & igCommentIsReply(iCount) & vbTab & sgCommentPosterInfo(iCount))
             Catch ex As Exception
             End Try
         Next
@@ -1271,9 +1273,9 @@ Partial Module YouTubeV3
         ' Little awkward as also called from corrections in mutual links code
         If sYouTubeComment Is Nothing OrElse sYouTubeComment = "" Then Exit Sub
         ' In Visual Basic this literal is the six characters of the JSON escape, not the mark
-        ' itself, so dropping the last six characters removes it when it ends the text.
+        ' itself, so replacing that literal removes it wherever it appears.
         Dim iPtr As Integer = sYouTubeComment.LastIndexOf("\ufeff") 'Byte Order Mark marker - found in some comments (no idea why)
-        If iPtr > 0 Then sYouTubeComment = sYouTubeComment.Substring(0, sYouTubeComment.Length - 6) 'remove it if it shows up (Ticktok data)
+        If iPtr > 0 Then sYouTubeComment = sYouTubeComment.Replace("\ufeff", "") 'remove it if it shows up (Ticktok data)
         ' This is also a two-character literal, the escaped newline as sent in the JSON. Two
         ' spaces keep each comment on one tab-separated row.
         iPtr = sYouTubeComment.LastIndexOf("\n")
@@ -1431,6 +1433,27 @@ Partial Module YouTubeV3
         Do While sRow IsNot Nothing
             saRow = sRow.Split(vbTab)
             If UBound(saRow) >= iIsReplyCol Then
+                If iCommentCount >= UBound(sCommentID) Then
+                    Dim iNewCommentMax As Integer = UBound(sCommentID) * 2
+                    ReDim Preserve sCommentID(iNewCommentMax)
+                    ReDim Preserve dCommentDate(iNewCommentMax)
+                    ReDim Preserve sCommentVideoID(iNewCommentMax)
+                    ReDim Preserve bIsReply(iNewCommentMax)
+                    ReDim Preserve iCommentIDLessPtr(iNewCommentMax)
+                    ReDim Preserve iCommentIDMorePtr(iNewCommentMax)
+                    ReDim Preserve sCommentText(iNewCommentMax)
+                    ReDim Preserve iCommentAuthor(iNewCommentMax)
+                    ReDim Preserve iCommentLikes(iNewCommentMax)
+                    ReDim Preserve iCommentIsReplyToComment(iNewCommentMax)
+                End If
+                If iAuthorCount >= UBound(sAuthorUsername) Then
+                    Dim iNewAuthorMax As Integer = UBound(sAuthorUsername) * 2
+                    ReDim Preserve sAuthorUsername(iNewAuthorMax)
+                    ReDim Preserve sAuthorDisplayName(iNewAuthorMax)
+                    ReDim Preserve iAuthorUsernameLessPtr(iNewAuthorMax)
+                    ReDim Preserve iAuthorUsernameMorePtr(iNewAuthorMax)
+                    ReDim Preserve iAuthorComments(iNewAuthorMax)
+                End If
                 ' False adds the comment ID if new. A repeated ID returns the earlier position, so
                 ' its fields are overwritten by the later row.
                 iCommentID = i_GetTriePositionForString(saRow(iCommentIDCol), sCommentID, iCommentIDLessPtr, iCommentIDMorePtr, iCommentCount, False)
