@@ -47,12 +47,12 @@ Friend Class frmClassification
             For j = 0 To iKnownBlogs
                 ' The URL is tested first and then the feed name. The first keyword that hits puts
                 ' the feed in the blog file.
-                If InStr(sgFeedURL(i), sKnownBlogs(j)) > 0 Then
+                If sKnownBlogs(j) <> "" AndAlso InStr(sgFeedURL(i), sKnownBlogs(j)) > 0 Then
                     PrintLine(2, Format(i, "") & vbTab & sgFeedURL(i))
                     bFoundMatch = True
                     Exit For
                 Else
-                    If InStr(sgFeedName(i), sKnownBlogs(j)) > 0 Then
+                    If sKnownBlogs(j) <> "" AndAlso InStr(sgFeedName(i), sKnownBlogs(j)) > 0 Then
                         PrintLine(2, Format(i, "") & vbTab & sgFeedURL(i))
                         bFoundMatch = True
                         Exit For
@@ -370,7 +370,7 @@ Friend Class frmClassification
 
     Private Sub txtDomainNameList_Validating(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles txtDomainNameList.Validating
         Dim Cancel As Boolean = eventArgs.Cancel
-        Do While InStrRev(txtDomainNameList.Text, vbCrLf) = Len(txtDomainNameList.Text) - 2
+        Do While txtDomainNameList.Text.EndsWith(vbCrLf, StringComparison.Ordinal)
             txtDomainNameList.Text = txtDomainNameList.Text.Substring(0, txtDomainNameList.Text.Length - 2)
         Loop
         ' "other" is the value written when nothing matches, so it must be one of the declared
@@ -384,7 +384,7 @@ Friend Class frmClassification
 
     Private Sub txtFileNameExtension_Validating(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles txtFileNameExtension.Validating
         Dim Cancel As Boolean = eventArgs.Cancel
-        Do While InStrRev(txtFileNameExtension.Text, vbCrLf) = Len(txtFileNameExtension.Text) - 2
+        Do While txtFileNameExtension.Text.EndsWith(vbCrLf, StringComparison.Ordinal)
             txtFileNameExtension.Text = txtFileNameExtension.Text.Substring(0, txtFileNameExtension.Text.Length - 2)
         Loop
         ' "other" is the fallback extension, so the ARFF header must declare it.
@@ -408,8 +408,8 @@ Friend Class frmClassification
             txtFromFeedID.Text = Format(igFeedCount, "")
             Cancel = True
         ElseIf Val(txtFromFeedID.Text) < 1 Then
-            Call MsgBox("Error! The smallest miniumum feed ID allowed is: 0")
-            txtFromFeedID.Text = "0"
+            Call MsgBox("Error! The smallest miniumum feed ID allowed is: 1")
+            txtFromFeedID.Text = "1"
             Cancel = True
         End If
         eventArgs.Cancel = Cancel
@@ -422,8 +422,8 @@ Friend Class frmClassification
             txtToFeedID.Text = Format(igFeedCount, "")
             Cancel = True
         ElseIf Val(txtToFeedID.Text) < 1 Then
-            Call MsgBox("Error! The smallest maxiumum feed ID allowed is: 0")
-            txtToFeedID.Text = "0"
+            Call MsgBox("Error! The smallest maxiumum feed ID allowed is: 1")
+            txtToFeedID.Text = "1"
             Cancel = True
         End If
         eventArgs.Cancel = Cancel
