@@ -286,9 +286,9 @@ Partial Public Class frmDataCollection
         If (ofdOpenFileDialog.ShowDialog <> Windows.Forms.DialogResult.OK) Then Exit Sub
 
         sUsernameFile = sgRSSDataFolder & sgActiveProject & "UserNames.txt"
-        ' File.Copy without overwrite throws if UserNames.txt already exists in the project
+        ' File.Copy with overwrite replaces any UserNames.txt already in the project
         ' folder.
-        File.Copy(ofdOpenFileDialog.FileName, sUsernameFile)
+        File.Copy(ofdOpenFileDialog.FileName, sUsernameFile, True)
 
         sText = s_ReadWholeFile(ofdOpenFileDialog.FileName)
         sUserNames = sText.Split(vbCrLf)
