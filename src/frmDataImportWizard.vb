@@ -137,15 +137,15 @@ Public Class frmDataImportWizard
     Function s_GetTitleOfWebPage(ByRef sHTML As String) As String
         Dim sTitle As String = s_GetTextInMiddle(sHTML, "<title>", "</title>")
         If sTitle <> "" Then
-            ' "&amp;quot;" is replaced before "&amp", or it would first become "&;quot;" and no
+            ' "&amp;quot;" is replaced before "&amp;", or it would first become "&quot;" and no
             ' longer match; it ends as two apostrophes.
-            Return s_StripLfCrTab(sTitle.Trim.Replace("&amp;quot;", "''").Replace("&amp", "&").Replace("&#x27;", "'").Replace("&#039;", "'").Replace("&#34;", "'"))
+            Return s_StripLfCrTab(sTitle.Trim.Replace("&amp;quot;", "''").Replace("&amp;", "&").Replace("&#x27;", "'").Replace("&#039;", "'").Replace("&#34;", "'"))
         Else
             ' Uppercase tags are tried only when lowercase finds nothing; mixed-case tags give an
             ' empty title.
             sTitle = s_GetTextInMiddle(sHTML, "<TITLE>", "</TITLE>")
             If sTitle <> "" Then
-                Return s_StripLfCrTab(sTitle.Trim.Replace("&amp;quot;", "''").Replace("&amp", "&").Replace("&#x27;", "'").Replace("&#039;", "'").Replace("&#34;", "'"))
+                Return s_StripLfCrTab(sTitle.Trim.Replace("&amp;quot;", "''").Replace("&amp;", "&").Replace("&#x27;", "'").Replace("&#039;", "'").Replace("&#34;", "'"))
             Else
                 Return ""
             End If
@@ -173,7 +173,7 @@ Public Class frmDataImportWizard
     Function s_GetTextOfWebPage(ByRef sHTML As String) As String
         Dim sText As String = WebDownload.s_HTMLWithoutTags(sHTML)
         If sText <> "" Then
-            Return s_StripLfCrTab(sText.Trim.Replace("&amp;quot;", "''").Replace("&amp", "&").Replace("&#x27;", "'").Replace("&#039;", "'").Replace("&#34;", "'"))
+            Return s_StripLfCrTab(sText.Trim.Replace("&amp;quot;", "''").Replace("&amp;", "&").Replace("&#x27;", "'").Replace("&#039;", "'").Replace("&#34;", "'"))
         Else
             Return ""
         End If
@@ -183,9 +183,8 @@ Public Class frmDataImportWizard
     Private Sub cmdConvertTripAdvisorReviewsToMozdeh_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdConvertTripAdvisorReviewsToMozdeh.Click
         fbdFolderBrowser.SelectedPath = "E:\data\Avery"
         fbdFolderBrowser.Description = "Select folder containing ONLY Tripadvisor plain text files. Filenames used as labels"
-        ' Cancel runs End, which stops the whole application, not just this form; the same holds
-        ' for every End in this handler and in the crawl handler.
-        If fbdFolderBrowser.ShowDialog <> Windows.Forms.DialogResult.OK Then End
+        ' Cancel returns to the form; the End below stops the whole application, not just this form.
+        If fbdFolderBrowser.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
 
         Dim sTextFiles() As String = Directory.GetFiles(fbdFolderBrowser.SelectedPath, "*.txt")
         If UBound(sTextFiles) < 0 Then
@@ -200,7 +199,7 @@ Public Class frmDataImportWizard
         If IO.File.Exists(sSaveFile) Then
             sfdSaveFileDialog.FileName = sSaveFile
             sfdSaveFileDialog.Title = "Enter a name for the saved file"
-            If sfdSaveFileDialog.ShowDialog <> Windows.Forms.DialogResult.OK Then End
+            If sfdSaveFileDialog.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
             sSaveFile = sfdSaveFileDialog.FileName
         End If
         Dim sSaveFilePath As String = s_GetPathOfFile(sSaveFile)
@@ -224,9 +223,12 @@ Public Class frmDataImportWizard
 
     Public Sub ConvertTripAdvisorReviewsToTabDelimited(ByRef sFileNames() As String, ByRef sSaveFile As String)
         Dim sw As New StreamWriter(sSaveFile)
-        WriteReviewHeaderLine(sw)
-        TripAdvisorReviewsConvertToTabDelimited(sFileNames, sw)
-        sw.Close()
+        Try
+            WriteReviewHeaderLine(sw)
+            TripAdvisorReviewsConvertToTabDelimited(sFileNames, sw)
+        Finally
+            sw.Close()
+        End Try
     End Sub
 
     Private Sub TripAdvisorReviewsConvertToTabDelimited(ByRef sFileNames() As String, ByRef swOut As StreamWriter)
@@ -247,114 +249,117 @@ Public Class frmDataImportWizard
     Private Sub TripAdvisorReviewsConvertToTabDelimitedOneFile(ByRef sTextFilename As String, ByRef swOut As StreamWriter)
         Dim sIn As String, sReportedAuthor As String
         Dim sr As New StreamReader(sTextFilename)
-        ' ChrW(8220) is the left curly double quote, for titles copied with typographic quotes.
-        Dim cQuoter As String = ChrW(8220)
-        Dim sTitle As String, sDate As String
-        Dim sAuthor As String, sReviewText As String
-        ' Each file's name without extension becomes the Label of all its reviews.
-        Dim sLabel As String = s_GetFileNameOfFileWithoutExtension(sTextFilename)
-        Dim bFoundPublicationDate As Boolean = False
-        Dim bReadingTitle As Boolean = False
-        Dim bReadingReviewText As Boolean = False
-        Dim iHelpfulVotes As Integer
-        Dim iPos As Integer
-        sIn = sr.ReadLine
-        Do Until sIn Is Nothing
-            If sIn <> "" Then
-                If bFoundPublicationDate Then
-
-                    ' "Reviewed " is 9 characters long. Date.Parse follows the current culture,
-                    ' and a line it cannot parse throws FormatException, which nothing in this
-                    ' method catches.
-                    If sIn.IndexOf("Reviewed ") = 0 Then
-                        sIn = sIn.Substring(9)
-                        bFoundPublicationDate = False
-                        bReadingTitle = True
-                        bReadingReviewText = False
-                        iPos = sIn.IndexOf(" via ")
-                        If iPos > 0 Then sIn = sIn.Substring(0, iPos)
-                        Dim d As Date = Date.Parse(sIn)
-                        ' Month and day are zero-padded: month 3 and day 5 give "-03-05" after the
-                        ' year.
-                        sDate = d.Year & "-" & Format(d.Month, "00") & "-" & Format(d.Day, "00")
-
-                    ElseIf sIn.IndexOf(" helpful vote") >= 0 Then
-                        ' Example: "12 helpful votes" keeps "12", giving 12. Val stops at the
-                        ' first character it cannot read, so "1,234" gives 1.
-                        iPos = sIn.IndexOf(" ")
-                        sIn = sIn.Substring(0, iPos)
-                        iHelpfulVotes = Val(sIn)
-
-                    ElseIf sIn.IndexOf("""") = 0 Then
-                        ' Drops the first and last characters, so the closing quote is expected at
-                        ' the end of the line. A line holding only the quote character throws,
-                        ' because the length passed is negative.
-                        sTitle = sIn.Substring(1, sIn.Length - 2)
-
-                    ElseIf sIn.IndexOf(cQuoter) = 0 Then
-                        sTitle = sIn.Substring(1, sIn.Length - 2)
-
-                    End If
-
-                ElseIf bReadingTitle Then
-                    ' "Report" is matched at index 1, one character into the line. The trailer
-                    ' line that ends a review is not added to its text.
-                    If sIn.IndexOf("Room Tip: ") = 0 OrElse _
-                    sIn.IndexOf("* Stayed ") = 0 OrElse _
-                    sIn.IndexOf("Stayed ") = 0 OrElse sIn.IndexOf("Report") = 1 OrElse sIn.IndexOf("Helpful?") = 0 Then
-                        WriteReviewLineAndClearVariables(sLabel, sAuthor, iHelpfulVotes, sDate, sTitle, sReviewText, swOut)
-                        bFoundPublicationDate = False
-                        bReadingTitle = False
-                        bReadingReviewText = True
-
-                    ElseIf sIn.IndexOf("Room Tip: ") = 0 Then
-                        WriteReviewLineAndClearVariables(sLabel, sAuthor, iHelpfulVotes, sDate, sTitle, sReviewText, swOut)
-                        bFoundPublicationDate = False
-                        bReadingTitle = False
-                        bReadingReviewText = True
-                    Else
-                        If sReviewText = "" Then
-                            sReviewText = sIn
-                        Else
-                            sReviewText = sReviewText & " " & sIn
-                        End If
-                    End If
-
-                ElseIf bReadingReviewText Then
-                    ' A management reply ends the review section; the next non-blank line falls to
-                    ' the final branch and is taken as an author.
-                    If sIn.IndexOf("This response is the subjective opinion of the management representative and not of TripAdvisor LLC") = 0 Then
-                        bReadingReviewText = False
-                        sReportedAuthor = ""
-                    ElseIf sIn.IndexOf("Level Contributor") = 0 Then
-                        bReadingReviewText = False
-                        bFoundPublicationDate = True
-                        sAuthor = sReportedAuthor
-                        sReportedAuthor = ""
-
-                    ElseIf sIn.IndexOf(", Ireland") >= 0 OrElse sIn.IndexOf(", United Kingdom") >= 0 Then
-
-                    Else
-                        ' Lines containing ", Ireland" or ", United Kingdom" are skipped above, so
-                        ' such a location line does not replace the remembered name. Any other
-                        ' line overwrites it, so the last one before "Level Contributor" wins.
-                        sReportedAuthor = sIn
-
-                    End If
-                Else
-                    ' Reached at the start of a file and after a management reply.
-                    sAuthor = sIn
-                    bFoundPublicationDate = True
-                    bReadingTitle = False
-                    bReadingReviewText = False
-                End If
-            End If
+        Try
+            ' ChrW(8220) is the left curly double quote, for titles copied with typographic quotes.
+            Dim cQuoter As String = ChrW(8220)
+            Dim sTitle As String, sDate As String
+            Dim sAuthor As String, sReviewText As String
+            ' Each file's name without extension becomes the Label of all its reviews.
+            Dim sLabel As String = s_GetFileNameOfFileWithoutExtension(sTextFilename)
+            Dim bFoundPublicationDate As Boolean = False
+            Dim bReadingTitle As Boolean = False
+            Dim bReadingReviewText As Boolean = False
+            Dim iHelpfulVotes As Integer
+            Dim iPos As Integer
             sIn = sr.ReadLine
-        Loop
+            Do Until sIn Is Nothing
+                If sIn <> "" Then
+                    If bFoundPublicationDate Then
 
-        ' Final write
-        WriteReviewLineAndClearVariables(sLabel, sAuthor, iHelpfulVotes, sDate, sTitle, sReviewText, swOut)
-        sr.Close()
+                        ' "Reviewed " is 9 characters long. Date.Parse follows the current culture,
+                        ' and a line it cannot parse throws FormatException, which nothing in this
+                        ' method catches.
+                        If sIn.IndexOf("Reviewed ") = 0 Then
+                            sIn = sIn.Substring(9)
+                            bFoundPublicationDate = False
+                            bReadingTitle = True
+                            bReadingReviewText = False
+                            iPos = sIn.IndexOf(" via ")
+                            If iPos > 0 Then sIn = sIn.Substring(0, iPos)
+                            Dim d As Date = Date.Parse(sIn)
+                            ' Month and day are zero-padded: month 3 and day 5 give "-03-05" after the
+                            ' year.
+                            sDate = d.Year & "-" & Format(d.Month, "00") & "-" & Format(d.Day, "00")
+
+                        ElseIf sIn.IndexOf(" helpful vote") >= 0 Then
+                            ' Example: "12 helpful votes" keeps "12", giving 12. Val stops at the
+                            ' first character it cannot read, so "1,234" gives 1.
+                            iPos = sIn.IndexOf(" ")
+                            sIn = sIn.Substring(0, iPos)
+                            iHelpfulVotes = Val(sIn)
+
+                        ElseIf sIn.IndexOf("""") = 0 Then
+                            ' Drops the first and last characters, so the closing quote is expected at
+                            ' the end of the line. A line holding only the quote character throws,
+                            ' because the length passed is negative.
+                            sTitle = sIn.Substring(1, sIn.Length - 2)
+
+                        ElseIf sIn.IndexOf(cQuoter) = 0 Then
+                            sTitle = sIn.Substring(1, sIn.Length - 2)
+
+                        End If
+
+                    ElseIf bReadingTitle Then
+                        ' "Report" is matched at index 1, one character into the line. The trailer
+                        ' line that ends a review is not added to its text.
+                        If sIn.IndexOf("Room Tip: ") = 0 OrElse _
+                        sIn.IndexOf("* Stayed ") = 0 OrElse _
+                        sIn.IndexOf("Stayed ") = 0 OrElse sIn.IndexOf("Report") = 1 OrElse sIn.IndexOf("Helpful?") = 0 Then
+                            WriteReviewLineAndClearVariables(sLabel, sAuthor, iHelpfulVotes, sDate, sTitle, sReviewText, swOut)
+                            bFoundPublicationDate = False
+                            bReadingTitle = False
+                            bReadingReviewText = True
+
+                        ElseIf sIn.IndexOf("Room Tip: ") = 0 Then
+                            WriteReviewLineAndClearVariables(sLabel, sAuthor, iHelpfulVotes, sDate, sTitle, sReviewText, swOut)
+                            bFoundPublicationDate = False
+                            bReadingTitle = False
+                            bReadingReviewText = True
+                        Else
+                            If sReviewText = "" Then
+                                sReviewText = sIn
+                            Else
+                                sReviewText = sReviewText & " " & sIn
+                            End If
+                        End If
+
+                    ElseIf bReadingReviewText Then
+                        ' A management reply ends the review section; the next non-blank line falls to
+                        ' the final branch and is taken as an author.
+                        If sIn.IndexOf("This response is the subjective opinion of the management representative and not of TripAdvisor LLC") = 0 Then
+                            bReadingReviewText = False
+                            sReportedAuthor = ""
+                        ElseIf sIn.IndexOf("Level Contributor") = 0 Then
+                            bReadingReviewText = False
+                            bFoundPublicationDate = True
+                            sAuthor = sReportedAuthor
+                            sReportedAuthor = ""
+
+                        ElseIf sIn.IndexOf(", Ireland") >= 0 OrElse sIn.IndexOf(", United Kingdom") >= 0 Then
+
+                        Else
+                            ' Lines containing ", Ireland" or ", United Kingdom" are skipped above, so
+                            ' such a location line does not replace the remembered name. Any other
+                            ' line overwrites it, so the last one before "Level Contributor" wins.
+                            sReportedAuthor = sIn
+
+                        End If
+                    Else
+                        ' Reached at the start of a file and after a management reply.
+                        sAuthor = sIn
+                        bFoundPublicationDate = True
+                        bReadingTitle = False
+                        bReadingReviewText = False
+                    End If
+                End If
+                sIn = sr.ReadLine
+            Loop
+
+            ' Final write
+            WriteReviewLineAndClearVariables(sLabel, sAuthor, iHelpfulVotes, sDate, sTitle, sReviewText, swOut)
+        Finally
+            sr.Close()
+        End Try
     End Sub
 
     Private Sub WriteReviewHeaderLine(ByRef swOut As StreamWriter)
@@ -377,12 +382,12 @@ Public Class frmDataImportWizard
 
     Private Sub cmdImportTripAdvisorReviewsFromSocSciBotCrawl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdImportTripAdvisorReviewsFromSocSciBotCrawl.Click
         fbdFolderBrowser.Description = "Select SocSciBot crawl root folder"
-        If fbdFolderBrowser.ShowDialog <> Windows.Forms.DialogResult.OK Then End
+        If fbdFolderBrowser.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
         Dim sSaveFile As String = fbdFolderBrowser.SelectedPath & "\TripAdvisorCrawl5Mozdeh.txt"
         If IO.File.Exists(sSaveFile) Then
             sfdSaveFileDialog.FileName = sSaveFile
             sfdSaveFileDialog.Title = "Enter a name for the saved file"
-            If sfdSaveFileDialog.ShowDialog <> Windows.Forms.DialogResult.OK Then End
+            If sfdSaveFileDialog.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
             sSaveFile = sfdSaveFileDialog.FileName
         End If
 
