@@ -58,7 +58,8 @@ Friend Class frmIndexingOptions
         If optGroupByYear.Checked = True Then bgSplitByYear = True
         If optGroupByMonth.Checked = True Then bgSplitByMonth = True
         ' Val turns a blank or non-numeric box into 0, which means no split by minutes.
-        igSplitDataByMinutes = Val(txtMinutes.Text)
+        igSplitDataByMinutes = 0
+        If optGroupByMinutes.Checked = True Then igSplitDataByMinutes = Val(txtMinutes.Text)
 
         bgIncludeAtAndHashAtWordStart = chkIncludeHashAt.Checked
         bgFilterOutDuplicateItems = chkFilterOutDuplicateItems.Checked
@@ -185,7 +186,7 @@ Friend Class frmIndexingOptions
             txtMinutes.Text = CStr(igSplitDataByMinutes)
         Else
             txtMinutes.Text = ""
-            If bgSplitDataByHour = True Then
+            If bgSplitDataByHour = True AndAlso optGroupByHour.Enabled = True Then
                 optGroupByHour.Checked = True
             Else
                 optGroupByDay.Checked = True
