@@ -95,7 +95,7 @@ Friend Class frmLanguageClassification
         sfdSaveFile.Title = "Enter a NEW filename for the classification results."
         sfdSaveFile.InitialDirectory = sgRSSDataFolder & sgActiveProject
         sfdSaveFile.FileName = txtFromID.Text & "-" & txtToID.Text & ".txt"
-        sfdSaveFile.ShowDialog()
+        If sfdSaveFile.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 		If sfdSaveFile.FileName = "" Then Exit Sub
 		
 		If System.IO.File.Exists(sfdSaveFile.FileName) = True Then
@@ -171,7 +171,7 @@ Friend Class frmLanguageClassification
         sfdSaveFile.Title = "Enter a NEW filename for the classification results."
         sfdSaveFile.InitialDirectory = sgRSSDataFolder & sgActiveProject
         sfdSaveFile.FileName = "FeedClassification.txt"
-        sfdSaveFile.ShowDialog()
+        If sfdSaveFile.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
         If sfdSaveFile.FileName = "" Then Exit Sub
 
         If System.IO.File.Exists(sfdSaveFile.FileName) = True Then
@@ -282,17 +282,25 @@ Friend Class frmLanguageClassification
         ofdOpenFile.Title = "Select a file of classifications. Must be of the form Feed ID tab classification [then tab anything] and with a header line, exactly as produced by the language classification feature."
         ofdOpenFile.InitialDirectory = sgRSSDataFolder & sgActiveProject
 
-        ofdOpenFile.ShowDialog()
+        If ofdOpenFile.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
         If ofdOpenFile.FileName = "" Then Exit Sub
         Cursor = System.Windows.Forms.Cursors.WaitCursor
         cmdConvertClassificationFileToFeedLists.Enabled = False
         'Read the first record to find out how many languages are indicated.
-        FileOpen(1, ofdOpenFile.FileName, OpenMode.Input, OpenAccess.Default, OpenShare.Default)
         Dim s As String
-        ' Only the header line is read here, and file number 1 is closed straight away. Each
-        ' extraction call below reads the file again.
-        s = LineInput(1)
-        FileClose(1)
+        Try
+            FileOpen(1, ofdOpenFile.FileName, OpenMode.Input, OpenAccess.Default, OpenShare.Default)
+            ' Only the header line is read here, and file number 1 is closed straight away. Each
+            ' extraction call below reads the file again.
+            s = LineInput(1)
+        Catch ex As Exception
+            cmdConvertClassificationFileToFeedLists.Enabled = True
+            Cursor = System.Windows.Forms.Cursors.Default
+            MsgBox("The selected file could not be read: " & ex.Message)
+            Exit Sub
+        Finally
+            FileClose(1)
+        End Try
         x = Split(s, vbTab)
 
         i = UBound(x)
@@ -331,7 +339,7 @@ Friend Class frmLanguageClassification
         ofdOpenFile.Title = "Select a file of language classifications. Must be of the form: " & lblClass2.Text
         ofdOpenFile.InitialDirectory = sgRSSDataFolder & sgActiveProject
         'User puts in the language name for each class
-        ofdOpenFile.ShowDialog()
+        If ofdOpenFile.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
         If ofdOpenFile.FileName = "" Then Exit Sub
         Cursor = System.Windows.Forms.Cursors.WaitCursor
