@@ -404,8 +404,8 @@ Public Class frmMozdehConversionOptions
         Dim sFiles() As String
         Dim iii As Int32, iTweetCount As Int32
         Dim sOutputLine As String, sBits() As String
-        Dim OldTextStrea As IO.StreamReader
-        Dim NewTextStrea As IO.StreamWriter
+        Dim OldTextStrea As IO.StreamReader = Nothing
+        Dim NewTextStrea As IO.StreamWriter = Nothing
 
         sFiles = System.IO.Directory.GetFiles(sgInputDataFolder, "*.bak")
         ' Any .bak file in the folder is taken to mean the folder was already rewritten. Deleting
@@ -429,57 +429,63 @@ Public Class frmMozdehConversionOptions
 
         ' The file list was taken before the renames, so the new .txt files written in this loop
         ' are not picked up again.
-        For iii = 0 To UBound(sFiles)
+        Try
+            For iii = 0 To UBound(sFiles)
 
-            'Move the files over
-            File.Move(sFiles(iii), sFiles(iii) & ".bak")
-            Application.DoEvents()
+                'Move the files over
+                File.Move(sFiles(iii), sFiles(iii) & ".bak")
+                Application.DoEvents()
 
-            'Create stream reader and writer
-            OldTextStrea = New System.IO.StreamReader(sFiles(iii) & ".bak")
-            NewTextStrea = New System.IO.StreamWriter(sFiles(iii))
+                'Create stream reader and writer
+                OldTextStrea = New System.IO.StreamReader(sFiles(iii) & ".bak")
+                NewTextStrea = New System.IO.StreamWriter(sFiles(iii))
 
-            ' The first line is copied with only its quotes removed and skips the seven-field
-            ' test, so a header row survives.
-            sOutputLine = OldTextStrea.ReadLine
-            If sOutputLine IsNot Nothing Then
-                NewTextStrea.WriteLine(sOutputLine.Replace("""", ""))
+                ' The first line is copied with only its quotes removed and skips the seven-field
+                ' test, so a header row survives.
                 sOutputLine = OldTextStrea.ReadLine
-            End If
-
-            While sOutputLine IsNot Nothing
-
-                sOutputLine = sOutputLine.Replace("""", "")
-                sBits = sOutputLine.Split(CChar(vbTab))
-
-                ' Only rows with at least seven fields and a non-empty seventh field are written.
-                ' All other rows are dropped from the rewritten file.
-                If UBound(sBits) >= 6 AndAlso sBits(6) <> "" Then 'line has tweet
-
-                    ' Must run before the next line, which overwrites sBits(1). With sBits(1) =
-                    ' "abc" and sBits(4) = "123", field 5 becomes "abc-123".
-                    sBits(4) = sBits(1) & "-" & sBits(4) 'combine username and url 
-
-                    ' Puts the first character of field 3 in front of field 2, so sBits(2) needs
-                    ' at least one character on every row that reaches here. With sBits(2) = "x"
-                    ' and sBits(1) = "abc", field 2 becomes "xabc".
-                    sBits(1) = sBits(2).Substring(0, 1) & sBits(1) 'add rt or tweet letter in from of ~
-
-                    NewTextStrea.WriteLine(s_ConvertArrayToList(sBits, 0, UBound(sBits), vbTab))
+                If sOutputLine IsNot Nothing Then
+                    NewTextStrea.WriteLine(sOutputLine.Replace("""", ""))
+                    sOutputLine = OldTextStrea.ReadLine
                 End If
 
-                sOutputLine = OldTextStrea.ReadLine
+                While sOutputLine IsNot Nothing
 
-            End While
+                    sOutputLine = sOutputLine.Replace("""", "")
+                    sBits = sOutputLine.Split(CChar(vbTab))
 
-            OldTextStrea.Close()
-            NewTextStrea.Close()
+                    ' Only rows with at least seven fields and a non-empty seventh field are written.
+                    ' All other rows are dropped from the rewritten file.
+                    If UBound(sBits) >= 6 AndAlso sBits(6) <> "" Then 'line has tweet
 
-        Next iii
+                        ' Must run before the next line, which overwrites sBits(1). With sBits(1) =
+                        ' "abc" and sBits(4) = "123", field 5 becomes "abc-123".
+                        sBits(4) = sBits(1) & "-" & sBits(4) 'combine username and url 
 
-        'Return the GUI back to status quo
-        Me.Text = sText
-        Me.Cursor = Cursors.Default
+                        ' Puts the first character of field 3 in front of field 2, so sBits(2) needs
+                        ' at least one character on every row that reaches here. With sBits(2) = "x"
+                        ' and sBits(1) = "abc", field 2 becomes "xabc".
+                        sBits(1) = sBits(2).Substring(0, 1) & sBits(1) 'add rt or tweet letter in from of ~
+
+                        NewTextStrea.WriteLine(s_ConvertArrayToList(sBits, 0, UBound(sBits), vbTab))
+                    End If
+
+                    sOutputLine = OldTextStrea.ReadLine
+
+                End While
+
+                OldTextStrea.Close()
+                NewTextStrea.Close()
+
+            Next iii
+
+        Finally
+            If OldTextStrea IsNot Nothing Then OldTextStrea.Close()
+            If NewTextStrea IsNot Nothing Then NewTextStrea.Close()
+
+            'Return the GUI back to status quo
+            Me.Text = sText
+            Me.Cursor = Cursors.Default
+        End Try
 
     End Sub
 
