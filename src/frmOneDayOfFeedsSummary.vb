@@ -99,6 +99,9 @@ Friend Class frmOneDayOfFeedsSummary
 
     Private Sub lstFeedItems_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lstFeedItems.SelectedIndexChanged
 
+        ' Row 0 is the column header and -1 means no selection; neither is a feed item.
+        If lstFeedItems.SelectedIndex < 1 Then Exit Sub
+
         Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
 
         Dim i As Integer
