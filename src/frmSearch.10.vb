@@ -445,9 +445,10 @@ Partial Friend Class frmSearch
                         ' Progress in the caption looks like "3/100: word".
                         Me.Text = iLineCount - iStartRow + 1 & "/" & iEndRow - iStartRow + 1 & ": " & asLine(iWordCol)
                         Application.DoEvents()
-                        ' The header is written only for the first row processed. If that row is
-                        ' blank or too short, no header is written at all.
-                        If iLineCount = iStartRow Then
+                        ' The header is written with the first texts saved, so it is asked for
+                        ' until something has been written to the output file.
+                        swOut.Flush()
+                        If swOut.BaseStream.Length = 0 Then
                             bFirstPass = True
                         Else
                             bFirstPass = False
