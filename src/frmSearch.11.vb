@@ -108,7 +108,7 @@ Partial Friend Class frmSearch
             'Store the frequency of each term
             'Each term is stemmed if required
             If sBasicQuery <> "" Then
-                sQuery2 = ("(" & sBasicQuery & ") AND (" & sQueryListFirstBlank(i) & " AND " & sQueryListFirstBlank(j) & ")").Trim
+                sQuery2 = ("(" & sBasicQuery & ") AND (" & sQueryListFirstBlank(i) & ")").Trim
             Else
                 sQuery2 = sQueryListFirstBlank(i)
             End If
@@ -226,7 +226,7 @@ Partial Friend Class frmSearch
         Next i
         For i = 1 To UBound(sQueryListFirstBlank)
             ' Scales node values so the largest becomes 10 and the rest keep their proportions.
-            irMaxTermFreq(i) = irMaxTermFreq(i) / rOverallMaxMatch * 10
+            If rOverallMaxMatch > 0 Then irMaxTermFreq(i) = irMaxTermFreq(i) / rOverallMaxMatch * 10
         Next
         'Log the normalised values for network analysis
         For i = 1 To UBound(sQueryListFirstBlank)
@@ -707,11 +707,13 @@ Partial Friend Class frmSearch
                 If iMatchesCount = iMatchesMax Then
                     iMatchesMax = iMatchesMax * 2
                     ReDim Preserve sMatches(iMatchesMax)
+                    ReDim Preserve iMatchesFreq(iMatchesMax)
                 End If
 
                 'Add an item
                 iMatchesCount += 1
                 sMatches(iMatchesCount) = sgVocab(iVocabIndex(i))
+                iMatchesFreq(iMatchesCount) = igVocabCount(iVocabIndex(i))
             End If
 
         Next
