@@ -3,6 +3,8 @@ Imports System.IO
 Partial Friend Class frmSearch
     Inherits System.Windows.Forms.Form
 
+    Private sRandomResultsFileNameChosen As String
+
     Public Shared Property DefInstance() As frmSearch
         Get
             ' A disposed form is replaced, so reopening after closing gives a fresh instance. The
@@ -89,7 +91,7 @@ Partial Friend Class frmSearch
             sfdSaveFile.InitialDirectory = sgReportsFolder
             sfdSaveFile.FileName = sgReportsFolder & "\" & sSearch & "_" & s_ChopFileNameExtension(sCurrentSupProjectName) & "_Rand " & txtRandomTweetsToSave.Text & " Texts.txt"
             If bAskForFilenames Then sfdSaveFile.ShowDialog()
-            sResultsFileName = sfdSaveFile.FileName
+            sRandomResultsFileNameChosen = sfdSaveFile.FileName
 
         End If
 
@@ -222,6 +224,8 @@ Partial Friend Class frmSearch
         ' Otherwise the previous igMatchingItemID list is reused and only redisplayed.
         If hx <> hw Or (hw = "" AndAlso igMatchingItemIDCount = 0) Or bgParameterChange Then
 
+            hx = hw 'save the actual raw search term...
+
             If hw.IndexOf("]") > 0 Then
                 'user has asked for the results within a certain date range:
 
@@ -233,8 +237,6 @@ Partial Friend Class frmSearch
                 GetDateRangeFromSearch(hw, iDateFrom, iDateTo)
 
             End If
-
-            hx = hw 'save the actual raw search term...
 
             hv = ""
             bSearchProduced = True
@@ -390,14 +392,14 @@ Partial Friend Class frmSearch
             If chkSaveToFileRandom.Checked Then
 
                 ' The full match list goes to a temporary "_all.txt" file, the random lines are
-                ' copied from it into sResultsFile, and then the temporary file is deleted.
-                If sResultsFile <> "" Then
+                ' copied from it into the random results file, and then the temporary file is deleted.
+                If sRandomResultsFileNameChosen <> "" Then
 
-                    PrintAllItemsText(igMatchingItemID, igMatchingItemIDCount, sResultsFile & "_all.txt")
+                    PrintAllItemsText(igMatchingItemID, igMatchingItemIDCount, sRandomResultsFileNameChosen & "_all.txt")
 
-                    ExtractRandomLinesOfFilePlusHeader(sResultsFile & "_all.txt", Val(txtRandomTweetsToSave.Text), sResultsFile)
+                    ExtractRandomLinesOfFilePlusHeader(sRandomResultsFileNameChosen & "_all.txt", Val(txtRandomTweetsToSave.Text), sRandomResultsFileNameChosen)
 
-                    File.Delete(sResultsFile & "_all.txt")
+                    File.Delete(sRandomResultsFileNameChosen & "_all.txt")
 
                 End If
 
@@ -741,14 +743,14 @@ Partial Friend Class frmSearch
             Next
             iCitationValCount = 100
 
-            ' Counts under 10 go straight into the slot of the same number. Larger counts are
+            ' Counts up to 10 go straight into the slot of the same number. Larger counts are
             ' looked up by value from slot 11 onward, and a value not yet seen is appended with a
             ' frequency of 1. The search is linear in the number of distinct values.
             For iItem = 1 To iMatchingItemIDCount
                 iCitCount = igFeedItemCitations(iMatchingItemID(iItem))
                 ' Negative citation counts are counted as 0.
                 If iCitCount < 0 Then iCitCount = 0
-                If iCitCount < 10 Then
+                If iCitCount <= 10 Then
                     iCitationFreq(iCitCount) += 1
                 Else
                     bCited = False
