@@ -224,8 +224,8 @@ Partial Friend Class frmSearch
 
         'if you're selecting everthing just copy the descriptions
         If iLinesToSelect >= iSourceLineCount Then
-            ' File.Copy without overwrite throws if the target already exists.
-            System.IO.File.Copy(sSourceFile, sTargetFile)
+            ' File.Copy with overwrite replaces a target that already exists.
+            System.IO.File.Copy(sSourceFile, sTargetFile, True)
             Exit Sub
         End If
 
@@ -255,9 +255,9 @@ Partial Friend Class frmSearch
         Dim sThisLine As String
         srSourceFile = New StreamReader(sSourceFile)
 
-        ' The writer opens in append mode, so an existing target file is added to rather than
-        ' replaced.
-        swNewFile = New StreamWriter(sTargetFile, True, System.Text.Encoding.UTF8)
+        ' The writer opens in overwrite mode, so an existing target file is replaced rather than
+        ' added to.
+        swNewFile = New StreamWriter(sTargetFile, False, System.Text.Encoding.UTF8)
         sThisLine = srSourceFile.ReadLine()
         If sThisLine Is Nothing Then
             'do nothing
