@@ -11,6 +11,11 @@ Imports MozdehTwitterTimeSeriesAnalysis.modRSSTimeSeries
 Partial Friend Class frmSearch
 	Inherits System.Windows.Forms.Form
 
+    ' Whether the page of results shown has a page after it and a page before it: controls
+    ' enabled again after a job enable Next and Previous only where there is such a page.
+    Private bgNextPageExists As Boolean
+    Private bgPreviousPageExists As Boolean
+
     'Citation graph variables
 
     'Time series variables to date time values of matches
@@ -74,6 +79,8 @@ Partial Friend Class frmSearch
         Else
             Me.cmdPrevious.Enabled = False
         End If
+        bgNextPageExists = iLastResultDisplayID < iItemIDCount
+        bgPreviousPageExists = iFirstResultDisplayID > 1
         Me.lstFeedItems.Items.Clear()
         igDisplayedListRSSItemCount = 0 'in case file is removed
 
@@ -83,10 +90,10 @@ Partial Friend Class frmSearch
 
         '==========================================================
         'Populate list with items at locations in iResultsIndex starting from iFirstResultDisplayID
-        iAdvance = iFirstResultDisplayID / iResultsSelectionSpan
-        ' iAdvance, set just above, is the Double quotient assigned to an Integer, so it is
-        ' rounded to the nearest whole number, not truncated. With a span of 37, first IDs 1, 38
-        ' and 75 give pages 0, 1 and 2, but a first ID of 20 gives page 1.
+        iAdvance = (iFirstResultDisplayID - 1) \ iResultsSelectionSpan
+        ' iAdvance, set just above, is the zero-based page number from integer division. With a
+        ' span of 37, first IDs 1, 38 and 75 give pages 0, 1 and 2, and a first ID of 20 gives
+        ' page 0.
         Dim sText, sSpamNameList, sEmoName As String
         Dim sngResultsID As Integer()
         Dim iItemUBound As Integer
@@ -134,20 +141,19 @@ Partial Friend Class frmSearch
             If bgPageCheckedForWordFreqs(iAdvance) = False Then AddItemWordsToGlobalMatchingWordFrequencyList(sngResultsID, iItemUBound)
         Next iResultsID
 
-        ' This counts every result from the first shown to the end of the results, not just the
-        ' rows on this page. With 100 matches and a first ID of 38 it is 63.
-        igDisplayedListRSSItemCount = iItemIDCount - iFirstResultDisplayID + 1 'this is the number of items in the lstID list box
+        ' This counts the rows shown on this page. With 100 matches and a first ID of 38 it is
+        ' 37.
+        igDisplayedListRSSItemCount = iLastResultDisplayID - iFirstResultDisplayID + 1 'this is the number of items in the lstID list box
 
         'now update word frequency list
         If iAdvance <= UBound(bgPageCheckedForWordFreqs) Then
             If bgPageCheckedForWordFreqs(iAdvance) = False Then 'if this page of results has not previously been checked for word frequencies and is added to global word frequency list
                 If chkAutomaticallyUpdateListWithNewQueries.Checked Then 'if automatically updating word frequencies with new query matches
                     MakeTopWordsListAndListInTextBox(txtWordFrequencyOfMatches, False, True)
-                    ' The page is marked only when automatic updating is on. With it off the page
-                    ' stays unmarked, and the loop above adds its words to the global list each
-                    ' time the page is shown.
-                    bgPageCheckedForWordFreqs(iAdvance) = True
                 End If
+                ' The page is marked whether or not automatic updating is on, so the loop above
+                ' adds its words to the global list only the first time the page is shown.
+                bgPageCheckedForWordFreqs(iAdvance) = True
             End If
         End If
     End Sub
@@ -214,6 +220,8 @@ Partial Friend Class frmSearch
         Else
             Me.cmdPrevious.Enabled = False
         End If
+        bgNextPageExists = iLastResultDisplayID < YouTubeV3.igYouTubeV3IdListCount
+        bgPreviousPageExists = iShowN > 1
         Me.lstFeedItems.Items.Clear()
         igDisplayedListRSSItemCount = 0 'in case file is removed
 
@@ -222,8 +230,8 @@ Partial Friend Class frmSearch
 
         'Populate list with items 
         iAdvance = iShowN / iResultsSelectionSpan
-        ' Rows 1 to 37 are stored below, so the array needs indexes up to 37.
-        If igDisplayedListRSSItemID Is Nothing OrElse UBound(igDisplayedListRSSItemID) < 37 Then ReDim igDisplayedListRSSItemID(37)
+        ' Rows 1 to the page size are stored below, so the array needs indexes up to the page size.
+        If igDisplayedListRSSItemID Is Nothing OrElse UBound(igDisplayedListRSSItemID) < iResultsSelectionSpan Then ReDim igDisplayedListRSSItemID(iResultsSelectionSpan)
 
         Try
             ' Val returns 0 for empty or non-numeric text. The catch is reached only when the
@@ -234,10 +242,9 @@ Partial Friend Class frmSearch
         End Try
 
         iVideoIDIndex = iShowN - 1
-        ' At most 37 videos are shown whatever the page size, and videos below the comment minimum
-        ' are skipped. A page can therefore read past iShowN + span - 1, while Next still advances
-        ' by the span.
-        While iTotalShow < 37 And iVideoIDIndex < YouTubeV3.igYouTubeV3IdListCount
+        ' Only positions iShowN to iShowN + span - 1 are read, and videos below the comment minimum
+        ' are skipped, so a page may show fewer videos than the page size.
+        While iTotalShow < iResultsSelectionSpan And iVideoIDIndex < iLastResultDisplayID
             iVideoIDIndex = iVideoIDIndex + 1
             iVideoID = iNextShowItem(iVideoIDIndex)
             If YouTubeV3.igYouTubeV3IdComments IsNot Nothing Then
@@ -283,14 +290,13 @@ Partial Friend Class frmSearch
 
     Private Sub EnableClickablePartsOfScreen(ByVal bEnable As Boolean)
         Me.AutoScrollPosition = New System.Drawing.Point(0, 0)
-        cmdNext.Enabled = bEnable
+        cmdNext.Enabled = bEnable AndAlso bgNextPageExists
         cmdSearch.Enabled = bEnable
-        cmdPrevious.Enabled = bEnable
+        cmdPrevious.Enabled = bEnable AndAlso bgPreviousPageExists
         cmdWordFrequenciesForAllMatches.Enabled = bEnable
         cmdLoadWordFrequencyReferenceSet.Enabled = bEnable
         lstFeedItems.Enabled = bEnable
         tctlSearchOptions.Enabled = bEnable
-        cmdNext.Enabled = bEnable
     End Sub
 
     Private Sub cmdPrevious_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdPrevious.Click
@@ -438,17 +444,18 @@ Partial Friend Class frmSearch
 
         If bgSaveSearchMatchLengths Then 'save lengths of items from search matches
             'make a filename to save data in
-            Dim sFilename As String = modRSSData.sgReportsFolder & "\" & txtSearch.Text & " " & Me.cboGender.Text & "-" & "WordCounts.txt"
-            ' When the file exists the user may pick another name. Cancelling leaves FileName as
-            ' set, so the existing file name is used.
+            Dim sFilename As String = modRSSData.sgReportsFolder & "\" & String.Join("_", (txtSearch.Text & " " & Me.cboGender.Text & "-" & "WordCounts.txt").Split(Path.GetInvalidFileNameChars()))
+            ' When the file exists the user may pick another name. Cancelling leaves the file
+            ' unwritten.
             If System.IO.File.Exists(sFilename) Then
                 sfdSaveFile.FileName = sFilename
                 sfdSaveFile.Title = "Filename for text length results"
-                sfdSaveFile.ShowDialog()
-                sFilename = sfdSaveFile.FileName
+                If sfdSaveFile.ShowDialog() = System.Windows.Forms.DialogResult.OK Then sFilename = sfdSaveFile.FileName Else sFilename = ""
             End If
-            Stats.PrintFrequencyTableOfListOfNumbers(igSearchMatchWordCount, igSearchMatchWordCountCount, sFilename, "Words")
-            Me.txtSnippet.Text &= vbNewLine & "Length (words) paper in" & vbNewLine & sFilename
+            If sFilename <> "" Then
+                Stats.PrintFrequencyTableOfListOfNumbers(igSearchMatchWordCount, igSearchMatchWordCountCount, sFilename, "Words")
+                Me.txtSnippet.Text &= vbNewLine & "Length (words) paper in" & vbNewLine & sFilename
+            End If
         End If
 
         ResetGraphPositionsAndScrollToTop()
@@ -546,9 +553,9 @@ Partial Friend Class frmSearch
         Dim [iN] As Integer
 
         mdiMain.GetTrieOfCountriesInProjectAndFrequencies(saAllUserCountries, iCountryID, iTemp, iTemps, iCountryIDCount)
-        ' With no countries, the hint item is added to whatever the box already holds, and the box
-        ' is not cleared.
+        ' With no countries, the box is cleared and only the hint item is added.
         If iCountryIDCount < 1 Then
+            Me.cboUserCountry.Items.Clear()
             ' IndexOf("witter") > 0 is true for "Twitter" or "twitter" anywhere after the first
             ' character.
             If sgDataSource.IndexOf("witter") > 0 Then 'if data from twitter, display option to obtain countries, otherwise tell user that it is not available
