@@ -449,7 +449,7 @@ Partial Friend Class frmSearch
         Dim i, iTotalCitations As Integer
 
         'draw a simple chart
-        For i = 1 To iCitationValCount
+        For i = 0 To iCitationValCount
             iTotalCitations = iTotalCitations + iCitationFreq(i)
         Next i
 
