@@ -93,7 +93,7 @@ Partial Friend Class frmSearch
         ' When every item is a match there is no non-matching group for the project statistics, so
         ' the run stops with iTopWordsCount at zero. With a comparison corpus it continues,
         ' because the corpus supplies the second group.
-        If igCurrentSearchMatchesCount = igLastFeedItemIDUsed And bUseGeneralFrequencies = False Then
+        If igCurrentSearchMatchesCount = If(bUseSubProjectFrequencies, igSubProjectItemsCount, igLastFeedItemIDUsed) And bUseGeneralFrequencies = False Then
             Exit Sub
         End If
 
