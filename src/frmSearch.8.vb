@@ -115,7 +115,7 @@ Partial Friend Class frmSearch
                         sSaveFile = s_ChopFileNameExtension(sResultsFile(iQuery)) & "v other_diffp.txt"
                         ' here using sSavedQueries we get contingency matrices for 1v(all)
                     Else
-                        sSaveFile = s_ChopFileNameExtension(sMainResultsFile) & " " & s_RemoveNonFileCharsFromQueryFilename(sQueries(iQuery)) & "-" & s_RemoveNonFileCharsFromQueryFilename(sQueries(iQuery2)) & "_diffp.txt"
+                        sSaveFile = s_ChopFileNameExtension(sMainResultsFile) & " " & s_RemoveNonFileCharsFromQueryFilename(sSavedQueries(iQuery)) & "-" & s_RemoveNonFileCharsFromQueryFilename(sSavedQueries(iQuery2)) & "_diffp.txt"
                     End If
                     SaveDiffInPValues(sSavedQueries, sWord, iQueryFrequencies, iTermFrequencies, iQuery, iQuery2, iSetTermFreq, iMinFreqForWordCounts, bMinFreqIsAcrossTwoSets, iSearchMatches, sSaveFile)
                 End If
@@ -190,14 +190,14 @@ Partial Friend Class frmSearch
         ' IO.Directory.Exists(strPath) works fine to check for folder existence.
         ' http://www.dotnetperls.com/writer
 Retry:
-        ' The save dialog repeats until a file opens, and cancelling it ends the whole program.
+        ' The save dialog repeats until a file opens, and cancelling it returns without writing.
         ' sSaveFile is ByRef, so the caller sees the chosen name.
         Try
             sw = New StreamWriter(sSaveFile)
         Catch ex As Exception
             MsgBox("Could not create file " & sSaveFile & vbCrLf & "Please enter another filename" & vbCrLf & ex.Message)
             sfdSaveFile.Title = "Enter a new filename"
-            If Not sfdSaveFile.ShowDialog() = System.Windows.Forms.DialogResult.OK Then End
+            If Not sfdSaveFile.ShowDialog() = System.Windows.Forms.DialogResult.OK Then Exit Sub
             sSaveFile = sfdSaveFile.FileName
             GoTo Retry
         End Try
@@ -300,40 +300,36 @@ Retry:
     End Function
 
     ''' <summary>
-    ''' Counts for frequencies 1 to 5 are worked out once, on the first call, from the vocabulary
-    ''' loaded at that time. Later calls on this form reuse them.
+    ''' Counts for frequencies 1 to 5 are worked out on each call, from the vocabulary
+    ''' loaded at that time.
     ''' </summary>
     Public Function i_CountWordsWithSpecifiedFrequencyOrHigher(iMinFrequency As Int32) As Int32
 
-        Static iFreqCount(5) As Int32
-        Static bVocabCountsLoaded As Boolean = False
+        Dim iFreqCount(5) As Int32
         Dim iCount As Int32 = 0
         Dim i As Int32
 
         If iMinFrequency < 1 Then iMinFrequency = 1              ' essentially meaningless option of 0 or less gives everything
-        If bVocabCountsLoaded = False Then
-            ' here we count the words with freq 1, 2, 3, etc as quickly as we can and store them for reuse
-            iFreqCount(1) = igVocabTotalWords
-            For i = 1 To igVocabTotalWords
-                Select Case igVocabCount(i)
-                    Case 2
-                        iFreqCount(2) += 1
-                    Case 3
-                        iFreqCount(3) += 1
-                        iFreqCount(2) += 1
-                    Case 4
-                        iFreqCount(4) += 1
-                        iFreqCount(3) += 1
-                        iFreqCount(2) += 1
-                    Case Is >= 5
-                        iFreqCount(5) += 1
-                        iFreqCount(4) += 1
-                        iFreqCount(3) += 1
-                        iFreqCount(2) += 1
-                End Select
-            Next
-            bVocabCountsLoaded = True
-        End If
+        ' here we count the words with freq 1, 2, 3, etc as quickly as we can and store them
+        iFreqCount(1) = igVocabTotalWords
+        For i = 1 To igVocabTotalWords
+            Select Case igVocabCount(i)
+                Case 2
+                    iFreqCount(2) += 1
+                Case 3
+                    iFreqCount(3) += 1
+                    iFreqCount(2) += 1
+                Case 4
+                    iFreqCount(4) += 1
+                    iFreqCount(3) += 1
+                    iFreqCount(2) += 1
+                Case Is >= 5
+                    iFreqCount(5) += 1
+                    iFreqCount(4) += 1
+                    iFreqCount(3) += 1
+                    iFreqCount(2) += 1
+            End Select
+        Next
 
         If iMinFrequency < 6 Then
             Return iFreqCount(iMinFrequency)
@@ -383,11 +379,11 @@ Retry:
         Dim iTerm As Int32
 
         Try
-            ' An unreadable file stops the whole program after the message.
+            ' An unreadable file leaves this query's counts at zero after the message.
             sr = New StreamReader(sFileName)
         Catch ex As Exception
             MsgBox("Cannot read file " & sFileName & vbCrLf & vbCrLf & ex.Message & vbCrLf & vbCrLf & "Please try again with a shorter base filename.")
-            End
+            Exit Sub
         End Try
 
         ' This first read discards the header, so the loop starts with the first data row.
