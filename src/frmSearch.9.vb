@@ -26,9 +26,8 @@ Partial Friend Class frmSearch
 ShowSaveDialog:
             'show save dialog
             Me.sfdSaveFile.Title = "Please choose a filename for the word frequency results"
-            ' Cancelling the dialog runs End, which stops the whole application rather than just
-            ' returning from this sub.
-            If Me.sfdSaveFile.ShowDialog() <> Windows.Forms.DialogResult.OK Then End
+            ' Cancelling the dialog returns from this sub without writing a file.
+            If Me.sfdSaveFile.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
             sSaveFile = Me.sfdSaveFile.FileName
         Loop
 
@@ -373,8 +372,8 @@ ShowSaveDialog:
         If iMinRetweets > 0 OrElse iMaxRetweets < Val(Me.txtMaxCitations.Text) Then Call RemoveItemsWithWrongCitations(iMatchingItemID, iMatchingItemIDCount, iMinRetweets, iMaxRetweets)
 
         Try
-            Dim iMinText As Integer = Val(Me.txtMinCitations.Text)
-            Dim iMaxText As Integer = Val(Me.txtMaxCitations.Text)
+            Dim iMinText As Integer = Math.Max(Math.Min(Val(Me.txtMinCitations.Text), Integer.MaxValue), Integer.MinValue)
+            Dim iMaxText As Integer = Math.Max(Math.Min(Val(Me.txtMaxCitations.Text), Integer.MaxValue), Integer.MinValue)
 
             ' An empty or zero max box means up to igMaxCitations, so the box filter runs only
             ' when it narrows that range.
