@@ -644,6 +644,10 @@ Public Class frmSentimentAnalysis
         fbdFolderBrowser.SelectedPath = ssthEmotionDetectionTagged.sgSentiStrengthFolder
         If fbdFolderBrowser.ShowDialog <> Windows.Forms.DialogResult.OK Then
             MsgBox("No folder selected - change not made")
+            Me.Cursor = Cursors.Default
+            cmdDetectSentiment.Enabled = True
+            cmdReloadSentimentDictionaries.Enabled = True
+            Exit Sub
         End If
 
         ProgressBarStart(1000)
