@@ -115,18 +115,22 @@ Friend Class frmTest
         Text1.Text = ""
         FileOpen(1, txtBinFileName.Text, OpenMode.Binary, OpenAccess.Read)
         Dim icount As Integer, iValue As Integer
-        ' Each FileGet into an Integer reads 4 bytes, so the default count of 800 shows at most
-        ' 3200 bytes. The limit is read again on every pass.
-        Do While Not EOF(1) And icount < Val(txtCount.Text)
-            FileGet(1, iValue)
-            Text1.Text &= Str(iValue)
-            icount = icount + 1
-        Loop
-        FileClose(1)
+        Try
+            ' Each FileGet into an Integer reads 4 bytes, so the default count of 800 shows at most
+            ' 3200 bytes. The limit is read again on every pass.
+            Do While Not EOF(1) And icount < Val(txtCount.Text)
+                FileGet(1, iValue)
+                Text1.Text &= Str(iValue)
+                icount = icount + 1
+            Loop
+        Finally
+            FileClose(1)
+        End Try
     End Sub
 
     Private Sub cmdParseDownloadedRSSFeeds_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdParseDownloadedRSSFeeds.Click
         Dim sFolder As String = InputBox("Folder of downloaded files?",, "C:\latest feed samples")
+        If sFolder = "" OrElse Not IO.Directory.Exists(sFolder) Then Exit Sub
         Dim sFile As String
         Dim sContent As String = ""
         Dim aFiles() As String = IO.Directory.GetFiles(sFolder, "*.xml")
@@ -146,6 +150,8 @@ Friend Class frmTest
                 System.Windows.Forms.Application.DoEvents()
             Catch ex As Exception
                 MsgBox(ex.Message)
+            Finally
+                If sr IsNot Nothing Then sr.Close()
             End Try
         Next
     End Sub
