@@ -52,36 +52,39 @@ Public Class frmUtilities
         StreamWriter1 = New StreamWriter(sOutputRSSItemInfoList)
         StreamWriter2 = New StreamWriter(sOutputFeedItemInfoList)
 
-        sInputLine = StreamReader1.ReadLine
-        While sInputLine IsNot Nothing
-            siUnderscore = sInputLine.IndexOf("<!--itemstart ")
-            If siUnderscore >= 0 Then
-                ' Assumes the marker starts the line: drops its 14 characters and the last 3
-                ' characters, so a 40-character line keeps 23.
-                sInputLine = sInputLine.Substring(14, sInputLine.Length - 17)
-                StreamWriter1.WriteLine(sInputLine)
-                ' Needs at least four space-separated fields: field 1 is the feed URL, fields 2
-                ' and 3 the start date and time; fewer fields throw.
-                sInputLineParts = sInputLine.Split(New Char() {" "c})
-                ' Counts runs of consecutive items, so a feed whose items are split by another
-                ' feed gets one report line per run.
-                If sInputLineParts(1) = sFeedURL Then
-                    iItemHitCounter += 1
-                Else
-                    ' Skips writing before the first feed is seen, while the count is still zero.
-                    If iItemHitCounter > 0 Then StreamWriter2.WriteLine(sFeedURL & " " & iItemHitCounter.ToString & " " & iFeedStartDate)
-                    iItemHitCounter = 1
-                    iFeedStartDate = sInputLineParts(2) & " " & sInputLineParts(3)
-                    sFeedURL = sInputLineParts(1)
-                End If
-            End If
+        Try
             sInputLine = StreamReader1.ReadLine
-        End While
-        ' Writes the last run, which the loop never reaches; with no item lines this writes " 0 ".
-        StreamWriter2.WriteLine(sFeedURL & " " & iItemHitCounter.ToString & " " & iFeedStartDate)
-        StreamReader1.Close()
-        StreamWriter1.Close()
-        StreamWriter2.Close()
+            While sInputLine IsNot Nothing
+                siUnderscore = sInputLine.IndexOf("<!--itemstart ")
+                If siUnderscore >= 0 Then
+                    ' Assumes the marker starts the line: drops its 14 characters and the last 3
+                    ' characters, so a 40-character line keeps 23.
+                    sInputLine = sInputLine.Substring(14, sInputLine.Length - 17)
+                    StreamWriter1.WriteLine(sInputLine)
+                    ' Needs at least four space-separated fields: field 1 is the feed URL, fields 2
+                    ' and 3 the start date and time; fewer fields throw.
+                    sInputLineParts = sInputLine.Split(New Char() {" "c})
+                    ' Counts runs of consecutive items, so a feed whose items are split by another
+                    ' feed gets one report line per run.
+                    If sInputLineParts(1) = sFeedURL Then
+                        iItemHitCounter += 1
+                    Else
+                        ' Skips writing before the first feed is seen, while the count is still zero.
+                        If iItemHitCounter > 0 Then StreamWriter2.WriteLine(sFeedURL & " " & iItemHitCounter.ToString & " " & iFeedStartDate)
+                        iItemHitCounter = 1
+                        iFeedStartDate = sInputLineParts(2) & " " & sInputLineParts(3)
+                        sFeedURL = sInputLineParts(1)
+                    End If
+                End If
+                sInputLine = StreamReader1.ReadLine
+            End While
+            ' Writes the last run, which the loop never reaches; with no item lines this writes " 0 ".
+            StreamWriter2.WriteLine(sFeedURL & " " & iItemHitCounter.ToString & " " & iFeedStartDate)
+        Finally
+            StreamReader1.Close()
+            StreamWriter1.Close()
+            StreamWriter2.Close()
+        End Try
     End Sub
 
 
