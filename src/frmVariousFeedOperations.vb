@@ -64,7 +64,7 @@ Friend Class frmVariousFeedOperations
         ' The box takes a 1-based column while Split is 0-based, so the default "12" reads field
         ' index 11.
         iWordColumn = Val(txtWordColumn.Text) - 1
-        ofdOpenFile.Title = "Select the file with the words in column " & Format(iWordColumn, "")
+        ofdOpenFile.Title = "Select the file with the words in column " & Format(iWordColumn + 1, "")
         If ofdOpenFile.ShowDialog() = Windows.Forms.DialogResult.OK Then
             sWordListFileName = ofdOpenFile.FileName
             ofdOpenFile.Title = "Select the **web page file**"
@@ -100,16 +100,19 @@ Friend Class frmVariousFeedOperations
         ReDim sWordList(iWordCount), iWordFreq(iWordCount), iWordsSortedToNormal(iWordCount)
         iWordCount = 0
         FileOpen(1, sWordListFileName, OpenMode.Input)
-        sLine = LineInput(1) ' first line skipped
-        While Not EOF(1)
-            sLine = LineInput(1)
-            sTabbed = Split(sLine, vbTab)
-            iWordCount = iWordCount + 1
-            ' A line with fewer tab fields than the chosen column throws here.
-            sWordList(iWordCount) = sTabbed(iWordCol)
-            iWordsSortedToNormal(iWordCount) = iWordCount
-        End While
-        FileClose(1)
+        Try
+            sLine = LineInput(1) ' first line skipped
+            While Not EOF(1)
+                sLine = LineInput(1)
+                sTabbed = Split(sLine, vbTab)
+                iWordCount = iWordCount + 1
+                ' A line with fewer tab fields than the chosen column throws here.
+                sWordList(iWordCount) = sTabbed(iWordCol)
+                iWordsSortedToNormal(iWordCount) = iWordCount
+            End While
+        Finally
+            FileClose(1)
+        End Try
 
         ' The index array is sorted in step with the words, so each word keeps its original line
         ' number. The sorted order is what the lookup in AnnotateWordsInPage searches.
@@ -229,6 +232,9 @@ Friend Class frmVariousFeedOperations
                     End If
             End Select
         Next i
+        If iPosPreviousHTMLTag < iLenHTML Then
+            Print(2, Mid(sHTML, iPosPreviousHTMLTag + 1))
+        End If
         FileClose(2)
 
     End Sub
@@ -427,8 +433,7 @@ Friend Class frmVariousFeedOperations
 
         If MsgBox("This may take a long time, hours if you have a lot of data. Are you sure you want to do this?", vbYesNoCancel) = MsgBoxResult.Yes Then
             ofdOpenFile.Title = "Select a file containing the IDs of the feeds to convert into a new project, one per line."
-            ofdOpenFile.ShowDialog()
-            If ofdOpenFile.FileName <> "" Then
+            If ofdOpenFile.ShowDialog() = Windows.Forms.DialogResult.OK AndAlso ofdOpenFile.FileName <> "" Then
                 Me.Text = "Working..."
                 Cursor = Cursors.WaitCursor
                 CreateNewProjectFromSelectedFeeds(ofdOpenFile.FileName, bIgnorelist, 0, "")
@@ -470,8 +475,7 @@ Friend Class frmVariousFeedOperations
 
         If chkSaveToFile.Checked Then
             sfdSaveFile.Title = "Type in a new file name for the" & Str(iFeedCount) & " results"
-            sfdSaveFile.ShowDialog()
-            If sfdSaveFile.FileName <> "" Then
+            If sfdSaveFile.ShowDialog() = Windows.Forms.DialogResult.OK AndAlso sfdSaveFile.FileName <> "" Then
                 ' Two files are written from one chosen name: the name plus ".txt" and the name
                 ' plus "feeds.txt".
                 PrintListOfItemIDsToFile(iFeedHitsByFeed, iFeedCount, sfdSaveFile.FileName & ".txt", 0)
@@ -482,8 +486,7 @@ Friend Class frmVariousFeedOperations
 
         If chkMakeTimeSeriesFilesFromItems.Checked Then
             sfdSaveFile.Title = "Type in an index file name in a new folder for the" & Str(iFeedCount) & " feed results time series"
-            sfdSaveFile.ShowDialog()
-            If sfdSaveFile.FileName <> "" Then
+            If sfdSaveFile.ShowDialog() = Windows.Forms.DialogResult.OK AndAlso sfdSaveFile.FileName <> "" Then
 
                 Dim writer As New System.IO.StreamWriter(sfdSaveFile.FileName & ".txt", False, System.Text.Encoding.UTF8)
                 writer.WriteLine(sSearch & Str(iFeedCount) & " feeds")
