@@ -122,6 +122,7 @@ Partial Friend Class frmWizard
         Dim sFoldername As String
         Dim fReader As StreamReader
 
+        If lstProjects.SelectedIndex < 0 Then Exit Sub
         ' The data folder path is joined to the project name with no separator, so it is expected
         ' to end in a backslash. The import code builds its project paths the same way.
         sAboutFile = sgRSSDataFolder & lstProjects.Items.Item(lstProjects.SelectedIndex).ToString & "\about.txt"
@@ -236,12 +237,11 @@ Partial Friend Class frmWizard
             Next i
 
             If InStr(sWorkingString, "/") > 0 Then
-                iLength = Len(sWorkingString)
-                For i = 1 To iLength
-                    If Mid(sWorkingString, i, 1) = "/" Then
-                        sWorkingString = sWorkingString.Substring(0, i - 1) & "%2F" & Mid(sWorkingString, i + 1)
-                    End If
-                Next i
+                i = InStr(sWorkingString, "/")
+                Do While i > 0
+                    sWorkingString = sWorkingString.Substring(0, i - 1) & "%2F" & Mid(sWorkingString, i + 1)
+                    i = InStr(i + 3, sWorkingString, "/")
+                Loop
 
             End If
         End If
@@ -253,9 +253,9 @@ Partial Friend Class frmWizard
     Private Sub txtNewProjectName_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles txtNewProjectName.KeyPress
         Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
 
-        ' KeyPress fires before the typed character reaches Text, so it is appended here to check
-        ' the name as it will read.
-        EnableSuitableButtons(txtNewProjectName.Text & eventArgs.KeyChar)
+        ' KeyPress fires before the typed character reaches Text, so a printable character is
+        ' appended here to check the name as it will read.
+        EnableSuitableButtons(If(Char.IsControl(eventArgs.KeyChar), txtNewProjectName.Text, txtNewProjectName.Text & eventArgs.KeyChar))
 
         ' Marking the event handled stops a null character from reaching the box.
         If KeyAscii = 0 Then
@@ -496,7 +496,7 @@ Partial Friend Class frmWizard
 
     Private Sub cmdImportData_Click(sender As Object, e As EventArgs) Handles cmdImportData.Click
         sgActiveProject = txtNewProjectName.Text
-        If sgActiveProject.LastIndexOf("\") = sgActiveProject.Length Then sgActiveProject = sgActiveProject.Substring(0, sgActiveProject.Length - 1)
+        If sgActiveProject.EndsWith("\") Then sgActiveProject = sgActiveProject.Substring(0, sgActiveProject.Length - 1)
         If sgActiveProject = "" Then
             MsgBox("Please enter a name for your new project in the box on the screen.")
             Return
@@ -581,8 +581,8 @@ Partial Friend Class frmWizard
         Dim bUseURLInVideo As Boolean = False
         Dim sReplyFilter As String = "*.txt"
         fbdFolderBrowser.Description = "Select folder with saved plain text files. All *.txt files in this folder will be processed."
-        ' End stops the whole program, not just this import, when the folder dialog is cancelled.
-        If Not fbdFolderBrowser.ShowDialog() = DialogResult.OK Then End
+        ' Cancelling the folder dialog leaves this import.
+        If Not fbdFolderBrowser.ShowDialog() = DialogResult.OK Then Exit Sub
         sTextFolder = fbdFolderBrowser.SelectedPath
         Dim sAnonmiseFiles As String = InputBox("Anonymise files?" & vbCrLf &
                                        "F: Full anonymisation - @usernames replaced with numbers and user channel IDs replaced with numbers." & vbCrLf &
