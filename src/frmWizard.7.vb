@@ -40,8 +40,8 @@ Partial Friend Class frmWizard
         Dim frmOptions As frmMozdehConversionOptions
 
         fbdFolderBrowser.Description = "Select folder with ONLY saved Twitter data file(s) - in alphabetical date order. Make this now if you don't have it."
-        ' Cancelling ends the whole application, not just this import.
-        If fbdFolderBrowser.ShowDialog() <> Windows.Forms.DialogResult.OK Then End
+        ' Cancelling leaves this import.
+        If fbdFolderBrowser.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
         sSelectedFolder = fbdFolderBrowser.SelectedPath
 
         Dim sAnonymise As String = InputBox("Anonymise usernames in tweets and for tweeters?" & vbCrLf &
@@ -148,7 +148,7 @@ Partial Friend Class frmWizard
         Dim sPostByMatch As String = InputBox("Enter ID of original poster to extract (leave blank to extract all comments).", "post_by field", "")
 
         fbdFolderBrowser.Description = "Select folder with ONLY saved NetVizz files (*.tab). Name your files with the name of the group that they are from for best results."
-        If fbdFolderBrowser.ShowDialog() <> Windows.Forms.DialogResult.OK Then End
+        If fbdFolderBrowser.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
         sSelectedFolder = fbdFolderBrowser.SelectedPath
 
         'ask if good to use filename for the label, as will normally be the case for Facebook versions, else ask which column has the labels
@@ -241,11 +241,11 @@ Partial Friend Class frmWizard
         Dim swIntermediateFile As StreamWriter
 
         fbdFolderBrowser.Description = "Select folder with ONLY saved PushShift Reddit files (*.*)."
-        If fbdFolderBrowser.ShowDialog() <> Windows.Forms.DialogResult.OK Then End
+        If fbdFolderBrowser.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
 
         sSelectedFolder = fbdFolderBrowser.SelectedPath
         fbdFolderBrowser.Description = "Select folder for extracted tab-sep files."
-        If fbdFolderBrowser.ShowDialog() <> Windows.Forms.DialogResult.OK Then End
+        If fbdFolderBrowser.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
         sTabSelectedFolder = fbdFolderBrowser.SelectedPath
         Dim bApproveUseFilenameAsLabel As Boolean = False
 
@@ -323,7 +323,7 @@ Partial Friend Class frmWizard
             swIntermediateFile.Close()
 
         Next
-        swIntermediateFile.Close() 'last time
+        If swIntermediateFile IsNot Nothing Then swIntermediateFile.Close() 'last time
 
         'Will just pick files with .tab extension in folder and convert.
         twitterMonitor.ConvertTwitterOrTumblrOrYouTubeOrNetvizzFilesToMozdehFormatUTF8(sTabSelectedFolder, "*.tab",
@@ -371,7 +371,7 @@ Partial Friend Class frmWizard
         Dim bIsANDCondition As Boolean = True
 
         fbdFolderBrowser.Description = "Select folder for extracted PushShift Reddit tab-sep files."
-        If fbdFolderBrowser.ShowDialog() <> Windows.Forms.DialogResult.OK Then End
+        If fbdFolderBrowser.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
         Dim sSelectedFolder As String = fbdFolderBrowser.SelectedPath
 
         'Jun 2022 these values are the mapping raw data to Mozdeh "posts" (documents)
@@ -430,7 +430,7 @@ Partial Friend Class frmWizard
                                                 iAuthorIDFieldNum, iLabelFieldNum, iAuthorFieldNum, CInt(sTextFieldNum), iPostDateFieldNum, iLikeCountFieldNum,
                                                 0, 0, -1,
                                                 sgRSSDataFolder & sgActiveProject,
-                                                bLabelWithFilename, False, bIncludeMedia, bIncludeURLDomains, 6, False,
+                                                bLabelWithFilename, False, bIncludeMedia, bIncludeURLDomains, If(bOneCommentPerUser, 6, 0), False,
                                                 bIncludeURLFullAddress,
                                                 bIncludeHashtags, bIncludeMentions,
                                                 False, 0, 0,
@@ -463,7 +463,7 @@ Partial Friend Class frmWizard
         txtNewProjectName.Text = sProjName & " tweeters"
         'get the original Twitter files. First try the project folder, then the original folder
         Dim sFolder As String = sgRSSDataFolder & sProjName & "\raw data\"
-        Dim sOriginalTweets As String() = Directory.GetFiles(sFolder, "*.txt")
+        Dim sOriginalTweets As String() = If(Directory.Exists(sFolder), Directory.GetFiles(sFolder, "*.txt"), New String() {})
         If UBound(sOriginalTweets) < 0 Then
             fbdFolderBrowser.Description = "Select folder with original Mozdeh tweet files"
             If fbdFolderBrowser.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
