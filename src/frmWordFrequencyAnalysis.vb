@@ -188,7 +188,8 @@ Public Class frmWordFrequencyAnalysis
             ' matching items.
             iSubprojectItemsCount = igSubProjectItemsCount
 
-            Call BooleanWordSearch(sQuery, , , "", , , , , "", "", "", sgSubprojectFolder & "\temp999.dat")
+            Dim sSearchQuery As String = sQuery
+            Call BooleanWordSearch(sSearchQuery, , , "", , , , , "", "", "", sgSubprojectFolder & "\temp999.dat")
 
             iSubprojectContainingWordCount = igSubProjectItemsCount
 
@@ -198,7 +199,11 @@ Public Class frmWordFrequencyAnalysis
 
             'compare chi-square for iVocabItemCount and iTempSubprojectContainingWord
 
-            sReportFileName = sgReportsFolder & "\" & s_ChopFileNameExtension(sSubprojectName) & "_" & sQuery & "_chisquare.txt"
+            Dim sSafeQuery As String = sQuery
+            For Each cBad As Char In System.IO.Path.GetInvalidFileNameChars()
+                sSafeQuery = sSafeQuery.Replace(cBad, "_"c)
+            Next
+            sReportFileName = sgReportsFolder & "\" & s_ChopFileNameExtension(sSubprojectName) & "_" & sSafeQuery & "_chisquare.txt"
 
             ' With a query, the baseline is this subproject rather than the whole corpus, and the
             ' matches are the compared subset.
@@ -258,9 +263,8 @@ Public Class frmWordFrequencyAnalysis
         Dim iFeedsMinusOneDayToReport() As Integer
         Dim iFeedsMinusOneDayToReportCount As Integer
 
-        ' sSearch is ByRef. Lowercasing and stemming here also change the caller's query all the
-        ' way back through CompareVocabularyOnSubproject. That affects the report name built after
-        ' the search and the query given to later subprojects in the all-subprojects loop.
+        ' sSearch is ByRef. Lowercasing and stemming here also change the caller's variable, so
+        ' CompareVocabularyOnSubproject passes a copy of its query.
         sSearch = LCase(sSearch)
 
         'need to load IndexOfFeedsOfAllItems if only one feed (site) wanted
@@ -445,6 +449,7 @@ Public Class frmWordFrequencyAnalysis
                                         ((hits_noALL_Two - dExpectNOTALL_A) ^ 2) / dExpectNOTALL_A + _
                                         ((non_hits_all_One - dExpectNOTALL_B) ^ 2) / dExpectNOTALL_B _
                                         )
+                    If Double.IsNaN(dChiSquareScores(i)) OrElse Double.IsInfinity(dChiSquareScores(i)) Then dChiSquareScores(i) = -1
                 Catch ex As Exception
                     dChiSquareScores(i) = -1
                 End Try
