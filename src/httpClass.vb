@@ -186,6 +186,8 @@ Public Class httpClass
                     sgHTML = ""
                     Debug.WriteLine("Error getting URL:" + sURL + vbCrLf + ex.Message)
                     igHttpResponseType = HttpTempDownloadError
+                    If srReader IsNot Nothing Then srReader.Close()
+                    hrsResponse.Close()
                     Exit Sub
                 End Try
             Else
@@ -198,6 +200,7 @@ Public Class httpClass
         ' This is reached only when no exception ended the call. The status is set after the body,
         ' so a read failure above leaves the temporary error in place.
         FlagResponseStatus(hrsResponse, sURL)
+        hrsResponse.Close()
     End Sub
 
     'Flags igHttpResponseType and sgChangedURL based on hrsResponse
@@ -221,7 +224,7 @@ Public Class httpClass
             Case HttpStatusCode.MovedPermanently, HttpStatusCode.Found, HttpStatusCode.SeeOther 'new uniform resource locator
                 sgChangedURL = hrsResponse.Headers.Get("location")
                 If InStr(sgChangedURL, "://", CompareMethod.Binary) < 1 Then
-                    sgChangedURL = "http://" + s_GetHostFromURL(sURL) + sgChangedURL
+                    sgChangedURL = New Uri(New Uri(sURL), If(sgChangedURL, "")).AbsoluteUri
                 End If
                 igHttpResponseType = HttpChangedURL
             ' These codes are listed apart but are handled the same as Case Else, except that
