@@ -336,6 +336,7 @@ Partial Friend Class mdiMain
         ' Assigning the Double to an Integer rounds halves to even. For example, 45 pairs at 0.75
         ' give 46 x 0.75 = 34.5, which becomes position 34.
         iPtr = (k + 1) * fProportionToSetToZero
+        If iPtr > k Then iPtr = k
         fCutoff = fSortArray(iSortIndex(iPtr))
 
         For j = 1 To iMaxNodes
