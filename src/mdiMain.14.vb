@@ -42,9 +42,8 @@ Partial Friend Class mdiMain
                 ' items later in that hour are dropped.
                 dtpLastDate = dtpLastDate.AddHours(frmDates.dtpTime.Value.TimeOfDay.Hours)
             Else
-                ' 23.99 hours is 23:59:24, so without a chosen time the end bound falls late on
-                ' the chosen day.
-                dtpLastDate = dtpLastDate.AddHours(23.99)
+                ' Without a chosen time, the end bound is the last tick of the chosen day.
+                dtpLastDate = dtpLastDate.AddDays(1).AddTicks(-1)
             End If
         End If
 
@@ -52,6 +51,7 @@ Partial Friend Class mdiMain
         Dim iDateColNo As Integer
         ' The column number comes back 1-based; it is made 0-based in the call below.
         GetTwitterRawDataFileAndDateColumnNumbers(sRawTextFile, iDateColNo)
+        If iDateColNo < 1 Then Exit Sub
         sfdSaveFile.FileName = s_ChopFileNameExtension(sRawTextFile) & "time.txt"
         sfdSaveFile.Title = "Enter file to save results to"
         If sfdSaveFile.ShowDialog <> Windows.Forms.DialogResult.OK Then
@@ -144,6 +144,7 @@ Partial Friend Class mdiMain
 
         ' The list shows 1-based column numbers; the calls below pass iColumnNo - 1.
         iColumnNo = Val(InputBox("Column number of usernames/names?" & vbNewLine & sListOfColumnHeaders, , "1"))
+        If iColumnNo < 1 Then Exit Sub
 
         'Now get output file
         sfdSaveFile.Title = "Save file name"
@@ -709,7 +710,7 @@ Partial Friend Class mdiMain
         Call GetTrieOfUsersInProject(saUsernames, iUserItemCounts, isaIndex, isaUserResultsIndex, iUsernames)
 
         ' With no users there is nothing to look up, and the title keeps its "Sorting" text.
-        If iUsernames < 1 Then Exit Sub
+        If iUsernames < 1 Then Me.Cursor = Cursors.Default : Exit Sub
 
         Me.Text = "Checking " & iUsernames & " users for countries previously found"
         System.Windows.Forms.Application.DoEvents()
