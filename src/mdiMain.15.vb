@@ -24,7 +24,7 @@ Partial Friend Class mdiMain
         Dim iUsersId() As Integer = Nothing
         Dim iUsersCount As Integer
         GetTrieOfUsersInProject(sUsers, iUsersLessPtr, iUsersMorePtr, iUsersId, iUsersCount)
-        If iUsersCount < 1 Then Exit Sub
+        If iUsersCount < 1 Then Me.Cursor = System.Windows.Forms.Cursors.Default : Exit Sub
 
         Me.Text = "Checking " & iUsersCount & " users for countries previously found"
         System.Windows.Forms.Application.DoEvents()
@@ -164,10 +164,14 @@ Partial Friend Class mdiMain
                 ' Column 0 is used directly as the index into sgFeedCountry. Unlike
                 ' SaveRSSIndexWithCountries, the URL is not compared.
                 iFeed = Val(cLines(0))
-                srOut.WriteLine(sLine & vbTab & sgFeedCountry(iFeed))
+                If iFeed > 0 And iFeed <= igFeedCount Then
+                    srOut.WriteLine(sLine & vbTab & sgFeedCountry(iFeed))
+                Else
+                    srOut.WriteLine(sLine)
+                End If
             ElseIf UBound(cLines) >= 4 Then
                 iFeed = Val(cLines(0))
-                cLines(5) = sgFeedCountry(iFeed)
+                If iFeed > 0 And iFeed <= igFeedCount Then cLines(5) = sgFeedCountry(iFeed)
                 SaveArrayToFile(cLines, srOut)
             Else
                 srOut.WriteLine(sLine)
@@ -409,12 +413,11 @@ Partial Friend Class mdiMain
 
 
         Dim iPos As Integer
-        ' This first test runs on the original text, so it is case-sensitive, and iPos must be
-        ' above 0. A description starting with the phrase, or holding only "Year Old", returns -1
-        ' even though the clauses below are lowercased.
-        iPos = sDescription.IndexOf("year old")
+        ' This first test runs on the lowercased text, like the clauses below, and iPos must be
+        ' above 0. A description starting with the phrase returns -1.
+        iPos = sDescription.ToLower.IndexOf("year old")
         If iPos < 0 Then
-            iPos = sDescription.IndexOf("years old")
+            iPos = sDescription.ToLower.IndexOf("years old")
         End If
         If iPos > 0 Then
             'might be an age
@@ -685,8 +688,8 @@ Partial Friend Class mdiMain
         bTheyThem = False
         Dim sLc As String
 
-        ' sAuthor and sDescription must not be Nothing. Text of 5 characters or fewer is skipped,
-        ' since the shortest marker, "he/him", has 6.
+        ' sAuthor must not be Nothing; a Nothing sDescription is skipped. Text of 5 characters or
+        ' fewer is skipped, since the shortest marker, "he/him", has 6.
         If sAuthor.Length > 5 Then
             If Not sAuthor.IndexOf("/") < 0 Then
                 sLc = sAuthor.ToLower
@@ -717,7 +720,7 @@ Partial Friend Class mdiMain
 
         ' The description is consulted only when the author text gave no pronouns. It then
         ' overwrites all three flags.
-        If Not bHeHim AndAlso Not bSheHer AndAlso Not bTheyThem AndAlso sDescription.Length > 5 Then
+        If Not bHeHim AndAlso Not bSheHer AndAlso Not bTheyThem AndAlso sDescription IsNot Nothing AndAlso sDescription.Length > 5 Then
             If Not sDescription.IndexOf("/") < 0 Then
                 sLc = sDescription.ToLower
 
