@@ -32,6 +32,7 @@ Partial Friend Class mdiMain
             ' The user answers with a one-based column number, matching the default shown in the
             ' prompt.
             i_ColumnOfTexts = Val(InputBox("Which column contains the TWEETS (select Title column)" + vbCrLf + sFirstLine, , "4"))
+            If i_ColumnOfTexts < 1 Then Return
         End If
 
         sListOfUniqueTexts = s_ChopFileNameExtension(ofdOpenFile.FileName) & "_UniqueTweets.txt"
@@ -149,8 +150,8 @@ Partial Friend Class mdiMain
         End If
         While Not sLine Is Nothing
             arrLine = sLine.Split(vbTab)
-            ' Rows too short to reach the title column are ignored.
-            If UBound(arrLine) >= iTitleCol Then
+            ' Rows too short to reach the title or ID column are ignored.
+            If UBound(arrLine) >= Math.Max(iIdCol, iTitleCol) Then
 
                 ' A full watch URL is reduced to the bare ID so that it matches the IDs stored in
                 ' the time series files.
