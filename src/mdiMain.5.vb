@@ -309,9 +309,9 @@ Partial Friend Class mdiMain
         End If
         On Error Resume Next ' Turn error checking off.
         ' Under Resume Next, an error from Dir leaves sDir as Nothing, which VB compares equal to
-        ' "", so that case falls through to the create branch below.
+        ' "", so that case falls through to the create branch below unless the folder exists.
         sDir = Dir(s & "\*.*", FileAttribute.Directory)
-        If sDir <> "" Then
+        If sDir <> "" OrElse System.IO.Directory.Exists(s) Then
             sgReportsFolder = s
             DefInstance.sfdSaveReports.InitialDirectory = sgReportsFolder
             Exit Sub
@@ -435,7 +435,7 @@ CreateFolder:
                     ' has its next space at 18, so Mid(sLine, 15, 3) gives "123". This holds only
                     ' when the marker starts the line.
                     iEndOfFeedId = InStr(15, sLine, " ")
-                    If iEndOfFeedId < 0 Then
+                    If iEndOfFeedId <= 0 Then
                         MsgBox("Error in file" & sgTimeSeriesDirectory & sgOrderedTimeSeriesFileName(i) & " at line " & sLine & vbCrLf & "Continuing anyway")
                     Else
                         iFeedID = Val(Mid(sLine, 15, iEndOfFeedId - 15))
@@ -470,6 +470,7 @@ CreateFolder:
 
 
 ListFirstIDinEachFeed:
+        FileClose(1, 2)
         MsgBox("ListFirstIDinEachFeed file error!" & vbCrLf & Err.Description)
     End Sub
 
