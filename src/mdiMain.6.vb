@@ -195,10 +195,10 @@ Partial Friend Class mdiMain
                 Application.DoEvents()
                 swrNew = New System.IO.StreamWriter(sFile)
             Catch exErr As Exception
-                ' Answering No carries on with this file. Yes or Cancel ends the whole run,
-                ' leaving files already processed in their rewritten form.
+                ' Answering No skips this file and carries on with the next. Yes or Cancel ends
+                ' the whole run, leaving files already processed in their rewritten form.
                 If MsgBox("Error, give up? " & exErr.Message, MsgBoxStyle.YesNoCancel) = MsgBoxResult.No Then
-                    'Continue
+                    Continue For
                 Else
                     Exit Sub
                 End If
