@@ -179,7 +179,7 @@ Partial Friend Class mdiMain
         Application.DoEvents()
 
         ' if there are more than 1000 feeds then just store the first 1000
-        If igFeedCount > 1001 Then
+        If igFeedCount > 1000 Then
             ExtractFirstLinesOfFile(sSaveFeedsFilename, 1, 1001, s_ChopFileNameExtension(sSaveFeedsFilename) + "_top1000.txt", False, False)
         End If
 
@@ -417,9 +417,9 @@ Partial Friend Class mdiMain
             End If
         Next iItem
 
-        ' When either gender has no posts, the method returns here, and every geometric mean
-        ' array, including the all-users one, stays at zero.
-        If iMaleCount = 0 OrElse iFemaleCount = 0 Then Exit Sub
+        ' When there are no posts, the method returns here, and every geometric mean
+        ' array stays at zero. A gender with no posts keeps its own arrays at zero.
+        If iAllCount = 0 Then Exit Sub
 
         ' create arrays of index numbers for citations bu gender
         Dim iLabelsMaleIndex(iMaleCount) As Integer
@@ -465,7 +465,7 @@ Partial Friend Class mdiMain
         Next iPos
 
         ' process the last label
-        Stats.ConfidenceIntervalGeometric1(iLabelsMaleCitesClass, iClassCount, fMaleGeomeanCitations(iLabelsMalePtrsApply(iLabelsMaleIndex(iMaleCount))), fMaleGeomeanCitationsL95(iLabelsMalePtrsApply(iLabelsMaleIndex(iMaleCount))), fMaleGeomeanCitationsU95(iLabelsMalePtrsApply(iLabelsMaleIndex(iMaleCount))))
+        If iMaleCount > 0 Then Stats.ConfidenceIntervalGeometric1(iLabelsMaleCitesClass, iClassCount, fMaleGeomeanCitations(iLabelsMalePtrsApply(iLabelsMaleIndex(iMaleCount))), fMaleGeomeanCitationsL95(iLabelsMalePtrsApply(iLabelsMaleIndex(iMaleCount))), fMaleGeomeanCitationsU95(iLabelsMalePtrsApply(iLabelsMaleIndex(iMaleCount))))
 
         ' repeat the above for the female-tweeted label citations
         iClassCount = 0
@@ -482,7 +482,7 @@ Partial Friend Class mdiMain
         Next iPos
 
         ' process the last label
-        Stats.ConfidenceIntervalGeometric1(iLabelsMaleCitesClass, iClassCount, fFemaleGeomeanCitations(iLabelsFemalePtrsApply(iLabelsFemaleIndex(iFemaleCount))), fFemaleGeomeanCitationsL95(iLabelsFemalePtrsApply(iLabelsFemaleIndex(iFemaleCount))), fFemaleGeomeanCitationsU95(iLabelsFemalePtrsApply(iLabelsFemaleIndex(iFemaleCount))))
+        If iFemaleCount > 0 Then Stats.ConfidenceIntervalGeometric1(iLabelsMaleCitesClass, iClassCount, fFemaleGeomeanCitations(iLabelsFemalePtrsApply(iLabelsFemaleIndex(iFemaleCount))), fFemaleGeomeanCitationsL95(iLabelsFemalePtrsApply(iLabelsFemaleIndex(iFemaleCount))), fFemaleGeomeanCitationsU95(iLabelsFemalePtrsApply(iLabelsFemaleIndex(iFemaleCount))))
 
         ' repeat the above for the all tweeted label citations
         iClassCount = 0
