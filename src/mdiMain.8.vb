@@ -238,6 +238,9 @@ Partial Friend Class mdiMain
 			sFileSpec = "*_Female.txt"
 		End If
 		
+		If Not Directory.Exists(sgDataFolder) Then
+			Directory.CreateDirectory(sgDataFolder)
+		End If
 		' "*.txt" has 5 characters, so only a gender pattern ("*_Male.txt" with 10, "*_Female.txt"
 		' with 12) passes this test.
 		If sFileSpec.Length > 6 Then 'have selected a gender which requires a filespec
@@ -250,9 +253,6 @@ Partial Friend Class mdiMain
 					Call twitter.SplitRawDataFolderByGender(sRawTweetsFiles(0))
 				End If
 			End If
-		End If
-		If Not Directory.Exists(sgDataFolder) Then
-			Directory.CreateDirectory(sgDataFolder)
 		End If
 		sRawTweetsFiles = Directory.GetFiles(sgDataFolder, sFileSpec)
 		
@@ -289,8 +289,8 @@ Partial Friend Class mdiMain
 		'Get the user and text columns
 		sColHeaderList = s_ListColumnHeaders(sRawTweetsFile, sColHeaders)
 		' Headers are 0-based and columns 1-based. A "Title" header at index 3 means column 4, and
-		' "AuthorURL" at index 8 means column 9. IndexOf is case-sensitive. Non-numeric answers
-		' give column 0, which is not checked here.
+		' "AuthorURL" at index 8 means column 9. IndexOf is case-sensitive. A cancelled or
+		' non-numeric answer gives column 0, which makes the caller stop.
 		If Not sColHeaders Is Nothing AndAlso UBound(sColHeaders) >= 3 AndAlso sColHeaders(3).IndexOf("Title") >= 0 Then
 			iTweetsCol = 4
 		Else
@@ -301,6 +301,7 @@ Partial Friend Class mdiMain
 		Else
 			iTweetersCol = Val(InputBox("Which column contains the tweetERs or users (select AuthorURL col.)" & vbNewLine & sColHeaderList, "NOT AuthorName col", "9"))
 		End If
+		If iTweetsCol < 1 OrElse iTweetersCol < 1 Then Exit Function
 		Return True
 	End Function
 	
@@ -309,11 +310,11 @@ Partial Friend Class mdiMain
 		Dim sRawTextsFiles() As String
 		Dim sColHeaders() As String
 
-		If Not Directory.Exists(sgDataFolder) Then
-			Directory.CreateDirectory(sgDataFolder)
-		End If
 		If sgDataFolder Is Nothing OrElse sgDataFolder = "" Then
 			sgDataFolder = sgRSSDataFolder & sgActiveProject & "raw data"
+		End If
+		If Not Directory.Exists(sgDataFolder) Then
+			Directory.CreateDirectory(sgDataFolder)
 		End If
 		
 		' A single "*_AllFiltered.txt" file is preferred. Any .txt file is considered only when
@@ -443,41 +444,44 @@ Partial Friend Class mdiMain
 		' Converts the 1-based column to an index into the split fields.
 		iSourceCol = iSourceCol - 1
 
-		srSourceFile = New StreamReader(sSourceFile)
-		swMainResultsFile = New StreamWriter(sMainResultsFile)
-		swURLListFile = New StreamWriter(sURLListFile)
+		Try
+			srSourceFile = New StreamReader(sSourceFile)
+			swMainResultsFile = New StreamWriter(sMainResultsFile)
+			swURLListFile = New StreamWriter(sURLListFile)
 
-		Do 
-			sTextLine = srSourceFile.ReadLine
-			If Not sTextLine Is Nothing Then
-				' Empty lines are dropped from the output. Lines too short to have the column, or
-				' without the marker, are copied unchanged.
-				If sTextLine <> "" Then
-					sSeparator = sTextLine.Split(vbTab)
-					If UBound(sSeparator) >= iSourceCol Then
-						If sSeparator(iSourceCol).IndexOf("://") >= 0 Then
-							Call RemoveShortURLsFromText(sSeparator(iSourceCol), swURLListFile)
+			Do 
+				sTextLine = srSourceFile.ReadLine
+				If Not sTextLine Is Nothing Then
+					' Empty lines are dropped from the output. Lines too short to have the column, or
+					' without the marker, are copied unchanged.
+					If sTextLine <> "" Then
+						sSeparator = sTextLine.Split(vbTab)
+						If UBound(sSeparator) >= iSourceCol Then
+							If sSeparator(iSourceCol).IndexOf("://") >= 0 Then
+								Call RemoveShortURLsFromText(sSeparator(iSourceCol), swURLListFile)
 
-							' Rebuilds the line with tabs between fields and none after the last,
-							' so only the edited column differs.
-							For iParts = 0 To UBound(sSeparator) - 1
-								swMainResultsFile.Write(sSeparator(iParts) & vbTab)
-							Next iParts
-							swMainResultsFile.WriteLine(sSeparator(UBound(sSeparator)))
+								' Rebuilds the line with tabs between fields and none after the last,
+								' so only the edited column differs.
+								For iParts = 0 To UBound(sSeparator) - 1
+									swMainResultsFile.Write(sSeparator(iParts) & vbTab)
+								Next iParts
+								swMainResultsFile.WriteLine(sSeparator(UBound(sSeparator)))
+							Else
+								swMainResultsFile.WriteLine(sTextLine)
+							End If
 						Else
 							swMainResultsFile.WriteLine(sTextLine)
 						End If
-					Else
-						swMainResultsFile.WriteLine(sTextLine)
 					End If
 				End If
-			End If
-		Loop Until sTextLine Is Nothing
+			Loop Until sTextLine Is Nothing
 
-		srSourceFile.Close()
+		Finally
+			If Not srSourceFile Is Nothing Then srSourceFile.Close()
 
-		swMainResultsFile.Close()
-		swURLListFile.Close()
+			If Not swMainResultsFile Is Nothing Then swMainResultsFile.Close()
+			If Not swURLListFile Is Nothing Then swURLListFile.Close()
+		End Try
 
 	End Sub
 	
@@ -488,6 +492,7 @@ Partial Friend Class mdiMain
 		Dim sChar As String
 
 		iPtr = sText.IndexOf("http://")
+		If iPtr < 0 Then iPtr = sText.IndexOf("https://")
 		Do Until iPtr < 0
 			iScanPtr = iPtr + 6 'start AT the http: chars
 			Do While iScanPtr > 0
@@ -512,6 +517,7 @@ Partial Friend Class mdiMain
 			' Each pass removes the link it found, so searching again from the start reaches the
 			' next one. The loop ends when none are left.
 			iPtr = sText.IndexOf("http://")
+			If iPtr < 0 Then iPtr = sText.IndexOf("https://")
 		Loop 
 	End Sub
 
@@ -562,37 +568,40 @@ Partial Friend Class mdiMain
 		' copied unchanged.
 		iSourceCol = iSourceCol - 1
 
-		srSourceFile = New StreamReader(sSourceFile)
-		swTargetFile = New StreamWriter(sTargetFile)
-		swHashtagListFile = New StreamWriter(sHashtagListFile)
+		Try
+			srSourceFile = New StreamReader(sSourceFile)
+			swTargetFile = New StreamWriter(sTargetFile)
+			swHashtagListFile = New StreamWriter(sHashtagListFile)
 
-		Do 
-			sTextLine = srSourceFile.ReadLine
-			If Not sTextLine Is Nothing Then
-				If sTextLine <> "" Then
-					sSeparator = sTextLine.Split(vbTab)
-					If UBound(sSeparator) >= iSourceCol Then
-						If sSeparator(iSourceCol).IndexOf("#") >= 0 Then
-							Call RemoveHashtagsFromText(sSeparator(iSourceCol), swHashtagListFile)
+			Do 
+				sTextLine = srSourceFile.ReadLine
+				If Not sTextLine Is Nothing Then
+					If sTextLine <> "" Then
+						sSeparator = sTextLine.Split(vbTab)
+						If UBound(sSeparator) >= iSourceCol Then
+							If sSeparator(iSourceCol).IndexOf("#") >= 0 Then
+								Call RemoveHashtagsFromText(sSeparator(iSourceCol), swHashtagListFile)
 
-							For iParts = 0 To UBound(sSeparator) - 1
-								swTargetFile.Write(sSeparator(iParts) & vbTab)
-							Next iParts
-							swTargetFile.WriteLine(sSeparator(UBound(sSeparator)))
+								For iParts = 0 To UBound(sSeparator) - 1
+									swTargetFile.Write(sSeparator(iParts) & vbTab)
+								Next iParts
+								swTargetFile.WriteLine(sSeparator(UBound(sSeparator)))
+							Else
+								swTargetFile.WriteLine(sTextLine)
+							End If
 						Else
 							swTargetFile.WriteLine(sTextLine)
 						End If
-					Else
-						swTargetFile.WriteLine(sTextLine)
 					End If
 				End If
-			End If
-		Loop Until sTextLine Is Nothing
+			Loop Until sTextLine Is Nothing
 
-		srSourceFile.Close()
+		Finally
+			If Not srSourceFile Is Nothing Then srSourceFile.Close()
 
-		swTargetFile.Close()
-		swHashtagListFile.Close()
+			If Not swTargetFile Is Nothing Then swTargetFile.Close()
+			If Not swHashtagListFile Is Nothing Then swHashtagListFile.Close()
+		End Try
 
 	End Sub
 
