@@ -110,8 +110,9 @@ Partial Class mdiMain
         Dim sFilename As String = ofdOpenFile.FileName
 
         sCh = "Which column contains the text (enter 1 if no columns in file)"
-        ' Val gives 0 for non-numeric input, and the value is passed on unchecked.
+        ' Val gives 0 for non-numeric or cancelled input, which ends the command here.
         iCol = Val(InputBox(sCh & s_ListColumnHeaders(sFilename, sColHeaders), , "4"))
+        If iCol < 1 Then Exit Sub
 
         ' Stopwords are lowered too when Yes is chosen, so the two sides match.
         iResponse = MsgBox("Convert all tweets to lower case? This is normally necessary because stopword matching is case sensitive", MsgBoxStyle.YesNo)
@@ -192,38 +193,41 @@ Partial Class mdiMain
 
         Dim srText As New IO.StreamReader(sInputFile)
         Dim swTarget As New System.IO.StreamWriter(sSaveFileName)
+        Try
 
-        sLine = srText.ReadLine
-        While Not sLine Is Nothing
-            If sLine <> "" Then
-                ' A line that starts with a tab fails this test and is treated as untabbed.
-                ' Untabbed lines are processed whole whatever column was chosen, and the header
-                ' line is processed too.
-                If sLine.IndexOf(vbTab) > 0 Then
-                    ' tab-delimitered
-                    bProgress = True
-                    sItems = sLine.Split(vbTab)
-                    If UBound(sItems) >= iTextCol Then
-                        sItems(iTextCol) = s_RemoveStopwords(sItems(iTextCol), bConvertToLowerCase, sStopWord, iStopWordCount)
+            sLine = srText.ReadLine
+            While Not sLine Is Nothing
+                If sLine <> "" Then
+                    ' A line that starts with a tab fails this test and is treated as untabbed.
+                    ' Untabbed lines are processed whole whatever column was chosen, and the header
+                    ' line is processed too.
+                    If sLine.IndexOf(vbTab) > 0 Then
+                        ' tab-delimitered
+                        bProgress = True
+                        sItems = sLine.Split(vbTab)
+                        If UBound(sItems) >= iTextCol Then
+                            sItems(iTextCol) = s_RemoveStopwords(sItems(iTextCol), bConvertToLowerCase, sStopWord, iStopWordCount)
+
+                        End If
+                        ' The line is rejoined with tabs in the same order, so the column positions do
+                        ' not change.
+                        swTarget.Write(sItems(0))
+                        For iCol = 1 To UBound(sItems)
+                            swTarget.Write(vbTab & sItems(iCol))
+                        Next
+                        swTarget.WriteLine()
+                    Else
+                        swTarget.WriteLine(s_RemoveStopwords(sLine, bConvertToLowerCase, sStopWord, iStopWordCount))
 
                     End If
-                    ' The line is rejoined with tabs in the same order, so the column positions do
-                    ' not change.
-                    swTarget.Write(sItems(0))
-                    For iCol = 1 To UBound(sItems)
-                        swTarget.Write(vbTab & sItems(iCol))
-                    Next
-                    swTarget.WriteLine()
-                Else
-                    swTarget.WriteLine(s_RemoveStopwords(sLine, bConvertToLowerCase, sStopWord, iStopWordCount))
-
                 End If
-            End If
-            sLine = srText.ReadLine
-            bProgress = False
-        End While
-        srText.Close()
-        swTarget.Close()
+                sLine = srText.ReadLine
+                bProgress = False
+            End While
+        Finally
+            srText.Close()
+            swTarget.Close()
+        End Try
 
     End Sub
     Private Function s_RemoveStopwords(ByVal sText As String, ByVal bConvertToLowerCase As Boolean, ByRef sStopWord() As String, ByRef iStopWordCount As Int32) As String
@@ -512,12 +516,13 @@ Partial Class mdiMain
 
         While True
             sNewProject = InputBox("Enter name for the new project - alphanumeric characters and spaces only; please don't use a previously-used project name", , sgActiveProject.TrimEnd("\"c, "/"c) & " modified")
+            If sNewProject = "" Then Exit Sub
             ' Backslashes become spaces so the name makes a single folder under sgRSSDataFolder,
             ' not a nested path.
             sNewProject = sNewProject.Replace("\", " ")
             Try
-                ' The loop only ends once a new folder has been created. An existing name asks
-                ' again.
+                ' Apart from a cancelled prompt, the loop only ends once a new folder has been
+                ' created. An existing name asks again.
                 If IO.Directory.Exists(sgRSSDataFolder & "\" & sNewProject) Then
                     MsgBox("Sorry, that project already exists: " & sNewProject)
                 Else
@@ -571,7 +576,7 @@ Partial Class mdiMain
         LookBusy("Working")
 
         ' The fail file name is built from the chosen results name.
-        sResponse = s_ExpandShortURLs(ofdOpenFile.FileName, sShortURLFormats, iMillisecsDelay, iService, sfdSaveFile.FileName, s_ChopFileNameExtension(sfdSaveFile.FileName) & "_fail [not data file].txt", 4)
+        sResponse = s_ExpandShortURLs(ofdOpenFile.FileName, sShortURLFormats, iMillisecsDelay, iService, sfdSaveFile.FileName, s_ChopFileNameExtension(sfdSaveFile.FileName) & "_fail [not data file].txt", iColToProcess - 1)
         LookReady(sResponse & vbCrLf & vbCrLf & "This does not affect the currently loaded project. To see the full URLs in a new project, use the Import Data wizard with a new project",
                   "Finished Expand short URLs service " & iService & "! " & Me.Text)
 
@@ -593,7 +598,6 @@ Partial Class mdiMain
         Dim sValidFormats() As String = sShortURLFormats.Split("|"c)
 
         Application.DoEvents()
-        iColToProcess = -1
         Dim srText As IO.StreamReader
         Dim swResults As IO.StreamWriter
         Dim swFail As IO.StreamWriter
@@ -614,7 +618,7 @@ Partial Class mdiMain
             If sLine.IndexOf("http://") < 0 Then
                 'must be ColumnHeaders
 
-                swResults.WriteLine("UnshortendedURL" & vbTab & sLine)
+                swResults.WriteLine(sLine)
                 sLine = srText.ReadLine
 
             End If
