@@ -445,7 +445,7 @@ Partial Module modBasicFileOperations
     ''' </summary>
     Public Function s_ExtractNounPhrase(ByRef sWords() As String) As String
         Dim i As Integer
-        Dim sOut As String
+        Dim sOut As String = ""
 
         If sWords Is Nothing Then Return ""
 
@@ -488,7 +488,7 @@ Partial Module modBasicFileOperations
     ''' </summary>
     Public Function s_ExtractNounPhraseFromEnd(ByRef sWords() As String) As String
         Dim i As Integer
-        Dim sOut As String
+        Dim sOut As String = ""
 
         If sWords Is Nothing Then Return ""
 
@@ -763,33 +763,34 @@ Partial Module modBasicFileOperations
         Dim iLastCRCharNum As Integer
         Dim iNumCR As Integer
 
-        Using pathSourceReader As New StreamReader(sSourceFile)
-            Do While Not pathSourceReader.EndOfStream
-                Dim oBuffer(1) As Char
-                pathSourceReader.Read(oBuffer, 0, 1)
-                iCharNum += 1
-                If oBuffer(0) = vbCr Then
-                    ' Writes the 1-based character position of each CR and the number of
-                    ' characters since the previous CR, counting the CR itself. Example: "ab" &
-                    ' vbCrLf & "cd" & vbCr gives rows 3/3 and 7/4, because the LF is counted in
-                    ' the next line. Positions count decoded characters, not bytes. Files with
-                    ' only LF line ends give no rows and return 0.
-                    writeFile.WriteLine(iCharNum & vbTab & iCharNum - iLastCRCharNum)
-                    iLastCRCharNum = iCharNum
-                    iNumCR += 1
-                    ' Every 1000 CRs the form caption shows progress and DoEvents lets the window
-                    ' repaint; other UI events can also run mid-loop.
-                    If iNumCR Mod 1000 = 0 Then
-                        frmForm.Text = iNumCR & " lines, av chars per line: " & CDbl(iCharNum) / CDbl(iNumCR)
-                        Application.DoEvents()
+        Try
+            Using pathSourceReader As New StreamReader(sSourceFile)
+                Do While Not pathSourceReader.EndOfStream
+                    Dim oBuffer(1) As Char
+                    pathSourceReader.Read(oBuffer, 0, 1)
+                    iCharNum += 1
+                    If oBuffer(0) = vbCr Then
+                        ' Writes the 1-based character position of each CR and the number of
+                        ' characters since the previous CR, counting the CR itself. Example: "ab" &
+                        ' vbCrLf & "cd" & vbCr gives rows 3/3 and 7/4, because the LF is counted in
+                        ' the next line. Positions count decoded characters, not bytes. Files with
+                        ' only LF line ends give no rows and return 0.
+                        writeFile.WriteLine(iCharNum & vbTab & iCharNum - iLastCRCharNum)
+                        iLastCRCharNum = iCharNum
+                        iNumCR += 1
+                        ' Every 1000 CRs the form caption shows progress and DoEvents lets the window
+                        ' repaint; other UI events can also run mid-loop.
+                        If iNumCR Mod 1000 = 0 Then
+                            frmForm.Text = iNumCR & " lines, av chars per line: " & CDbl(iCharNum) / CDbl(iNumCR)
+                            Application.DoEvents()
+                        End If
+
                     End If
-
-                End If
-            Loop
-        End Using
-
-
-        writeFile.Close()
+                Loop
+            End Using
+        Finally
+            writeFile.Close()
+        End Try
         Return iNumCR
 
 
@@ -864,8 +865,10 @@ Partial Module modBasicFileOperations
                         End If
 
                     Else
-                        If sLineA <> "" Then MsgBox("Warning! Only the input file had a non-zero line! " & Join(sArrayB, vbTab))
+                        MsgBox("Warning! Only the input file had a non-zero line! " & Join(sArrayA, vbTab))
                     End If
+                Else
+                    PrintLine(iFichierC, LineInput(iFichierB))
                 End If
             Else
                 sLineA = LineInput(iFichierB)
