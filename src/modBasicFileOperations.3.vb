@@ -54,11 +54,9 @@ Partial Module modBasicFileOperations
 
             sLine = srIn2.ReadLine
             If bFilesContainHeaderLines Then
-                swOut.WriteLine(iHashIndexSorted(1) & Chr(9) & sLine)
                 ' Entry 1 is marked as matched so that it is not written again in the unmatched
                 ' pass.
                 iHashIndexMatched(1) = True
-                sLine = srIn2.ReadLine
             End If
 
             While Not sLine Is Nothing
@@ -726,7 +724,7 @@ Partial Module modBasicFileOperations
                     If sMatch1(iTriePosition) = "" Then sMatch1(iTriePosition) = sElement(0)
                 End If
                 'domain names
-                If (sElement(0) <> "") AndAlso (sElement(2) <> "") Then
+                If (sElement(0) <> "") AndAlso UBound(sElement) >= 2 AndAlso (sElement(2) <> "") Then
                     iTriePosition = i_GetTriePositionForString(sElement(2), sDomainNameArray, iDomainIDs, iDomainPosition, iDomainTrieNextPosition, False)
                     If sMatch2(iTriePosition) = "" Then sMatch2(iTriePosition) = sElement(0)
                 End If
