@@ -37,6 +37,7 @@ Partial Module modBasicFileOperations
         Try
             ' Seconds per item times items left, in hours: 120 s for 40 of 100 gives 3 × 60 = 180
             ' s, or 0.05.
+            If iDoneSoFar = 0 Then Return 0
             Dim fRateOfDoing As Double = dTimeSoFar / iDoneSoFar
             Return fRateOfDoing * (iTotalToDo - iDoneSoFar) / 3600
         Catch ex As Exception
@@ -619,7 +620,7 @@ Partial Module modBasicFileOperations
         End If
 
         Dim sPos As String = sText.IndexOf(sChar)
-        If sPos + sChar.Length >= sText.Length Then
+        If sPos < 0 OrElse sPos + sChar.Length >= sText.Length Then
             Return ""
         End If
         Return sText.Substring(sPos + sChar.Length)
@@ -816,73 +817,76 @@ Partial Module modBasicFileOperations
 
         Dim swTargetFile As New StreamWriter(sTargetFile)
 
-        ' save the header
-        sLine = srSourceFile.ReadLine
-        If Not sLine Is Nothing Then
-            swTargetFile.WriteLine(sLine)
+        Try
+            ' save the header
             sLine = srSourceFile.ReadLine
-        End If
-
-        While Not sLine Is Nothing
-
-            sLineSplit = sLine.Split(vbTab)
-            ' make sure there's enough columns
-            If UBound(sLineSplit) >= iMaxColUsed Then
-                ' record what it is if new and return the position in the array
-                iDataArrayPos = Trie.i_GetTriePositionForString(sLineSplit(iUserCol), sDataArray, iDataArrayLessPtr, iDataArrayMorePtr, iDataArrayCountSorted, False)
-                iDataArrayCount(iDataArrayPos) += 1
-                iNewDataArrayCount += 1
-                sNewDataArray(iNewDataArrayCount) = sLine
-                ' put the index of the post into a different array that will be sorted later
-                iIndexOfSortedDataArray(iNewDataArrayCount) = iDataArrayPos
+            If Not sLine Is Nothing Then
+                swTargetFile.WriteLine(sLine)
+                sLine = srSourceFile.ReadLine
             End If
 
-            sLine = srSourceFile.ReadLine
-        End While
+            While Not sLine Is Nothing
 
-        srSourceFile.Close()
+                sLineSplit = sLine.Split(vbTab)
+                ' make sure there's enough columns
+                If UBound(sLineSplit) >= iMaxColUsed Then
+                    ' record what it is if new and return the position in the array
+                    iDataArrayPos = Trie.i_GetTriePositionForString(sLineSplit(iUserCol), sDataArray, iDataArrayLessPtr, iDataArrayMorePtr, iDataArrayCountSorted, False)
+                    iDataArrayCount(iDataArrayPos) += 1
+                    iNewDataArrayCount += 1
+                    sNewDataArray(iNewDataArrayCount) = sLine
+                    ' put the index of the post into a different array that will be sorted later
+                    iIndexOfSortedDataArray(iNewDataArrayCount) = iDataArrayPos
+                End If
 
-        ' sort the lines so that each user's lines are together
-        Dim iIndexOfNewDataArray(iNewDataArrayCount + 1) As Integer
-        For i = 1 To iNewDataArrayCount
-            iIndexOfNewDataArray(i) = i
-        Next
-        ' Sorts line numbers by the position recorded for each line's user, so lines of the same
-        ' user become adjacent.
-        Sort.QuickSortNumbersViaIndex(iIndexOfSortedDataArray, iIndexOfNewDataArray, 1, iNewDataArrayCount)
+                sLine = srSourceFile.ReadLine
+            End While
 
-        ' i is the current row, j is where the target goes
-        i = 1
+            srSourceFile.Close()
 
-        ' split current line into columns
-        sLineSplit = sNewDataArray(iIndexOfNewDataArray(i)).Split(vbTab)
-        ' At least one row with both columns is needed after the header, or this split has no line
-        ' to work on.
-        b.Append(sLineSplit(iTextCol) & " ")
+            ' sort the lines so that each user's lines are together
+            Dim iIndexOfNewDataArray(iNewDataArrayCount + 1) As Integer
+            For i = 1 To iNewDataArrayCount
+                iIndexOfNewDataArray(i) = i
+            Next
+            ' Sorts line numbers by the position recorded for each line's user, so lines of the same
+            ' user become adjacent.
+            Sort.QuickSortNumbersViaIndex(iIndexOfSortedDataArray, iIndexOfNewDataArray, 1, iNewDataArrayCount)
 
-        For j = 2 To iNewDataArrayCount
-            ' A change of user position ends a group. The group's text is flushed using the line
-            ' at i, its first member in sorted order.
-            If iIndexOfSortedDataArray(iIndexOfNewDataArray(j)) <> iIndexOfSortedDataArray(iIndexOfNewDataArray(i)) Then
+            ' i is the current row, j is where the target goes
+            i = 1
+
+            ' split current line into columns
+            sLineSplit = sNewDataArray(iIndexOfNewDataArray(i)).Split(vbTab)
+            ' At least one row with both columns is needed after the header, or this split has no line
+            ' to work on.
+            b.Append(sLineSplit(iTextCol) & " ")
+
+            For j = 2 To iNewDataArrayCount
+                ' A change of user position ends a group. The group's text is flushed using the line
+                ' at i, its first member in sorted order.
+                If iIndexOfSortedDataArray(iIndexOfNewDataArray(j)) <> iIndexOfSortedDataArray(iIndexOfNewDataArray(i)) Then
+                    Dim sLineDataSplit() As String = sNewDataArray(iIndexOfNewDataArray(i)).Split(vbTab)
+                    sLineDataSplit(iTextCol) = b.ToString.Trim
+                    SaveArrayToFile(sLineDataSplit, swTargetFile)
+                    b.Clear()
+
+                    i = j
+                End If
+                sLineSplit = sNewDataArray(iIndexOfNewDataArray(j)).Split(vbTab)
+                b.Append(sLineSplit(iTextCol) & " ")
+            Next
+
+            If i > 0 Then
                 Dim sLineDataSplit() As String = sNewDataArray(iIndexOfNewDataArray(i)).Split(vbTab)
                 sLineDataSplit(iTextCol) = b.ToString.Trim
                 SaveArrayToFile(sLineDataSplit, swTargetFile)
-                b.Clear()
-
-                i = j
             End If
-            sLineSplit = sNewDataArray(iIndexOfNewDataArray(j)).Split(vbTab)
-            b.Append(sLineSplit(iTextCol) & " ")
-        Next
 
-        If i > 0 Then
-            Dim sLineDataSplit() As String = sNewDataArray(iIndexOfNewDataArray(i)).Split(vbTab)
-            sLineDataSplit(iTextCol) = b.ToString.Trim
-            SaveArrayToFile(sLineDataSplit, swTargetFile)
-        End If
-
-        srSourceFile.Close()
-        swTargetFile.Close()
+        Finally
+            srSourceFile.Close()
+            swTargetFile.Close()
+        End Try
 
     End Sub
 
