@@ -195,6 +195,8 @@ ProcError:
                     FileGet(126, iY(iCurrentArrayCount))
                     If iNextX <> iXToGet Then iCurrentArrayCount = iCurrentArrayCount - 1
                 Loop
+                FileClose(126)
+                bFileOpen = False
             Case ARRAY_SAVE_TARGETS_IN_SAME_ORDER_LIST_FORMAT, ARRAY_SAVE_TARGET_LIST_FORMAT, ARRAY_SAVE_UNIQUE_TARGET_LIST_FORMAT
                 Do Until EOF(126)
                     FileGet(126, iLastXInPage)
@@ -398,7 +400,7 @@ ProcError:
 
         ' Without append, all page files for this base are removed first, so pages that receive no
         ' data this time do not keep old records.
-        If Not iAppendIfFileExists And Dir(sBaseFileNameAndPath & ".page*.dat", FileAttribute.Normal) <> "" Then
+        If iAppendIfFileExists = 0 And Dir(sBaseFileNameAndPath & ".page*.dat", FileAttribute.Normal) <> "" Then
             'eliminate the old file if it is there (otherwise it will be added to the back of the existing pages and mrss up later output!)
             Kill(sBaseFileNameAndPath & ".page*.dat")
         End If
@@ -494,7 +496,7 @@ ProcError:
                         Else
                             iNewLoadFlag2 = -1
                         End If
-                        If iAppendIfFileExists Then
+                        If iAppendIfFileExists Or iArrayType = ARRAY_SAVE_TARGETS_IN_SAME_ORDER_LIST_FORMAT Then
                             FileOpen(1, sBaseFileNameAndPath & ".page" & Format(iPage) & ".dat", OpenMode.Binary)
                             ReadToTheEndOfCurrentFileOfLong(1)
                         Else
@@ -673,6 +675,8 @@ ProcError:
         'Add the second file onto an existing file, modifying the file. DOESN'T preserve the order of the target array BUT otherwise
         ' modified with fix compatible with Unicode, April 2014
 
+        Dim mFS1 As System.IO.FileStream = Nothing, mFS2 As System.IO.FileStream = Nothing, mFS As System.IO.FileStream = Nothing
+
         Dim i As Integer, j As Integer, k As Integer
         Dim iX1 As Integer, iX2 As Integer
         Dim iY1 As Integer, iY2 As Integer
@@ -703,24 +707,23 @@ ProcError:
             ' result is written under the original name. The .temp copy is deleted only after a
             ' complete merge.
             My.Computer.FileSystem.MoveFile(sMainFileNameAndPath, sMainFileNameAndPath & ".temp")
-            Dim mFS1 As New System.IO.FileStream(sMainFileNameAndPath & ".temp", IO.FileMode.Open, IO.FileAccess.Read)
+            mFS1 = New System.IO.FileStream(sMainFileNameAndPath & ".temp", IO.FileMode.Open, IO.FileAccess.Read)
             Dim mBinRead1 As New IO.BinaryReader(mFS1)
-            Dim mFS2 As New System.IO.FileStream(sSecondFileNameAndPath, IO.FileMode.Open, IO.FileAccess.Read)
+            mFS2 = New System.IO.FileStream(sSecondFileNameAndPath, IO.FileMode.Open, IO.FileAccess.Read)
             Dim mBinRead2 As New IO.BinaryReader(mFS2)
-            Dim mFS As New System.IO.FileStream(sMainFileNameAndPath, IO.FileMode.CreateNew, IO.FileAccess.Write)
+            mFS = New System.IO.FileStream(sMainFileNameAndPath, IO.FileMode.CreateNew, IO.FileAccess.Write)
             Dim mBinWrt As New IO.BinaryWriter(mFS)
 
-            ' PeekChar gives -1 at the end of a stream, so the loop runs while either input still
-            ' has data.
-            Do While mBinRead1.PeekChar() <> -1 Or mBinRead2.PeekChar() <> -1
+            ' The loop runs while either input still has unread bytes.
+            Do While mBinRead1.BaseStream.Position < mBinRead1.BaseStream.Length Or mBinRead2.BaseStream.Position < mBinRead2.BaseStream.Length
                 ' X = 0 means no header is held for that input, so a new header is read only after
                 ' the previous record was copied out. The merge relies on every real X being
                 ' non-zero.
-                If mBinRead1.PeekChar() <> -1 And iX1 = 0 Then
+                If mBinRead1.BaseStream.Position < mBinRead1.BaseStream.Length And iX1 = 0 Then
                     iX1 = mBinRead1.ReadInt32
                     iY1 = mBinRead1.ReadInt32
                 End If
-                If mBinRead2.PeekChar() <> -1 And iX2 = 0 Then
+                If mBinRead2.BaseStream.Position < mBinRead2.BaseStream.Length And iX2 = 0 Then
                     iX2 = mBinRead2.ReadInt32
                     iY2 = mBinRead2.ReadInt32
                 End If
@@ -822,6 +825,13 @@ ProcError:
         Exit Sub
 
 ErrorHandlerExit:
+        If mFS1 IsNot Nothing Then mFS1.Close()
+        If mFS2 IsNot Nothing Then mFS2.Close()
+        If mFS IsNot Nothing Then mFS.Close()
+        If mFS1 IsNot Nothing AndAlso My.Computer.FileSystem.FileExists(sMainFileNameAndPath & ".temp") Then
+            If My.Computer.FileSystem.FileExists(sMainFileNameAndPath) Then My.Computer.FileSystem.DeleteFile(sMainFileNameAndPath)
+            My.Computer.FileSystem.MoveFile(sMainFileNameAndPath & ".temp", sMainFileNameAndPath)
+        End If
         MsgBox("Error in CombineTwoBinaryPagedFiles" & vbNewLine & Err.Description)
 
     End Sub
@@ -830,9 +840,11 @@ ErrorHandlerExit:
         'Add the second file onto an existing file, modifying the file. DOESN'T preserve the order of the target array BUT otherwise
         ' modified with fix compatible with Unicode, April 2014
 
-        Dim i As Integer, j As Integer, k As Integer
-        Dim iX1 As Integer, iX2 As Integer
-        Dim iY1 As Integer, iY2 As Integer
+        Dim mFS1 As System.IO.FileStream = Nothing, mFS2 As System.IO.FileStream = Nothing, mFS As System.IO.FileStream = Nothing
+
+        Dim i As Integer, j As Long, k As Long
+        Dim iX1 As Long, iX2 As Long
+        Dim iY1 As Long, iY2 As Long
         Dim z As Integer
 
         Dim lY1 As Long, lY2 As Long
@@ -855,21 +867,21 @@ ErrorHandlerExit:
                 My.Computer.FileSystem.DeleteFile(sMainFileNameAndPath & ".temp")
             End If
             My.Computer.FileSystem.MoveFile(sMainFileNameAndPath, sMainFileNameAndPath & ".temp")
-            Dim mFS1 As New System.IO.FileStream(sMainFileNameAndPath & ".temp", IO.FileMode.Open, IO.FileAccess.Read)
+            mFS1 = New System.IO.FileStream(sMainFileNameAndPath & ".temp", IO.FileMode.Open, IO.FileAccess.Read)
             Dim mBinRead1 As New IO.BinaryReader(mFS1)
-            Dim mFS2 As New System.IO.FileStream(sSecondFileNameAndPath, IO.FileMode.Open, IO.FileAccess.Read)
+            mFS2 = New System.IO.FileStream(sSecondFileNameAndPath, IO.FileMode.Open, IO.FileAccess.Read)
             Dim mBinRead2 As New IO.BinaryReader(mFS2)
-            Dim mFS As New System.IO.FileStream(sMainFileNameAndPath, IO.FileMode.CreateNew, IO.FileAccess.Write)
+            mFS = New System.IO.FileStream(sMainFileNameAndPath, IO.FileMode.CreateNew, IO.FileAccess.Write)
             Dim mBinWrt As New IO.BinaryWriter(mFS)
 
-            Do While mBinRead1.PeekChar() <> -1 Or mBinRead2.PeekChar() <> -1
-                If mBinRead1.PeekChar() <> -1 And iX1 = 0 Then
+            Do While mBinRead1.BaseStream.Position < mBinRead1.BaseStream.Length Or mBinRead2.BaseStream.Position < mBinRead2.BaseStream.Length
+                If mBinRead1.BaseStream.Position < mBinRead1.BaseStream.Length And iX1 = 0 Then
                     ' Same merge as CombineTwoBinaryPagedFiles32, but each field is read with
                     ' ReadInt64.
                     iX1 = mBinRead1.ReadInt64
                     iY1 = mBinRead1.ReadInt64
                 End If
-                If mBinRead2.PeekChar() <> -1 And iX2 = 0 Then
+                If mBinRead2.BaseStream.Position < mBinRead2.BaseStream.Length And iX2 = 0 Then
                     iX2 = mBinRead2.ReadInt64
                     iY2 = mBinRead2.ReadInt64
                 End If
@@ -909,7 +921,7 @@ ErrorHandlerExit:
                                         j = mBinRead1.ReadInt64
                                         i = i + 1
                                     Else
-                                        j = Integer.MaxValue
+                                        j = Long.MaxValue
                                     End If
                                 Else
                                     'Add in j
@@ -918,7 +930,7 @@ ErrorHandlerExit:
                                         k = mBinRead2.ReadInt64
                                         z = z + 1
                                     Else
-                                        k = Integer.MaxValue
+                                        k = Long.MaxValue
                                     End If
                                 End If
                             Loop
@@ -962,6 +974,13 @@ ErrorHandlerExit:
         Exit Sub
 
 ErrorHandlerExit:
+        If mFS1 IsNot Nothing Then mFS1.Close()
+        If mFS2 IsNot Nothing Then mFS2.Close()
+        If mFS IsNot Nothing Then mFS.Close()
+        If mFS1 IsNot Nothing AndAlso My.Computer.FileSystem.FileExists(sMainFileNameAndPath & ".temp") Then
+            If My.Computer.FileSystem.FileExists(sMainFileNameAndPath) Then My.Computer.FileSystem.DeleteFile(sMainFileNameAndPath)
+            My.Computer.FileSystem.MoveFile(sMainFileNameAndPath & ".temp", sMainFileNameAndPath)
+        End If
         MsgBox("Error in CombineTwoBinaryPagedFiles" & vbNewLine & Err.Description)
 
     End Sub
@@ -1127,8 +1146,8 @@ ErrorHandlerExit:
         ' end.
         Do While iSecondCounter < iSecondArrayCount
             iSecondCounter = iSecondCounter + 1
-            If iSecondArray(iSecondCounter) <> iMainArray(j) Then
-                If iSecondArray(iSecondCounter) < iMainArray(j) Then
+            If iMainArrayCount = 0 OrElse iSecondArray(iSecondCounter) <> iMainArray(j) Then
+                If iMainArrayCount = 0 OrElse iSecondArray(iSecondCounter) < iMainArray(j) Then
                     'New number; add it in
                     iMainCounter = iMainCounter + 1
                     iMainArray(iMainCounter) = iSecondArray(iSecondCounter)
@@ -1246,6 +1265,7 @@ ErrorHandlerExit:
                 iFirstArrayEnd = i
                 Exit For
             End If
+            iFirstArrayEnd = i - 1
         Next i
 
     End Sub
@@ -1356,6 +1376,7 @@ ErrorHandlerExit:
                 If j > iArrayDimension Then
                     ' uh-oh, fatal error
                     MsgBox("Fatal error! Vocabulary word ID" & Str(j) & " too big in " & iFileDirectiveString)
+                    FileClose(1)
                     Exit Sub
                 Else
                     ' Assigned, not added, so an ID present in several files keeps the count from
@@ -1392,6 +1413,7 @@ ErrorHandlerExit:
 
 
 LocalErrorHandler:
+        FileClose(1)
         MsgBox("i_CountLinesInFile File not found! " & sFileName)
         ' i is never set, so a failure returns 0.
         Return i
