@@ -35,7 +35,8 @@ Module modClassification
             iInStr = InStr(sLine, Chr(9))
             If iInStr > 0 Then
                 ihirvalid = Val(Left(sLine, iInStr - 1))
-                ijobvalid = Val(Mid(sLine, iInStr + 1))
+                iInStr2 = InStr(iInStr + 1, sLine, Chr(9))
+                If iInStr2 > 0 Then ijobvalid = Val(Mid(sLine, iInStr + 1, iInStr2 - iInStr - 1)) Else ijobvalid = Val(Mid(sLine, iInStr + 1))
                 ' Lines with a zero or non-numeric object or class are ignored.
                 If ihirvalid > 0 And ijobvalid > 0 Then
                     iTotalObjects = iTotalObjects + 1
@@ -48,7 +49,6 @@ Module modClassification
                         ' highest class, which covers every smaller class.
                         If ijobvalid > UBound(sClassName) Then ReDim Preserve sClassName(ijobvalid * 2)
                     End If
-                    iInStr2 = InStr(iInStr + 1, sLine, Chr(9))
                     ' A later line with the same class replaces its name.
                     If iInStr2 > 0 Then sClassName(ijobvalid) = Mid(sLine, iInStr2 + 1)
                 End If
