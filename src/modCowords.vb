@@ -271,6 +271,7 @@ Private sgTimeWord(TOTAL_TIME_WORDS) As String
         Exit Sub
 
 ErrorHandler:
+        FileClose(1)
         MsgBox("Error in BuildCowordArray! " & sFileName & vbCrLf & Err.Description)
 
     End Sub
@@ -398,16 +399,16 @@ ErrorHandler:
         sgTimeWord(27) = "sat"
         sgTimeWord(28) = "saturday"
         sgTimeWord(29) = "sep"
-        sgTimeWord(30) = "september"
-        sgTimeWord(31) = "sun"
-        sgTimeWord(32) = "sunday"
-        sgTimeWord(33) = "thu"
-        sgTimeWord(34) = "thursday"
-        sgTimeWord(35) = "tue"
-        sgTimeWord(36) = "tuesday"
-        sgTimeWord(37) = "wed"
-        sgTimeWord(38) = "wednesday"
-        sgTimeWord(39) = "sept"
+        sgTimeWord(30) = "sept"
+        sgTimeWord(31) = "september"
+        sgTimeWord(32) = "sun"
+        sgTimeWord(33) = "sunday"
+        sgTimeWord(34) = "thu"
+        sgTimeWord(35) = "thursday"
+        sgTimeWord(36) = "tue"
+        sgTimeWord(37) = "tuesday"
+        sgTimeWord(38) = "wed"
+        sgTimeWord(39) = "wednesday"
 
     End Sub
     ''' <summary>
