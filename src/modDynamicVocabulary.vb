@@ -144,7 +144,7 @@ UtilError:
         If File.Exists(sgVocabSaveFileName & ".bak") Then File.Delete(sgVocabSaveFileName & ".bak")
         If File.Exists(sgVocabSaveFileName & ".left.dat.bak") Then File.Delete(sgVocabSaveFileName & ".left.dat.bak")
         If File.Exists(sgVocabSaveFileName & ".right.dat.bak") Then File.Delete(sgVocabSaveFileName & ".right.dat.bak")
-        If File.Exists(sgVocabSaveFileName) Then Rename(sgVocabSaveFileName, sgVocabSaveFileName & ".bak")
+        If File.Exists(sgVocabSaveFileName & ".txt") Then Rename(sgVocabSaveFileName & ".txt", sgVocabSaveFileName & ".bak")
         If File.Exists(sgVocabSaveFileName & ".left.dat") Then Rename(sgVocabSaveFileName & ".left.dat", sgVocabSaveFileName & ".left.dat.bak")
         If File.Exists(sgVocabSaveFileName & ".right.dat") Then Rename(sgVocabSaveFileName & ".right.dat", sgVocabSaveFileName & ".right.dat.bak")
         'Save the new vocabulary pointers
@@ -164,14 +164,16 @@ UtilError:
         Exit Sub
 UtilError:
         MsgBox("Error saving vocabulary!" & vbNewLine & Err.Description)
-        ' Resume Next carries on with the statement after the failing one, so a bad write shows a
-        ' message and the rest of the loop still runs.
-        Resume Next
+        ' A failed step shows one message, closes the open files and abandons the save.
+        If sWord IsNot Nothing Then sWord.Close()
+        FileSystem.FileClose(2)
+        FileSystem.FileClose(3)
+        Exit Sub
     End Sub
 
     Public Sub CopyLastSavedVocabularyToNewLocation(ByRef sNewFileNameAndPath As String)
         Try
-            FileSystem.FileCopy(sgVocabSaveFileName, sNewFileNameAndPath)
+            FileSystem.FileCopy(sgVocabSaveFileName & ".txt", sNewFileNameAndPath)
         Catch ex As Exception
             MsgBox("System error trying to copy vocabulary to " & sNewFileNameAndPath & "." & vbNewLine & ex.Message)
         End Try
@@ -187,6 +189,7 @@ UtilError:
 
         ' Words are the lowercased runs between spaces. The text after the last space is added
         ' after the loop.
+        If Left(sPlainTextWordList, 1) = " " Then iPositionWordStart = 2
         iPositionWordEndSpace = InStr(iPositionWordStart + 1, sPlainTextWordList, " ")
         While iPositionWordEndSpace > 0
             sNewWord = LCase(Mid$(sPlainTextWordList, iPositionWordStart, iPositionWordEndSpace - iPositionWordStart))
@@ -195,7 +198,7 @@ UtilError:
             iPositionWordEndSpace = InStr(iPositionWordStart + 1, sPlainTextWordList, " ")
         End While
         'Add the last word
-        If Len(sPlainTextWordList) > 0 Then
+        If Len(sPlainTextWordList) >= iPositionWordStart Then
             sNewWord = LCase(Mid$(sPlainTextWordList, iPositionWordStart))
             i_FindWordInVocabularyOrAddIt(sNewWord, iWordFrequencyToRecordInVocabulary)
         End If
@@ -291,6 +294,9 @@ UtilError:
                                 ' Yes sets the Static flag that makes every later call return at
                                 ' once. No ends the application.
                                 bgMayIncreaseArraySize = False
+                                iArrayItemCount = iArrayItemCount - 1
+                                iArrayMaxItems = iOldMax
+                                Exit Sub
                             Else
                                 End
                             End If
