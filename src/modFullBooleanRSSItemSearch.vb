@@ -58,9 +58,9 @@ Module modFullBooleanRSSItemSearch
             ' Skips the closing quote and one separator character, so in the example the remainder
             ' starts at 12 with "and x".
             sCurrentSearch = Mid(sCurrentSearch, i_QuotesCount + 2)
-            ' A remaining "and " intersects the phrase results with the rest of the search.
+            ' A leading "and " intersects the phrase results with the rest of the search.
             ' Anything else is merged in as an alternative.
-            If InStr(sCurrentSearch, "and ") > 0 Then
+            If InStr(sCurrentSearch, "and ") = 1 Then
                 sSingleSearch = Mid(sCurrentSearch, 5)
                 ProcessBooleanSearch(sSingleSearch, i_SubResultsArray, i_SubResultsCount, iMaxArraySize)
                 SetIntersection(iResultsArray, iResultsCount, i_SubResultsArray, i_SubResultsCount)
@@ -73,7 +73,7 @@ Module modFullBooleanRSSItemSearch
 
         If Left(sCurrentSearch, 1) = "(" Then
             'Look for matching )
-            i_QuotesCount = InStr(2, sCurrentSearch, ")")
+            i_QuotesCount = i_FindMatchingBracket(sCurrentSearch)
             If i_QuotesCount < 1 Then
                 MsgBox("Error! Missing right bracket ) in " & sCurrentSearch & "segment")
                 Exit Sub
@@ -82,7 +82,7 @@ Module modFullBooleanRSSItemSearch
             ProcessBooleanSearch(sSingleSearch, iResultsArray, iResultsCount, iMaxArraySize)
             If i_QuotesCount = Len(sCurrentSearch) Then Exit Sub
             sCurrentSearch = Mid(sCurrentSearch, i_QuotesCount + 2)
-            If InStr(sCurrentSearch, "and ") > 0 Then
+            If InStr(sCurrentSearch, "and ") = 1 Then
                 sSingleSearch = Mid(sCurrentSearch, 5)
                 ProcessBooleanSearch(sSingleSearch, i_SubResultsArray, i_SubResultsCount, iMaxArraySize)
                 SetIntersection(iResultsArray, iResultsCount, i_SubResultsArray, i_SubResultsCount)
@@ -234,6 +234,19 @@ Module modFullBooleanRSSItemSearch
         iItemCount = iUsedDocsCount
 
     End Sub
+    Private Function i_FindMatchingBracket(ByRef sText As String) As Integer
+        Dim iPos As Integer
+        Dim iDepth As Integer = 0
+        For iPos = 1 To Len(sText)
+            If Mid(sText, iPos, 1) = "(" Then
+                iDepth = iDepth + 1
+            ElseIf Mid(sText, iPos, 1) = ")" Then
+                iDepth = iDepth - 1
+                If iDepth = 0 Then Return iPos
+            End If
+        Next
+        Return 0
+    End Function
     Private Function i_GetPositionOfWordInFeedFastForward(ByRef iWordID As Integer, ByRef iItemID As Integer) As Integer
 
         'currently unlikely to be used
