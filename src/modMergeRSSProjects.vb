@@ -39,6 +39,10 @@ Module modMergeRSSProjects
         ' end with a backslash. It must also be one of the subfolders made by
         ' b_CreateNewProjectFolders, or the copies into the new project fail.
         sWhichSubFolder = InputBox("Which folder contains the RSS feed data to be merged?", "e.g., \time series\ if not processed", "\time series plain text\")
+        If sWhichSubFolder = "" Then
+            MsgBox("No folder given: nothing done.")
+            Exit Sub
+        End If
 
         mdiMain.DefInstance.Text = "Creating copy of current project"
         Application.DoEvents()
@@ -63,6 +67,7 @@ Module modMergeRSSProjects
 
         Exit Sub
 DiaErr1:
+        FileClose(1, 2)
         MsgBox("Error in MergeRSSProjects. Cancelling operation")
         Exit Sub
 
@@ -314,12 +319,18 @@ CantCopy:
         b_CreateNewProjectCopyOfCurrentProjectWithoutBannedFeedsWithoutTimeSeriesData = True
         Exit Function
 CantCopy:
+        If Not oReader Is Nothing Then oReader.Close()
+        If Not oWriter Is Nothing Then oWriter.Close()
         MsgBox("Can't copy files when creating new project " & sNewProjectName & " Perhaps run out of disk space? " & Err.Description)
         Exit Function
     End Function
 
 
     Private Function b_CreateNewProjectFolders(ByRef sNewProjectNameAndPath As String) As Boolean
+        If System.IO.Directory.Exists(sNewProjectNameAndPath) = True Then
+            MsgBox("Can't create new project " & sNewProjectNameAndPath & ". A project with this name already exists.")
+            Return False
+        End If
         Try
             ' CreateDirectory does not fail on folders that already exist, so the catch only sees
             ' errors such as an invalid path or denied access.
