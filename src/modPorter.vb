@@ -330,7 +330,7 @@ Partial Module modPorter
                 ElseIf sTemp = "yy" Then
                     If Len(sWord) > 2 Then
                         sTemp2 = Right(sWord, 3)
-                        sTemp2 = Left(sWord, 1)
+                        sTemp2 = Left(sTemp2, 1)
                         If sTemp2 = "a" Or sTemp2 = "e" Or sTemp2 = "i" Or sTemp2 = "o" Or sTemp2 = "u" Then
                             Return True
                         Else
