@@ -240,7 +240,7 @@ Module modRSSData
                 ' iGenderCol must be above 0, so a marker at the very start of the line is
                 ' ignored.
                 iGenderCol = sLine.IndexOf("|@@")
-                If iGenderCol > 0 AndAlso iGenderCol < sLine.Length - 2 Then
+                If iGenderCol > 0 AndAlso iGenderCol < sLine.Length - 3 Then
                     sGender = sLine.Substring(iGenderCol + 3, 1).ToLower()
                     Select Case sGender
                         Case "m" : igFeedGender(iFeedID) = MALE
@@ -709,6 +709,7 @@ FallBack:
         If sFemaleFile = "" Then sFemaleFile = sgRSSDataFolder & "\Female Names.txt"
 
         DownloadGenderFilesIfNecessary(sMaleFile, sFemaleFile)
+        If Not File.Exists(sMaleFile) OrElse Not File.Exists(sFemaleFile) Then Exit Sub
         ReadSortGenderNames(sMaleFile, sMaleNames, iMaleNameCount)
         ReadSortGenderNames(sFemaleFile, sFemaleNames, iFemaleNameCount)
 
@@ -767,6 +768,7 @@ FallBack:
         If sFemaleFile = "" Then sFemaleFile = sgRSSDataFolder & "\Female Names.txt"
 
         DownloadGenderFilesIfNecessary(sMaleFile, sFemaleFile)
+        If Not File.Exists(sMaleFile) OrElse Not File.Exists(sFemaleFile) Then Exit Sub
         ReadSortGenderNames(sMaleFile, sMaleNames, iMaleNameCount)
         ReadSortGenderNames(sFemaleFile, sFemaleNames, iFemaleNameCount)
 
@@ -1198,7 +1200,7 @@ FallBack:
                 Return New Date(iYear, 1, 1)
             End If
 
-            iYear = CInt(Val(sDateFileName.Substring(0, iPos1 - 1)))
+            iYear = CInt(Val(sDateFileName.Substring(0, iPos1)))
             iPos2 = sDateFileName.IndexOf(".", iPos1 + 1)
             If iPos2 < 0 Then
                 Return New Date(iYear, 1, 1)
@@ -1211,13 +1213,13 @@ FallBack:
             End If
 
             iDay = CInt(Val(sDateFileName.Substring(iPos2 + 1, iPos3 - iPos2)))
-            iPos4 = sDateFileName.IndexOf(".", iPos4 + 1)
+            iPos4 = sDateFileName.IndexOf(".", iPos3 + 1)
             If iPos4 < 0 Then
                 Return New Date(iYear, iMonth, iDay)
             End If
 
             iHour = CInt(Val(sDateFileName.Substring(iPos3 + 1, iPos4 - iPos3)))
-            iPos5 = sDateFileName.IndexOf(".", iPos5 + 1)
+            iPos5 = sDateFileName.IndexOf(".", iPos4 + 1)
             If iPos5 < 0 Then
                 Return New Date(iYear, iMonth, iDay, iHour, 0, 0)
             End If
@@ -1239,7 +1241,7 @@ FallBack:
         ' adds no endings.
         sFemaleNameEndings = InputBox("Enter a list of female name endings, separated by commas", "Enter nothing to ignore this step", "a,e,i,o,u,farheen,poonam,tejal")
         sMaleNameEndings = InputBox("Enter a list of male name endings, separated by commas", "Enter nothing to ignore this step", "b,c,d,f,g,h,j,k,l,m,n,p,q,r,s,t,v,w,x,z,bhai,biju,binu,hari,ravi,vishnu")
-        sNeutralNameEndings = InputBox("Enter a list of neutral name endings, separated by commas", "Enter nothing to ignore this step", "ananya,ambika,ambica,ah,az,deep,ender,inder,indra,irshad,jeet,jit,Kausar,kirian,krishna,nalini,neet,pal,preet,prit,shiva,sonu")
+        sNeutralNameEndings = InputBox("Enter a list of neutral name endings, separated by commas", "Enter nothing to ignore this step", "ananya,ambika,ambica,ah,az,deep,ender,inder,indra,irshad,jeet,jit,kausar,kirian,krishna,nalini,neet,pal,preet,prit,shiva,sonu")
         ' Val of anything other than 1 or 2, including the empty reply from Cancel, gives
         ' NOGENDER.
         Select Case Val(InputBox("How should unmatched names be classified?" & vbNewLine & "1: Male" & vbNewLine & "2: Female" & vbNewLine & "3: Unknown", "", "3"))
