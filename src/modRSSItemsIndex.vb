@@ -611,6 +611,7 @@ ErrorHandler:
             Next
             swOutput.Close()
         Catch ex As Exception
+            CloseQuietly(swOutput)
             ' Yes ends the whole program.
             If MsgBox("[PrintListOfIndexedFeedWordsToFile] Can't write to file " & sOutputFileName & vbCrLf & Err.Description & vbCrLf & "Finish and close program?", MsgBoxStyle.YesNo) = vbYes Then End
         End Try
@@ -1429,10 +1430,10 @@ ErrorHandler:
                 ' the results, because nothing can contain it. Otherwise it is ignored, and its
                 ' slot in iWordID is reused.
                 If iWordID(iWordIDCount) > 0 Then
-                    ' With no matches yet, a plain word loads its items directly. An "and" word is
-                    ' skipped, because its intersection with nothing is nothing.
+                    ' With no matches yet, a plain word loads its items directly. An "and" word or
+                    ' an exclusion is skipped, because nothing is left to intersect or subtract from.
                     If iMatchingItemIDCount = 0 Then
-                        If Not bAnd Then GetArrayOfRSSItemsInSubprojectContainingWordForwardFastAccessLeaveFileOpen(iWordID(iWordIDCount), iMatchingItemID, iMatchingItemIDCount, iMaxArraySize)
+                        If Not bAnd And Not bNotFirst Then GetArrayOfRSSItemsInSubprojectContainingWordForwardFastAccessLeaveFileOpen(iWordID(iWordIDCount), iMatchingItemID, iMatchingItemIDCount, iMaxArraySize)
                     Else
                         ReDim iWordIdTemp(iMaxArraySize)
                         GetArrayOfRSSItemsInSubprojectContainingWordForwardFastAccessLeaveFileOpen(iWordID(iWordIDCount), iWordIdTemp, iWordIDTempCount, iMaxArraySize)
@@ -1789,6 +1790,7 @@ CleanupAndExit:
                             ' file are not applied.
                             If INDEX_LOG_MULTIPLIER < 1 Then
                                 MsgBox("Illegal log multiplier! Must be an integer >0")
+                                swInput.Close()
                                 Exit Sub
                             End If
 
@@ -1955,8 +1957,9 @@ CleanupAndExit:
                     ' character 15 and finds the space after the old number. This assumes the
                     ' marker starts the line.
                     iLastSlashLoc = InStr(15, sLine, " ")
-                    If iLastSlashLoc < 0 Then
+                    If iLastSlashLoc < 1 Then
                         MsgBox("Error parsing stats in file" & sFilePath & sgOrderedTimeSeriesFileName(iDay) & ".xml at line " & vbCrLf & sLine & vbCrLf & "Continuing anyway")
+                        iLastSlashLoc = Len(sLine) + 1
                     End If
                     igLastFeedItemIDUsed += 1
                     ' Str adds a leading space to a positive number, which puts back the separator
@@ -1980,8 +1983,18 @@ CleanupAndExit:
 
         Exit Sub
 ErrorHandler:
+        CloseQuietly(swOutput)
+        CloseQuietly(swInput)
         MsgBox("CorrectFeedNumbers file error! Probably a temp file found in " & sgTimeSeriesDirectory & vbCrLf & Err.Description)
         Exit Sub
+    End Sub
+
+    Private Sub CloseQuietly(ByVal oStream As IDisposable)
+        Try
+            If oStream IsNot Nothing Then oStream.Dispose()
+        Catch ex As Exception
+
+        End Try
     End Sub
 
 
@@ -2028,6 +2041,7 @@ ErrorHandler:
         FileClose(2, 3)
         Exit Sub
 ErrorHandler:
+        FileClose(2, 3)
         MsgBox("Error saving file - do you have permission to save the file to the directory chosen?" & vbCrLf & Err.Description)
         Exit Sub
     End Sub
