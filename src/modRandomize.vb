@@ -55,7 +55,7 @@ Module modRandomize
                         Return i
                     End If
                 Next i
-                For i = hh To iRndResult - 1 Step -1
+                For i = hh To iRndResult + 1 Step -1
                     If hi(i) <> -1 Then
                         hi(i) = -1
                         Return i
