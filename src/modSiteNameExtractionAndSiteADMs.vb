@@ -134,7 +134,7 @@ Module modSiteNameExtractionAndSiteADMs
                         Exit Function
                     End If
                     sLastThreeDomains_Renamed = Mid(sDomainName, iDot(2) + 1, 4)
-                    If sLastThreeDomains_Renamed = "com." Or sLastThreeDomains_Renamed = "org." Or sLastThreeDomains_Renamed = ".gov" Then
+                    If sLastThreeDomains_Renamed = "com." Or sLastThreeDomains_Renamed = "org." Or sLastThreeDomains_Renamed = "gov." Then
                         bRemoveOneSection = True
                     End If
                 Case "be"
@@ -279,6 +279,9 @@ Module modSiteNameExtractionAndSiteADMs
                         ' then is its first page recorded.
                         If iPreviousSiteCount <> iSiteCount Then
                             iPageFirstLinkPtr(iSiteCount) = iTotalPages
+                        Else
+                            sPagePointer(iTotalPages) = sPagePointer(iPageFirstLinkPtr(iSlot))
+                            sPagePointer(iPageFirstLinkPtr(iSlot)) = iTotalPages
                         End If
                         ' Maps the page number to its site slot, so the second pass can find the
                         ' owning site of each link block.
@@ -559,6 +562,7 @@ Module modSiteNameExtractionAndSiteADMs
         Exit Sub
 ' Any error ends the routine here with a message.
 Problem:
+        FileClose(1, 2)
         MsgBox("[LoadLinkStructureFileAndSaveOnlyListedSitesAndListedLinks] Error!" & vbCrLf & Err.Description)
     End Sub
 
@@ -1021,8 +1025,11 @@ Problem:
         Next j_Renamed
         FileClose(2)
 
-        ' Reorders the finished file in place by the combined share columns.
-        ReorderCumulativeSummaryFileByCumulativePercent(sTargetFile)
+        ' Reorders the finished file in place by the combined share columns. Rows without any
+        ' weight column are too short for that routine, so such a file keeps its written order.
+        If sLine1IDNameNumber(3) <> "" Or sLine2IDNameNumber(3) <> "" Then
+            ReorderCumulativeSummaryFileByCumulativePercent(sTargetFile)
+        End If
     End Sub
     ''' <summary>
     ''' The first line is taken as headings. Two fields mean count and name; otherwise the columns
@@ -1073,9 +1080,10 @@ Problem:
         Exit Sub
 PROBLEM:
         MsgBox("Fatal Error in LoadFrequencyFile! Cannot open or load all of " & sSummaryFile)
-        ' Resume Next carries on after the failing statement, so the caller gets whatever was
-        ' loaded.
-        Resume Next
+        ' The file is closed and no rows are returned to the caller.
+        FileClose(1)
+        iDataRows = 0
+        Exit Sub
     End Sub
     ''' <summary>
     ''' Counts page lines, meaning non-empty lines that do not start with a tab. If the file cannot
@@ -1165,6 +1173,9 @@ PROBLEM:
                         iSlot = i_GetTriePositionForString(sSite, sPostPage, iLessPagePtr, iMorePagePtr, iSiteCount, False)
                         If iPrevious <> iSiteCount Then
                             iPageFirstLinkPtr(iSiteCount) = iTotalPages
+                        Else
+                            sPagePointer(iTotalPages) = sPagePointer(iPageFirstLinkPtr(iSlot))
+                            sPagePointer(iPageFirstLinkPtr(iSlot)) = iTotalPages
                         End If
                         sPostPagePointer(iTotalPages) = iSlot
                     End If
@@ -1583,7 +1594,7 @@ PROBLEM:
             iTabs = InStr(sLine, vbTab)
             If Not sLine = "" Then
                 sLineTabDelimited = Split(sLine, vbTab)
-                If iLongColumnToSort > UBound(sLineTabDelimited) Then
+                If iLongColumnToSort > UBound(sLineTabDelimited) + 1 Then
                     MsgBox("ReorderFileByColumnNumber System error trying to sort" & sFileName & "! Trying to sort on column that is incomplete or does not exist: " & Format(iLongColumnToSort, ""))
                 Else
                     iRows = iRows + 1
@@ -1703,13 +1714,13 @@ PROBLEM:
             sWorking = Left(sWorking, InStr(sWorking, "/") - 1)
         End If
 
+        'COPE HERE IF PART OF  userid:password@userdomain.com
+        If InStr(sWorking, "@") > 0 Then
+            sWorking = Mid(sWorking, InStr(sWorking, "@") + 1)
+        End If
         If InStr(sWorking, ":") > 0 Then
-            'COPE HERE IF PART OF  userid:password@userdomain.com
-            If InStr(sWorking, ":") >= Len(sWorking) - 4 Then
-                s_FullDomain = Left(sWorking, InStr(sWorking, ":") - 1)
-            Else
-                s_FullDomain = Mid(sWorking, InStr(sWorking, ":") + 1)
-            End If
+            ' What follows a ":" here is a port number.
+            s_FullDomain = Left(sWorking, InStr(sWorking, ":") - 1)
         Else
             s_FullDomain = sWorking
         End If
