@@ -186,7 +186,7 @@ Module ssthEmotionDetectionTagged
             sFN = sgSentiStrengthFolder & sgEmotionLookupTableSecondary
         End If
 
-        If IO.File.Exists(sgEmotionLookupTableSecondary) = False Then Exit Sub
+        If IO.File.Exists(sFN) = False Then Exit Sub
 
         ReadFileSortFileSaveFile(sFN, sFN, bgOpenFilesInUTF8)
         ' Starts small at 100 slots and doubles when full.
@@ -988,7 +988,7 @@ Module ssthEmotionDetectionTagged
                     ' E.g. "EmotionAngerLookupTable.txt" becomes "Anger". Every "Emotion" in the
                     ' name is removed.
                     sFileNames(f) = sFileNames(f).Replace("Emotion", "").Replace("LookupTable.txt", "")
-                    sCurrent &= sFileNames(f) & ", "
+                    If sFileNames(f) <> "" Then sCurrent &= sFileNames(f) & ", "
                 Next
                 If UBound(sFileNames) = 0 Then
                     Return sFileNames(0)
@@ -1278,6 +1278,7 @@ Module ssthEmotionDetectionTagged
 
         Catch ex2 As Exception
             MsgBox("Error, can't open file " & sSaveSentimentFile & " or " & sSaveCitationsFile & vbCrLf & ex2.Message)
+            If oSWCitations IsNot Nothing Then oSWCitations.Close()
             Exit Sub
         End Try
 
@@ -1402,10 +1403,10 @@ Module ssthEmotionDetectionTagged
                     If MsgBox("Date error in " & sHeaderLine & "  Do you wish to continue index (its safe to stop here and resume later)??", MsgBoxStyle.YesNoCancel) <> MsgBoxResult.Yes Then Exit Sub
                 End If
             End If
-            sDateStr = Mid(sHeaderLine, t, iStart - t)
-            ' A date CDate cannot parse goes to the handler, which asks for a replacement and
-            ' resumes at the next line.
+            ' A date that cannot be cut out or parsed goes to the handler, which asks for a
+            ' replacement and resumes at the next line.
             On Error GoTo HandleItemDateError
+            sDateStr = Mid(sHeaderLine, t, iStart - t)
             dDate = CDate(sDateStr)
         End If
 
