@@ -796,28 +796,31 @@ Module ssthShortInformalTextTagging
 
         Dim srTable As IO.StreamReader
         srTable = New IO.StreamReader(sTableFile)
-        sLine = srTable.ReadLine
-        While Not sLine Is Nothing
-            If sLine <> "" Then
-                sLookupData = sLine.Split(vbTab)
-                ' Rows without a tab are skipped, and columns after the second are ignored.
-                If Not UBound(sLookupData) < 1 Then
-                    iDataCount += 1
-                    ' Capacity doubles when full, for example from 5000 to 10000 on the 5001st
-                    ' row.
-                    If iDataCount > iDataMax Then
-                        iDataMax *= 2
-                        ReDim Preserve sData(iDataMax)
-                        ReDim Preserve iDataValue(iDataMax)
-                    End If
-                    sData(iDataCount) = sLookupData(0)
-                    ' CInt throws when the second column is not a number.
-                    iDataValue(iDataCount) = CInt(sLookupData(1))
-                End If
-            End If
+        Try
             sLine = srTable.ReadLine
-        End While
-        srTable.Close()
+            While Not sLine Is Nothing
+                If sLine <> "" Then
+                    sLookupData = sLine.Split(vbTab)
+                    ' Rows without a tab are skipped, and columns after the second are ignored.
+                    If Not UBound(sLookupData) < 1 Then
+                        iDataCount += 1
+                        ' Capacity doubles when full, for example from 5000 to 10000 on the 5001st
+                        ' row.
+                        If iDataCount > iDataMax Then
+                            iDataMax *= 2
+                            ReDim Preserve sData(iDataMax)
+                            ReDim Preserve iDataValue(iDataMax)
+                        End If
+                        sData(iDataCount) = sLookupData(0)
+                        ' CInt throws when the second column is not a number.
+                        iDataValue(iDataCount) = CInt(sLookupData(1))
+                    End If
+                End If
+                sLine = srTable.ReadLine
+            End While
+        Finally
+            srTable.Close()
+        End Try
     End Sub
 
     Public Sub ReadLookupTableInFile(ByRef sTableFile As String, _
@@ -938,8 +941,8 @@ Module ssthShortInformalTextTagging
         While Not sLine Is Nothing
             If sLine <> "" Then
                 ' The stripped text replaces sLine, so the output row carries it in every column,
-                ' not only in the tagged copy. An emoticon or "<br>" written with '<', '>' or '~'
-                ' is already broken up before s_ParseAndTagComment sees it.
+                ' not only in the tagged copy. The characters '<', '>' and '~' are kept, so "<br>"
+                ' and emoticons reach s_ParseAndTagComment intact.
                 StripBadUTF8FromString(sLine)
                 If sLine.IndexOf(vbTab) >= 0 Then
                     sData = sLine.Split(vbTab)
@@ -986,9 +989,9 @@ Module ssthShortInformalTextTagging
     End Sub
 
     ''' <summary>
-    ''' Replaces every character that is not a letter, digit, punctuation or whitespace with a
-    ''' space, so the length never changes. A new string is only built when at least one character
-    ''' was replaced.
+    ''' Replaces every character that is not a letter, digit, punctuation, whitespace, '&lt;', '&gt;'
+    ''' or '~' with a space, so the length never changes. A new string is only built when at least
+    ''' one character was replaced.
     ''' </summary>
     Public Sub StripBadUTF8FromString(ByRef sText As String)
         Dim c() As Char = sText.ToCharArray
@@ -996,11 +999,13 @@ Module ssthShortInformalTextTagging
         Dim bBad As Boolean
 
         For i = 0 To UBound(c)
-            ' Char.IsPunctuation is false for Unicode symbol characters, so '<', '>', '~', '+',
-            ' '=', '|', '^' and '$' are replaced with spaces here along with control characters.
+            ' Char.IsPunctuation is false for Unicode symbol characters, so '+', '=', '|', '^'
+            ' and '$' are replaced with spaces here along with control characters, while '<',
+            ' '>' and '~' are kept for tags and emoticons.
             ' Each half of a surrogate pair is replaced separately, so one emoji becomes two
             ' spaces.
-            If Char.IsLetterOrDigit(c(i)) OrElse Char.IsPunctuation(c(i)) OrElse Char.IsWhiteSpace(c(i)) Then
+            If Char.IsLetterOrDigit(c(i)) OrElse Char.IsPunctuation(c(i)) OrElse Char.IsWhiteSpace(c(i)) _
+                    OrElse c(i) = "<"c OrElse c(i) = ">"c OrElse c(i) = "~"c Then
             Else
                 c(i) = " "c
                 bBad = True
@@ -1079,7 +1084,7 @@ Module ssthShortInformalTextTagging
                     iTotalValue = 0
                 End If
                 For i = 1 To igTrigramTotal
-                    If bUseTrigram(i) Then
+                    If i <= UBound(bUseTrigram) AndAlso bUseTrigram(i) Then
                         swARFF.Write(", " & iVocabWordsInLineCount(i))
                     End If
                     ' Zeroing each count as it is written leaves the array ready for the next row.
@@ -1148,7 +1153,7 @@ Module ssthShortInformalTextTagging
                     iTotalValue = 0
                 End If
                 For i = 1 To igBigramTotal
-                    If bUseBigram(i) Then
+                    If i <= UBound(bUseBigram) AndAlso bUseBigram(i) Then
                         swARFF.Write(", " & iVocabWordsInLineCount(i))
                     End If
                     iVocabWordsInLineCount(i) = 0 'reset array
@@ -1216,7 +1221,7 @@ Module ssthShortInformalTextTagging
                     iTotalValue = 0
                 End If
                 For i = 1 To modDynamicVocabulary.igVocabTotalWords
-                    If bUseWord(i) Then
+                    If i <= UBound(bUseWord) AndAlso bUseWord(i) Then
                         swARFF.Write(", " & iVocabWordsInLineCount(i))
                     End If
                     iVocabWordsInLineCount(i) = 0 'reset array
@@ -1408,6 +1413,7 @@ Module ssthShortInformalTextTagging
                 ' The position returned is the trigram's number, whether the trigram is new or
                 ' already stored.
                 If bRecordTrigramList Then
+                    If iTrigramPos > UBound(iTrigramsInComment) Then ReDim Preserve iTrigramsInComment(igTrigramMax)
                     iTrigramsInComment(iTrigramPos) += 1
                 End If
             Next
@@ -1473,6 +1479,7 @@ Module ssthShortInformalTextTagging
                         1, igBigramFirst, igBigramSecond, igBigramCount, _
                         igBigramLessPointer, igBigramMorePointer, igBigramTotal)
                 If bRecordBigramList Then
+                    If iBigramPos > UBound(iBigramsInComment) Then ReDim Preserve iBigramsInComment(igBigramMax)
                     iBigramsInComment(iBigramPos) += 1
                 End If
             Next
@@ -1528,6 +1535,7 @@ Module ssthShortInformalTextTagging
 
         If bRecordWordList Then
             For i As Integer = 1 To iWordsInTextTotal
+                If iWordList(i) > UBound(iVocabWordsInComment) Then ReDim Preserve iVocabWordsInComment(modDynamicVocabulary.igVocabTotalWords)
                 iVocabWordsInComment(iWordList(i)) += 1
             Next
         End If
@@ -1735,6 +1743,7 @@ Module ssthShortInformalTextTagging
         While Not sLine Is Nothing
             If sLine <> "" Then
                 bClassCorrect = False
+                iCorrectPos = 0
                 iCount += 1 'count lines read in
                 If sLine.IndexOf(vbTab) >= 0 Then
                     sData = sLine.Split(vbTab)
@@ -1935,7 +1944,7 @@ Module ssthShortInformalTextTagging
                 i += 1
             End If
         End While
-        If i < iLength Then
+        If i <= iLength Then
             sCurrentChar = sTaggedComment.Substring(i)
             sOriginalComment &= sCurrentChar
             sTranslatedComment &= sCurrentChar
