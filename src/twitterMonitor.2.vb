@@ -530,7 +530,7 @@ Partial Module twitterMonitor
                     If sDate.Length >= 17 Then
                         iHour = Val(sDate.Substring(11, 2))
                         iMin = Val(sDate.Substring(14, 2))
-                        iSec = Val(sDate.Substring(17, 2))
+                        iSec = Val(Mid(sDate, 18, 2))
                     End If
                 Catch ex As Exception
                     Return Now()
