@@ -48,6 +48,8 @@ Partial Module twitterMonitor
 
         If igTwitterURLCount = 0 Then ' no usernames
             MsgBox("No URLs in Twitter user file! Lines in file must contain usernames." & vbCrLf & sUsernamesFile)
+            swResults.Close()
+            swLog.Close()
             Exit Sub
 
         End If
@@ -361,7 +363,7 @@ Next_Post:
                             swFile.Write(sFields(iCol) & vbTab)
                         End If
                     Next
-                    swFile.WriteLine(sFields(UBound(sFields))) ' last one
+                    If UBound(sFields) = iUserCol Then swFile.WriteLine(sFields(iUserCol) & "@" & sFields(iLabelCol)) Else swFile.WriteLine(sFields(UBound(sFields))) ' last one
                 End If
             End If
             sLine = srFile.ReadLine()
@@ -541,7 +543,7 @@ Next_Post:
         For iFile = 0 To UBound(sFiles)
             srInFile = New StreamReader(sFiles(iFile))
             If Not frmform Is Nothing Then
-                frmform.Text = CStr(iFile + 1) & "/" & CStr(UBound(sFiles)) & ": splitting data into periods"
+                frmform.Text = CStr(iFile + 1) & "/" & CStr(UBound(sFiles) + 1) & ": splitting data into periods"
                 Application.DoEvents()
             End If
             ' Each input file's header is kept and written as the first line of every period file
