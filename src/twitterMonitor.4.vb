@@ -55,74 +55,80 @@ Partial Module twitterMonitor
         Dim iSourceURLMorePtr() As Integer
         Dim sError As String
 
-        For iFile = 0 To UBound(sFiles)
+        Try
+            For iFile = 0 To UBound(sFiles)
 
-            iLineCount = i_CountLinesInFile(sFiles(iFile), False)
-            iProgress = 0
-            sFilenameNoExt = s_GetFileNameOfFileWithoutExtension(sFiles(iFile))
-            ' Already filtered files are not filtered again. The returned line count replaces the
-            ' one just counted.
-            If (bRemoveDuplicateTextsWithSameAuthor Or bRemoveAllDuplicateTexts) AndAlso sFiles(iFile).IndexOf("_AllFiltered.txt") < 0 Then 'need to make _AllFiltered version of this file first
-                iLineCount = i_MakeFilteredVersionOfTwitterOrTumblrDataFile(sFiles(iFile), iTextCol, sLabelToExtract, iLabelCol, iAuthorCol, bRemoveDuplicateTextsWithSameAuthor, bRemovePostsWhenLongerVersionOfSamePostFromSameAuthor, bRemoveAllDuplicateTexts, bRemoveHashtagsBeforeDuplicateCheck, bRemoveAtsBeforeDuplicateCheck, bRemoveLinksBeforeDuplicateCheck, frmform)
-            End If
+                iLineCount = i_CountLinesInFile(sFiles(iFile), False)
+                iProgress = 0
+                sFilenameNoExt = s_GetFileNameOfFileWithoutExtension(sFiles(iFile))
+                ' Already filtered files are not filtered again. The returned line count replaces the
+                ' one just counted.
+                If (bRemoveDuplicateTextsWithSameAuthor Or bRemoveAllDuplicateTexts) AndAlso sFiles(iFile).IndexOf("_AllFiltered.txt") < 0 Then 'need to make _AllFiltered version of this file first
+                    iLineCount = i_MakeFilteredVersionOfTwitterOrTumblrDataFile(sFiles(iFile), iTextCol, sLabelToExtract, iLabelCol, iAuthorCol, bRemoveDuplicateTextsWithSameAuthor, bRemovePostsWhenLongerVersionOfSamePostFromSameAuthor, bRemoveAllDuplicateTexts, bRemoveHashtagsBeforeDuplicateCheck, bRemoveAtsBeforeDuplicateCheck, bRemoveLinksBeforeDuplicateCheck, frmform)
+                End If
 
-            Select Case iTextSegmentation
-                Case 1
-                    Call SegmentJapanese(sFiles(iFile), 3, CStr(iFile + 1) & "/" & UBound(sFiles) + 1 & ": ")
-                Case 2
-                    Call SegmentChinese(sFiles(iFile), 3, CStr(iFile + 1) & "/" & UBound(sFiles) + 1 & ": ")
-            End Select
+                Select Case iTextSegmentation
+                    Case 1
+                        Call SegmentJapanese(sFiles(iFile), 3, CStr(iFile + 1) & "/" & UBound(sFiles) + 1 & ": ")
+                    Case 2
+                        Call SegmentChinese(sFiles(iFile), 3, CStr(iFile + 1) & "/" & UBound(sFiles) + 1 & ": ")
+                End Select
 
-            ' Sized once from the first file's line count. Later growth is by doubling inside
-            ' WriteCommentAndInfoIfValid.
-            If iMaxURLs = 0 Then
-                iMaxURLs = iLineCount
-                ReDim sSourceURL(iMaxURLs)
-                ReDim sSourceURLLabel(iMaxURLs)
-                ReDim sAuthorName(iMaxURLs)
-                ReDim iSourceURLLessPtr(iMaxURLs)
-                ReDim iSourceURLMorePtr(iMaxURLs)
-            End If
+                ' Sized once from the first file's line count. Later growth is by doubling inside
+                ' WriteCommentAndInfoIfValid.
+                If iMaxURLs = 0 Then
+                    iMaxURLs = iLineCount
+                    ReDim sSourceURL(iMaxURLs)
+                    ReDim sSourceURLLabel(iMaxURLs)
+                    ReDim sAuthorName(iMaxURLs)
+                    ReDim iSourceURLLessPtr(iMaxURLs)
+                    ReDim iSourceURLMorePtr(iMaxURLs)
+                End If
 
-            Dim srText As StreamReader = New StreamReader(sFiles(iFile))
-            If frmform IsNot Nothing Then
-                frmform.Text = "Adding " & iFile + 1 & "/" & UBound(sFiles) + 1 & " to index: " & sFiles(iFile)
+                Dim srText As StreamReader = New StreamReader(sFiles(iFile))
+                Try
+                    If frmform IsNot Nothing Then
+                        frmform.Text = "Adding " & iFile + 1 & "/" & UBound(sFiles) + 1 & " to index: " & sFiles(iFile)
 
-                Application.DoEvents()
-            End If
-            Dim sLine As String
-
-            ' The first line is a header. An empty file gives no rows.
-            sLine = srText.ReadLine 'skip headings
-            If sLine IsNot Nothing Then sLine = srText.ReadLine 'first sLine of content
-
-            Dim sData() As String
-
-            Do While (sLine IsNot Nothing)
-
-                ' Blank lines are skipped and not counted in progress.
-                If sLine <> "" Then
-                    sData = sLine.Split(vbTab)
-
-                    iProgress = iProgress + 1
-                    ' Updates every 1000 rows, and DoEvents keeps the form responsive.
-                    If iProgress Mod 1000 = 0 AndAlso frmform IsNot Nothing Then
-                        frmform.Text = iProgress & "/" & iLineCount & ": " & Format(iProgress / iLineCount, "0.0%") & " " & sFilenameNoExt & " copying to Mozdeh format..."
                         Application.DoEvents()
                     End If
+                    Dim sLine As String
 
-                    ' The writer is passed ByRef so it stays open across rows and files until
-                    ' closed below.
-                    Call WriteCommentAndInfoIfValid(sData, iLabelCol, iAuthorCol, iAuthorURLCol, iDateCol, iTextCol, iRatingCol, iExtraInfoCol1, iExtraInfoCol2, iGenderCol, iMaxCol, iFirstYear, iLastYear, dFirstDay, dLastDay, sLabelToExtract, sTweeterToExtract, sTextToMatch, bIgnoreTweetsWithDifferentLabel, bFilterOutHTMLFromText, bUseFilenamesAsLabels, bExcludeUngenderedCommenters, bAddLabelToUsername, bAddLabelToAuthorUrl, iMaxAts, iMaxHashes, iEntryCount, iRatingMultiplier, sSourceURL, sAuthorName, sSourceURLLabel, iSourceURLLessPtr, iSourceURLMorePtr, iURLCount, iMaxURLs, sTimeSeriesFolder, sFilenameNoExt, swTimeSeries, iErrors, sError)
-                End If
-                sLine = srText.ReadLine
-            Loop
+                    ' The first line is a header. An empty file gives no rows.
+                    sLine = srText.ReadLine 'skip headings
+                    If sLine IsNot Nothing Then sLine = srText.ReadLine 'first sLine of content
 
-            srText.Close()
+                    Dim sData() As String
 
-            Application.DoEvents()
-        Next iFile
-        If swTimeSeries IsNot Nothing Then swTimeSeries.Close() : Application.DoEvents()
+                    Do While (sLine IsNot Nothing)
+
+                        ' Blank lines are skipped and not counted in progress.
+                        If sLine <> "" Then
+                            sData = sLine.Split(vbTab)
+
+                            iProgress = iProgress + 1
+                            ' Updates every 1000 rows, and DoEvents keeps the form responsive.
+                            If iProgress Mod 1000 = 0 AndAlso frmform IsNot Nothing Then
+                                frmform.Text = iProgress & "/" & iLineCount & ": " & Format(iProgress / iLineCount, "0.0%") & " " & sFilenameNoExt & " copying to Mozdeh format..."
+                                Application.DoEvents()
+                            End If
+
+                            ' The writer is passed ByRef so it stays open across rows and files until
+                            ' closed below.
+                            Call WriteCommentAndInfoIfValid(sData, iLabelCol, iAuthorCol, iAuthorURLCol, iDateCol, iTextCol, iRatingCol, iExtraInfoCol1, iExtraInfoCol2, iGenderCol, iMaxCol, iFirstYear, iLastYear, dFirstDay, dLastDay, sLabelToExtract, sTweeterToExtract, sTextToMatch, bIgnoreTweetsWithDifferentLabel, bFilterOutHTMLFromText, bUseFilenamesAsLabels, bExcludeUngenderedCommenters, bAddLabelToUsername, bAddLabelToAuthorUrl, iMaxAts, iMaxHashes, iEntryCount, iRatingMultiplier, sSourceURL, sAuthorName, sSourceURLLabel, iSourceURLLessPtr, iSourceURLMorePtr, iURLCount, iMaxURLs, sTimeSeriesFolder, sFilenameNoExt, swTimeSeries, iErrors, sError)
+                        End If
+                        sLine = srText.ReadLine
+                    Loop
+
+                Finally
+                    srText.Close()
+                End Try
+
+                Application.DoEvents()
+            Next iFile
+        Finally
+            If swTimeSeries IsNot Nothing Then swTimeSeries.Close() : Application.DoEvents()
+        End Try
 
         ' The index is built only after all files, from the entries collected in the lookup
         ' arrays.
