@@ -245,75 +245,79 @@ Err:
         If sLabelsToExtractLC Is Nothing Then iLabelCol = -1
 
         srInputFile = New System.IO.StreamReader(sSourceTwitterDataFile)
-        swOutputFile = New System.IO.StreamWriter(sTargetTwitterDataFile, True, System.Text.Encoding.UTF8)
+        swOutputFile = New System.IO.StreamWriter(sTargetTwitterDataFile, False, System.Text.Encoding.UTF8)
+        Try
 
-        ' The first line is a header and is copied without filtering.
-        sLine = srInputFile.ReadLine
-
-        'Copy and write headers
-        If sLine IsNot Nothing Then
-            swOutputFile.WriteLine(sLine)
+            ' The first line is a header and is copied without filtering.
             sLine = srInputFile.ReadLine
-        End If
 
-        'Write filtered tweets
-        Do While sLine IsNot Nothing
-            If iTriePos = iMaxTweets Then
-                Try
-                    iMaxTweets = iMaxTweets * 2
-                    ReDim Preserve sTweets(iMaxTweets)
-                    ReDim Preserve iTriePtrLess(iMaxTweets)
-                    ReDim Preserve iTriePtrMore(iMaxTweets)
-                Catch en As Exception
-                    MsgBox("System error. Can't extend storage for " & iMaxTweets & _
-                            " texts. Try a computer with more memory, if possible." & vbCrLf & vbCrLf & en.Message, MsgBoxStyle.Critical, "MakeFilteredVersionOfTwitterDataFileRemoveAllDuplicateTweets")
-                    End
-                End Try
+            'Copy and write headers
+            If sLine IsNot Nothing Then
+                swOutputFile.WriteLine(sLine)
+                sLine = srInputFile.ReadLine
             End If
-            ' Blank lines are dropped and not counted.
-            If sLine <> "" Then
-                sTweetLCFields = sLine.Split(vbTab)
-                iCount += 1
-                ' The progress title updates every 10000 rows; the percentage is relative to the
-                ' current capacity.
-                If iCount Mod 10000 = 0 And frmForm IsNot Nothing Then
-                    frmForm.Text = sInputFileNameNoExt & ": Filtering out duplicates... " & _
-                        Format(iCount / iMaxTweets, "0.0%")
-                    Application.DoEvents()
-                End If
-                ' Rows with too few columns to reach the text column are silently skipped.
-                If UBound(sTweetLCFields) >= iTweetCol Then
-                    Dim bAllowed As Boolean
-                    'Filter out if labeltoextract specified and not part of this label
-                    If iLabelCol >= 0 Then
-                        ' Only the label is lower-cased here, so sLabelsToExtractLC must already
-                        ' be lower case.
-                        bAllowed = b_AnyArrayElementExactlyMatchesText(sLabelsToExtractLC, sTweetLCFields(iLabelCol).ToLower)
-                    Else
-                        bAllowed = True
-                    End If
-                    If bAllowed Then
-                        'Now remove links, hashtags or Ats AFTER filtering by label
-                        If (bRemoveAtsBeforeDuplicateCheck Or bRemoveHashtagsBeforeDuplicateCheck Or bRemoveLinksBeforeDuplicateCheck) Then
-                            'Don't need to modify line as we're checking for duplicates not filtering on something else
-                            RemoveHashTagsAtsLinksFromTweet(sTweetLCFields(iTweetCol), bRemoveAtsBeforeDuplicateCheck, bRemoveHashtagsBeforeDuplicateCheck, bRemoveLinksBeforeDuplicateCheck)
-                        End If
-                        ' A text counts as new only when iTriePos rises above the highest value
-                        ' seen so far. A repeat leaves it unchanged, so only the first occurrence
-                        ' of each text is written.
-                        i_GetTriePositionForString(sTweetLCFields(iTweetCol), sTweets, iTriePtrLess, iTriePtrMore, iTriePos, False)
-                        If iTriePos > iMaxTriePos Then 'New tweet here
-                            iMaxTriePos = iTriePos
-                            swOutputFile.WriteLine(sLine) 'we write the original line
-                        End If
-                    End If
-                End If
-            End If
-            sLine = srInputFile.ReadLine
-        Loop
 
-        srInputFile.Close()
-        swOutputFile.Close()
+            'Write filtered tweets
+            Do While sLine IsNot Nothing
+                If iTriePos = iMaxTweets Then
+                    Try
+                        iMaxTweets = iMaxTweets * 2
+                        ReDim Preserve sTweets(iMaxTweets)
+                        ReDim Preserve iTriePtrLess(iMaxTweets)
+                        ReDim Preserve iTriePtrMore(iMaxTweets)
+                    Catch en As Exception
+                        MsgBox("System error. Can't extend storage for " & iMaxTweets & _
+                                " texts. Try a computer with more memory, if possible." & vbCrLf & vbCrLf & en.Message, MsgBoxStyle.Critical, "MakeFilteredVersionOfTwitterDataFileRemoveAllDuplicateTweets")
+                        End
+                    End Try
+                End If
+                ' Blank lines are dropped and not counted.
+                If sLine <> "" Then
+                    sTweetLCFields = sLine.Split(vbTab)
+                    iCount += 1
+                    ' The progress title updates every 10000 rows; the percentage is relative to the
+                    ' current capacity.
+                    If iCount Mod 10000 = 0 And frmForm IsNot Nothing Then
+                        frmForm.Text = sInputFileNameNoExt & ": Filtering out duplicates... " & _
+                            Format(iCount / iMaxTweets, "0.0%")
+                        Application.DoEvents()
+                    End If
+                    ' Rows with too few columns to reach the text or label column are silently
+                    ' skipped.
+                    If UBound(sTweetLCFields) >= iTweetCol AndAlso UBound(sTweetLCFields) >= iLabelCol Then
+                        Dim bAllowed As Boolean
+                        'Filter out if labeltoextract specified and not part of this label
+                        If iLabelCol >= 0 Then
+                            ' Only the label is lower-cased here, so sLabelsToExtractLC must already
+                            ' be lower case.
+                            bAllowed = b_AnyArrayElementExactlyMatchesText(sLabelsToExtractLC, sTweetLCFields(iLabelCol).ToLower)
+                        Else
+                            bAllowed = True
+                        End If
+                        If bAllowed Then
+                            'Now remove links, hashtags or Ats AFTER filtering by label
+                            If (bRemoveAtsBeforeDuplicateCheck Or bRemoveHashtagsBeforeDuplicateCheck Or bRemoveLinksBeforeDuplicateCheck) Then
+                                'Don't need to modify line as we're checking for duplicates not filtering on something else
+                                RemoveHashTagsAtsLinksFromTweet(sTweetLCFields(iTweetCol), bRemoveAtsBeforeDuplicateCheck, bRemoveHashtagsBeforeDuplicateCheck, bRemoveLinksBeforeDuplicateCheck)
+                            End If
+                            ' A text counts as new only when iTriePos rises above the highest value
+                            ' seen so far. A repeat leaves it unchanged, so only the first occurrence
+                            ' of each text is written.
+                            i_GetTriePositionForString(sTweetLCFields(iTweetCol), sTweets, iTriePtrLess, iTriePtrMore, iTriePos, False)
+                            If iTriePos > iMaxTriePos Then 'New tweet here
+                                iMaxTriePos = iTriePos
+                                swOutputFile.WriteLine(sLine) 'we write the original line
+                            End If
+                        End If
+                    End If
+                End If
+                sLine = srInputFile.ReadLine
+            Loop
+
+        Finally
+            srInputFile.Close()
+            swOutputFile.Close()
+        End Try
 
         Application.DoEvents()
         i_MakeFilteredVersionOfTwitterDataFileRemoveAllDuplicateTweets = iTriePos
@@ -398,7 +402,7 @@ Err:
         End If
 
         srInputFile = New System.IO.StreamReader(sSourceTwitterDataFile)
-        swOutputFile = New System.IO.StreamWriter(sTargetTwitterDataFile, True, System.Text.Encoding.UTF8)
+        swOutputFile = New System.IO.StreamWriter(sTargetTwitterDataFile, False, System.Text.Encoding.UTF8)
 
         sLine = srInputFile.ReadLine
 
