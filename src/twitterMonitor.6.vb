@@ -282,6 +282,7 @@ Partial Module twitterMonitor
                                             End Try
                                         End If
                                     End If
+                                    sExtraInfo = ""
                                     If iExtraInfoCol >= 0 Then
                                         If iExtraInfoCol <= UBound(sa) Then
                                             sExtraInfo = sa(iExtraInfoCol)
@@ -307,9 +308,9 @@ Partial Module twitterMonitor
             Loop
             sr.Close()
             System.Windows.Forms.Application.DoEvents()
-            ' File.Copy is called without overwrite, so it throws if "raw data" already holds a
-            ' file of that name.
-            File.Copy(oFiles(iSourceItemID), sRawDataFolder & "\" & s_GetFileNameOfFile(oFiles(iSourceItemID)))
+            ' File.Copy is called with overwrite, so it replaces any file of that name already in
+            ' "raw data".
+            File.Copy(oFiles(iSourceItemID), sRawDataFolder & "\" & s_GetFileNameOfFile(oFiles(iSourceItemID)), True)
         Next
 
         ' The writer for the last date is still open after the loop.
