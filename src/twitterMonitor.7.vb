@@ -733,9 +733,9 @@ Partial Module twitterMonitor
 
                     If iPosStart < 2 Then
                         sAbstract = sAbstract.Substring(iPosEnd + 1).Trim
+                    Else
+                        sAbstract = sAbstract.Substring(0, iPosStart) & sAbstract.Substring(iPosEnd + 1).Trim
                     End If
-
-                    sAbstract = sAbstract.Substring(0, iPosStart - 1) & sAbstract.Substring(iPosEnd + 1).Trim
                 Catch ex As Exception
 
                 End Try
@@ -793,9 +793,9 @@ Partial Module twitterMonitor
 
                     If iPosStart < 2 Then
                         sAbstract = sAbstract.Substring(iPosEnd + 1).Trim
+                    Else
+                        sAbstract = sAbstract.Substring(0, iPosStart) & sAbstract.Substring(iPosEnd + 1).Trim
                     End If
-
-                    sAbstract = sAbstract.Substring(0, iPosStart - 1) & sAbstract.Substring(iPosEnd + 1).Trim
                 Catch ex As Exception
                 End Try
             Else 'this bracket is empty or not a year
@@ -835,10 +835,9 @@ Partial Module twitterMonitor
 
                 If iPosStart < 2 Then
                     sAbstract = sAbstract.Substring(iPosEnd + 1).Trim
+                Else
+                    sAbstract = sAbstract.Substring(0, iPosStart) & sAbstract.Substring(iPosEnd + 1).Trim
                 End If
-
-
-                sAbstract = sAbstract.Substring(0, iPosStart - 1) & sAbstract.Substring(iPosEnd + 1).Trim
 
             Catch ex As Exception
 
