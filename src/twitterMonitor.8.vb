@@ -64,11 +64,10 @@ Partial Module twitterMonitor
                 End If
             End If
 
-            ' Converting a very large number such as "99999999999" to Integer throws an overflow.
-            ' The Catch then drops the citation line and the rest of the report carries on.
+            ' A very large number such as "99999999999" is capped at Integer.MaxValue.
             Try
-                Dim iMinCitations As Integer = Val(.txtMinCitations.Text)
-                Dim iMaxCitations As Integer = Val(.txtMaxCitations.Text)
+                Dim iMinCitations As Integer = Math.Max(Math.Min(Val(.txtMinCitations.Text), Integer.MaxValue), Integer.MinValue)
+                Dim iMaxCitations As Integer = Math.Max(Math.Min(Val(.txtMaxCitations.Text), Integer.MaxValue), Integer.MinValue)
                 ' A max of 0, which is what a blank box gives, means no upper limit, so it is
                 ' treated as igMaxCitations.
                 If iMaxCitations = 0 Then iMaxCitations = igMaxCitations
@@ -149,7 +148,7 @@ Partial Module twitterMonitor
                 sReport = sReport & "Min retweets: " & .txtMinCitations.Text & ", "
             End If
             Try
-                If Val(.txtMaxCitations.Text) < igMaxCitations Then sReport = sReport & "Max retweets: " & .txtMaxCitations.Text & ", "
+                If Val(.txtMaxCitations.Text) > 0 And Val(.txtMaxCitations.Text) < igMaxCitations Then sReport = sReport & "Max retweets: " & .txtMaxCitations.Text & ", "
             Catch
             End Try
             If .cboGender.Text <> "Any" And .cboGender.Text <> "" Then sReport = sReport & "Gender " & .cboGender.Text & ", "
@@ -293,11 +292,10 @@ Partial Module twitterMonitor
             End If
 
             Try
-                Dim iMinCitations As Integer = Val(.txtMinCitations.Text)
-                Dim iMaxCitations As Integer = Val(.txtMaxCitations.Text)
+                Dim iMinCitations As Integer = Math.Max(Math.Min(Val(.txtMinCitations.Text), Integer.MaxValue), Integer.MinValue)
+                Dim iMaxCitations As Integer = Math.Max(Math.Min(Val(.txtMaxCitations.Text), Integer.MaxValue), Integer.MinValue)
                 If iMaxCitations = 0 Then iMaxCitations = igMaxCitations
-                ' A blank max is widened as in s_FiltersDescribe. An overflow in Val skips only
-                ' this filter.
+                ' A blank max is widened as in s_FiltersDescribe.
                 If iMaxCitations < igMaxCitations Or iMinCitations > 0 Then ExcludeTweetsWithWrongNumberOfRetweets(iMinCitations, iMaxCitations, iMatchingItemID, iMatchingItemIDCount)
             Catch exc As Exception
             End Try
@@ -485,8 +483,8 @@ Partial Module twitterMonitor
 
         'Now flag any item whose feed has fewer items than the minimum to include as a qualifying tweeter
         For iItemPtr = 1 To iMatchingItemIDCount
-            ' The test is <=, so with a minimum of 5, a feed with exactly 5 items is removed.
-            If iTweeterItems(igFeedOfItem(iMatchingItemID(iItemPtr))) <= iMinTweetsToInclude Then
+            ' The test is <, so with a minimum of 5, a feed with exactly 5 items is kept.
+            If iTweeterItems(igFeedOfItem(iMatchingItemID(iItemPtr))) < iMinTweetsToInclude Then
                 iMatchingItemID(iItemPtr) = 0
                 bChangeFlag = True
             End If
