@@ -121,93 +121,96 @@ Partial Module twitterMonitor
 
         'Read in the array
         sr = New System.IO.StreamReader(sSearchOrURLListFile)
-        s = sr.ReadLine
-        Do While s IsNot Nothing
-            If s <> "" Then
-                If s.IndexOf(vbTab) >= 0 Then sa = s.Split(vbTab)
-                ' This five-field form is what SaveMonitoringURLs writes, so reloading restores
-                ' the last ID, last fetch and wait time. sa is only read here when a tab exists,
-                ' because IndexOf(vbTab) > 0 is tested first.
-                If s.IndexOf(vbTab) > 0 AndAlso (s.IndexOf(sgTwitterSearchRootURL) = 0 OrElse s.IndexOf(sgTwitter2BaseURL) = 0) AndAlso UBound(sa) >= 4 Then 'this format includes URL tab Query Tab LastID Tab DateFetch Tab WaitTimeSecs
-                    igTwitterURLCount = igTwitterURLCount + 1
-                    RedimTwitterUrlArraysIfNecessary(iMaxURLs)
-
-                    sgTwitterURL(igTwitterURLCount) = sa(0)
-                    sgTwitterURLLabel(igTwitterURLCount) = sa(1)
-                    iugTwitterURLLastID(igTwitterURLCount) = Convert.ToUInt64(sa(2))
-                    ' The date was written in the current culture's default format and Date.Parse
-                    ' reads it with the current culture, so the file must be reloaded under the
-                    ' same culture settings.
-                    dgTwitterURLLastFetch(igTwitterURLCount) = Date.Parse(sa(3))
-                    ' Val gives 0 for a non-numeric field, whereas Convert.ToUInt64 above throws
-                    ' on one.
-                    igTwitterURLLastWaitTimeSecs(igTwitterURLCount) = Val(sa(4))
-                ElseIf s.IndexOf(vbTab) < 0 Then  'Can be a RAW URL or text
-                    igTwitterURLCount = igTwitterURLCount + 1
-                    RedimTwitterUrlArraysIfNecessary(iMaxURLs)
-
-                    sgTwitterURL(igTwitterURLCount) = s_MakeTwitterQueryURL(s, bTimelineV1SearchesOnly, bIgnoreRetweetsInTimelines, iTwitterV2ApiQueryType, sSinceToQueryExtra)
-                    If iTwitterV2ApiQueryType = igTwitterV2ApiQueryTypeNone Then
-                        If bTimelineV1SearchesOnly = True Then
-                            ' The label is the text after the first "=" with the retweet and count
-                            ' suffix removed.
-                            sgTwitterURLLabel(igTwitterURLCount) = sgTwitterURL(igTwitterURLCount).Substring(sgTwitterURL(igTwitterURLCount).IndexOf("=") + 1).Replace("&include_rts=true&count=200", "").Replace("&include_rts=false&count=200", "")
-                        Else 'In this case we need a label that we can read
-                            sgTwitterURLLabel(igTwitterURLCount) = sgTwitterURL(igTwitterURLCount).Substring(sgTwitterURL(igTwitterURLCount).IndexOf("=") + 1).Replace("&count=100", "")
-                        End If
-                    Else
-                        If iTwitterV2ApiQueryType = igTwitterV2ApiQueryTypeTimeline Then
-                            sgTwitterURLLabel(igTwitterURLCount) = s
-                        Else
-                            ' The label is the text after the first "=", cut at the first "&" and
-                            ' before any "%20lang%". For example,
-                            ' "covid%20vaccine&max_results=100" gives "covid%20vaccine", which is
-                            ' then unescaped to "covid vaccine".
-                            sgTwitterURLLabel(igTwitterURLCount) = sgTwitterURL(igTwitterURLCount).Substring(sgTwitterURL(igTwitterURLCount).IndexOf("=") + 1)
-                            ipos = sgTwitterURLLabel(igTwitterURLCount).IndexOf("&")
-                            If ipos > 0 Then sgTwitterURLLabel(igTwitterURLCount) = sgTwitterURLLabel(igTwitterURLCount).Substring(0, ipos)
-                            ipos = sgTwitterURLLabel(igTwitterURLCount).IndexOf("%20lang%")
-                            If ipos > 0 Then sgTwitterURLLabel(igTwitterURLCount) = sgTwitterURLLabel(igTwitterURLCount).Substring(0, ipos)
-                        End If
-
-                        If sgTwitterURLLabel(igTwitterURLCount).IndexOf("%") >= 0 Then
-                            sgTwitterURLLabel(igTwitterURLCount) = System.Uri.UnescapeDataString(sgTwitterURLLabel(igTwitterURLCount))
-                        End If
-
-                    End If
-                    igTwitterURLLastWaitTimeSecs(igTwitterURLCount) = igTwitterDefaultMonitoringSecs
-                    ' An empty result releases the slot so the next entry overwrites it. This
-                    ' happens when the query type matches no Case, which leaves the function
-                    ' result Nothing, and Nothing compares equal to "".
-                    If sgTwitterURL(igTwitterURLCount) = "" Then igTwitterURLCount = igTwitterURLCount - 1
-                ElseIf s.IndexOf(vbTab) > 0 AndAlso (sa(0).IndexOf(sgTwitterSearchRootURL) = 0 OrElse sa(0).IndexOf(sgTwitter2BaseURL) = 0) Then 'RAW URL TAB followed by another label
-                    igTwitterURLCount = igTwitterURLCount + 1
-                    RedimTwitterUrlArraysIfNecessary(iMaxURLs)
-
-                    sgTwitterURL(igTwitterURLCount) = sa(0)
-                    sgTwitterURLLabel(igTwitterURLCount) = sa(1)
-                    igTwitterURLLastWaitTimeSecs(igTwitterURLCount) = igTwitterDefaultMonitoringSecs
-                Else
-                    ' Index 0 is the shared label. Each later tab field becomes its own monitored
-                    ' query under that label.
-                    For i = 1 To UBound(sa)
+        Try
+            s = sr.ReadLine
+            Do While s IsNot Nothing
+                If s <> "" Then
+                    If s.IndexOf(vbTab) >= 0 Then sa = s.Split(vbTab)
+                    ' This five-field form is what SaveMonitoringURLs writes, so reloading restores
+                    ' the last ID, last fetch and wait time. sa is only read here when a tab exists,
+                    ' because IndexOf(vbTab) > 0 is tested first.
+                    If s.IndexOf(vbTab) > 0 AndAlso (s.IndexOf(sgTwitterSearchRootURL) = 0 OrElse s.IndexOf(sgTwitter2BaseURL) = 0) AndAlso UBound(sa) >= 4 Then 'this format includes URL tab Query Tab LastID Tab DateFetch Tab WaitTimeSecs
                         igTwitterURLCount = igTwitterURLCount + 1
                         RedimTwitterUrlArraysIfNecessary(iMaxURLs)
 
-                        sgTwitterURL(igTwitterURLCount) = s_MakeTwitterQueryURL(sa(i), bTimelineV1SearchesOnly, bIgnoreRetweetsInTimelines, iTwitterV2ApiQueryType, sSinceToQueryExtra)
-                        sgTwitterURLLabel(igTwitterURLCount) = sa(0)
+                        sgTwitterURL(igTwitterURLCount) = sa(0)
+                        sgTwitterURLLabel(igTwitterURLCount) = sa(1)
+                        iugTwitterURLLastID(igTwitterURLCount) = Convert.ToUInt64(sa(2))
+                        ' The date was written in the current culture's default format and Date.Parse
+                        ' reads it with the current culture, so the file must be reloaded under the
+                        ' same culture settings.
+                        dgTwitterURLLastFetch(igTwitterURLCount) = Date.Parse(sa(3))
+                        ' Val gives 0 for a non-numeric field, whereas Convert.ToUInt64 above throws
+                        ' on one.
+                        igTwitterURLLastWaitTimeSecs(igTwitterURLCount) = Val(sa(4))
+                    ElseIf s.IndexOf(vbTab) < 0 Then  'Can be a RAW URL or text
+                        igTwitterURLCount = igTwitterURLCount + 1
+                        RedimTwitterUrlArraysIfNecessary(iMaxURLs)
+
+                        sgTwitterURL(igTwitterURLCount) = s_MakeTwitterQueryURL(s, bTimelineV1SearchesOnly, bIgnoreRetweetsInTimelines, iTwitterV2ApiQueryType, sSinceToQueryExtra)
+                        If iTwitterV2ApiQueryType = igTwitterV2ApiQueryTypeNone Then
+                            If bTimelineV1SearchesOnly = True Then
+                                ' The label is the text after the first "=" with the retweet and count
+                                ' suffix removed.
+                                sgTwitterURLLabel(igTwitterURLCount) = sgTwitterURL(igTwitterURLCount).Substring(sgTwitterURL(igTwitterURLCount).IndexOf("=") + 1).Replace("&include_rts=true&count=200", "").Replace("&include_rts=false&count=200", "")
+                            Else 'In this case we need a label that we can read
+                                sgTwitterURLLabel(igTwitterURLCount) = sgTwitterURL(igTwitterURLCount).Substring(sgTwitterURL(igTwitterURLCount).IndexOf("=") + 1).Replace("&count=100", "")
+                            End If
+                        Else
+                            If iTwitterV2ApiQueryType = igTwitterV2ApiQueryTypeTimeline Then
+                                sgTwitterURLLabel(igTwitterURLCount) = s
+                            Else
+                                ' The label is the text after the first "=", cut at the first "&" and
+                                ' before any "%20lang%". For example,
+                                ' "covid%20vaccine&max_results=100" gives "covid%20vaccine", which is
+                                ' then unescaped to "covid vaccine".
+                                sgTwitterURLLabel(igTwitterURLCount) = sgTwitterURL(igTwitterURLCount).Substring(sgTwitterURL(igTwitterURLCount).IndexOf("=") + 1)
+                                ipos = sgTwitterURLLabel(igTwitterURLCount).IndexOf("&")
+                                If ipos > 0 Then sgTwitterURLLabel(igTwitterURLCount) = sgTwitterURLLabel(igTwitterURLCount).Substring(0, ipos)
+                                ipos = sgTwitterURLLabel(igTwitterURLCount).IndexOf("%20lang%")
+                                If ipos > 0 Then sgTwitterURLLabel(igTwitterURLCount) = sgTwitterURLLabel(igTwitterURLCount).Substring(0, ipos)
+                            End If
+
+                            If sgTwitterURLLabel(igTwitterURLCount).IndexOf("%") >= 0 Then
+                                sgTwitterURLLabel(igTwitterURLCount) = System.Uri.UnescapeDataString(sgTwitterURLLabel(igTwitterURLCount))
+                            End If
+
+                        End If
                         igTwitterURLLastWaitTimeSecs(igTwitterURLCount) = igTwitterDefaultMonitoringSecs
-                        ' A line such as "label<TAB><TAB>query" gives an empty sa(i). The slot is
-                        ' released the same way so no blank URL is kept.
+                        ' An empty result releases the slot so the next entry overwrites it. This
+                        ' happens when the query type matches no Case, which leaves the function
+                        ' result Nothing, and Nothing compares equal to "".
                         If sgTwitterURL(igTwitterURLCount) = "" Then igTwitterURLCount = igTwitterURLCount - 1
-                    Next i
+                    ElseIf s.IndexOf(vbTab) > 0 AndAlso (sa(0).IndexOf(sgTwitterSearchRootURL) = 0 OrElse sa(0).IndexOf(sgTwitter2BaseURL) = 0) Then 'RAW URL TAB followed by another label
+                        igTwitterURLCount = igTwitterURLCount + 1
+                        RedimTwitterUrlArraysIfNecessary(iMaxURLs)
+
+                        sgTwitterURL(igTwitterURLCount) = sa(0)
+                        sgTwitterURLLabel(igTwitterURLCount) = sa(1)
+                        igTwitterURLLastWaitTimeSecs(igTwitterURLCount) = igTwitterDefaultMonitoringSecs
+                    Else
+                        ' Index 0 is the shared label. Each later tab field becomes its own monitored
+                        ' query under that label.
+                        For i = 1 To UBound(sa)
+                            igTwitterURLCount = igTwitterURLCount + 1
+                            RedimTwitterUrlArraysIfNecessary(iMaxURLs)
+
+                            sgTwitterURL(igTwitterURLCount) = s_MakeTwitterQueryURL(sa(i), bTimelineV1SearchesOnly, bIgnoreRetweetsInTimelines, iTwitterV2ApiQueryType, sSinceToQueryExtra)
+                            sgTwitterURLLabel(igTwitterURLCount) = sa(0)
+                            igTwitterURLLastWaitTimeSecs(igTwitterURLCount) = igTwitterDefaultMonitoringSecs
+                            ' A line such as "label<TAB><TAB>query" gives an empty sa(i). The slot is
+                            ' released the same way so no blank URL is kept.
+                            If sgTwitterURL(igTwitterURLCount) = "" Then igTwitterURLCount = igTwitterURLCount - 1
+                        Next i
+
+                    End If
 
                 End If
-
-            End If
-            s = sr.ReadLine
-        Loop
-        sr.Close()
+                s = sr.ReadLine
+            Loop
+        Finally
+            sr.Close()
+        End Try
         ' The file name is kept so that SaveMonitoringURLs can write back to it.
         sgTwitterURLListFile = sSearchOrURLListFile
     End Sub
