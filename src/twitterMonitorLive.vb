@@ -34,6 +34,8 @@ Partial Module twitterMonitor
         bgTwitterSilentMode = True 'to avoid crashing the macro by message boxes
         If igTwitterURLCount = 0 Then
             MsgBox("No URLs in Twitter query file! Lines in file must contain complete query urls, not just queries. See ""E.g."" links above button for examples" & vbCrLf & sSearchOrURLListFile)
+            swResults.Close()
+            swLog.Close()
             Return
         End If
         Dim sgCursorStr As String = "" 'the ID of the most recent tweet with respect to which we want to get more tweets
@@ -280,7 +282,7 @@ Partial Module twitterMonitor
             End Select
         Next
         'have carried over a 1 for every digit, need another digit
-        Return iuUnsigned 'must be error
+        Return Convert.ToUInt64("1" & nextCounter)
     End Function
 
     Public Sub ConvertAndProcessTwitterFile(ByRef sTweetFile As String, ByVal iSearchCount As Integer, ByRef sUserList As String, ByRef sLanguageSpecified As String, ByVal bQueriesMustMatchTweets As Boolean, ByRef frmForm As Form)
