@@ -107,7 +107,7 @@ Partial Module twitterMonitor
         If iStart < 0 Then iStart = sAbstract.LastIndexOf("Video:")
         If iStart < 0 Then iStart = sAbstract.LastIndexOf("Video ")
         If iStart < 0 Then iStart = sAbstract.LastIndexOf("MSC:")
-        If iStart >= 0 AndAlso iStart >= sAbstract.Length / 2 Then sAbstract = sAbstract.Substring(0, iStart).Trim()
+        If iStart >= 0 AndAlso iStart >= sAbstract.Length / 2 Then sAbstract = sAbstract.Substring(0, Math.Min(iStart, sAbstract.Length)).Trim()
 
         If sAbstract.IndexOf("resented") >= 0 Then
             If sAbstract.IndexOf("Figure Presented") >= 0 Then sAbstract = sAbstract.Replace("Figure Presented", "").Trim()
@@ -575,7 +575,7 @@ Partial Module twitterMonitor
                 'as in © 2004 Wiley Periodicals, Inc.
                 iLastIndex = sAbstract.IndexOf(sText)
                 If iLastIndex > sAbstract.Length / 2 Then
-                    sAbstract = sAbstract.Substring(0, iStart).Trim()
+                    sAbstract = sAbstract.Substring(0, iLastIndex).Trim()
                     Return True
                 End If
 
@@ -711,12 +711,12 @@ Partial Module twitterMonitor
                 ElseIf sDate.IndexOf("/") >= 0 Then
                     sArray = sDate.Split("/")
                     If iAggregationLevel = 0 Then
-                        Return sArray(2) & "-01-01"
+                        Return sArray(UBound(sArray)) & "-01-01"
                     ElseIf iAggregationLevel = 1 AndAlso UBound(sArray) >= 1 Then
-                        Return sArray(2) & "-" & sArray(1) & "-01"
+                        Return sArray(UBound(sArray)) & "-" & sArray(UBound(sArray) - 1) & "-01"
                     End If
                 Else
-                    Return sDate.Substring(0, 3)
+                    Return sDate.Substring(0, 4)
                 End If
             End If
         End If
