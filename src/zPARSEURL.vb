@@ -694,12 +694,13 @@ Module zPARSEURL
         Dim iCount As Integer
         Dim jCount As Integer
         Dim sBase64Encoded As String
-        ' A short final group is filled by appending "=" characters to the input itself. They are
-        ' then encoded as ordinary data, so the output is always four characters per three and has
-        ' no trailing "=". For example "ab" becomes "ab=" and encodes as "YWI9".
+        ' A short final group is filled by appending zero characters to the input itself. The
+        ' output characters that come only from them are then replaced by "=". For example "ab"
+        ' encodes as "YWI=".
+        Dim iPad As Integer = (3 - Len(sOriginalString) Mod 3) Mod 3
         Select Case Len(sOriginalString) Mod 3
-            Case 1 : sOriginalString = sOriginalString & "=="
-            Case 2 : sOriginalString = sOriginalString & "="
+            Case 1 : sOriginalString = sOriginalString & Chr(0) & Chr(0)
+            Case 2 : sOriginalString = sOriginalString & Chr(0)
         End Select
 
         For iCount = 1 To Len(sOriginalString) / 3
@@ -810,6 +811,9 @@ Module zPARSEURL
             Next jCount
             sOriginalString = Mid$(sOriginalString, 4)
         Next iCount
+        If iPad > 0 Then
+            sBase64Encoded = Left$(sBase64Encoded, Len(sBase64Encoded) - iPad) & New String("="c, iPad)
+        End If
         Return sBase64Encoded
     End Function
 
@@ -1063,14 +1067,12 @@ Module zPARSEURL
             Return ""
         End If
 
-        ' IndexOf > 0 skips the replacement when the only "&amp;" is at the very start.
-        If sReturn.IndexOf("&amp;") > 0 Then
+        If sReturn.IndexOf("&amp;") >= 0 Then
             sReturn = sReturn.Replace("&amp;", "&")
         End If
 
-        ' A single Replace pass halves runs of spaces, so four spaces become two. The same
-        ' start-of-string condition applies.
-        If sReturn.IndexOf("  ") > 0 Then
+        ' A single Replace pass halves runs of spaces, so four spaces become two.
+        If sReturn.IndexOf("  ") >= 0 Then
             sReturn = sReturn.Replace("  ", " ")
         End If
 
