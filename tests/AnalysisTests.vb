@@ -334,6 +334,12 @@ Public Class AnalysisTests
                            Invoke(frm, "cmdListFeedURLsMatchingKnownBlogs_Click", frm, EventArgs.Empty)
                            Assert.Equal({"5" & vbTab & "http://twitter.com/juan", "6" & vbTab & "http://twitter.com/maria"}, File.ReadAllLines(sBlogs))
                            Assert.Equal(4, File.ReadAllLines(sBlogs & ".not.txt").Length)
+                           ' A blank line between keywords matches no feed.
+                           frm.txtKnownBlogs.Text = "juan" & vbCrLf & vbCrLf & "maria" & vbCrLf
+                           LetDialogsClose()
+                           TestDialogs.Answer(sgReportsFolder & "/blogs.txt")
+                           Invoke(frm, "cmdListFeedURLsMatchingKnownBlogs_Click", frm, EventArgs.Empty)
+                           Assert.Equal(File.ReadAllLines(sBlogs), File.ReadAllLines(sgReportsFolder & "/blogs.txt"))
 
                            TestDialogs.Answer(sClasses)
                            Invoke(frm, "cmdLoadFeedClassification_Click", frm, EventArgs.Empty)
@@ -348,6 +354,14 @@ Public Class AnalysisTests
                            Assert.Contains("@attribute Classification { ""Unknown"", ""english"", ""spanish"" }", sArff)
                            Dim sData() As String = sArff.SkipWhile(Function(l) l <> "@data").Skip(1).ToArray
                            Assert.Equal({"1, ""other"", ""english""", "2, ""other"", ?", "3, ""other"", ?", "4, ""other"", ?", "5, ""other"", ""spanish""", "6, ""other"", ""spanish"""}, sData)
+
+                           ' A class name that starts with a digit is not part of the class number.
+                           File.WriteAllText(sClasses, "2" & vbTab & "3" & vbTab & "4 stars" & vbCrLf)
+                           LetDialogsClose()
+                           TestDialogs.Answer(sClasses)
+                           Invoke(frm, "cmdLoadFeedClassification_Click", frm, EventArgs.Empty)
+                           Assert.Contains("1 classifications loaded in 3 different classes.", TestDialogs.Seen)
+                           Assert.Equal("4 stars", sgClassificationName(3))
                            frm.Close()
                        End Sub)
     End Sub
@@ -438,6 +452,11 @@ Public Class AnalysisTests
                                Invoke(frm, "cmdReloadSentimentDictionaries_Click", frm, EventArgs.Empty)
                                Assert.Equal(sLexicons & "\", ssthEmotionDetectionTagged.sgSentiStrengthFolder)
                                Assert.True(File.Exists(sIDs & "sentiment2_bak.txt"))
+                               ' Cancelling the folder choice changes nothing.
+                               LetDialogsClose()
+                               Invoke(frm, "cmdReloadSentimentDictionaries_Click", frm, EventArgs.Empty)
+                               Assert.Contains("No folder selected - change not made", TestDialogs.Seen)
+                               Assert.False(File.Exists(sIDs & "sentiment3_bak.txt"))
 
                                ' Average strength of each word of at least 6 posts, and the same list for spikes.
                                frm.txtMinWordFreq.Text = "6"
