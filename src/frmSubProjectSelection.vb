@@ -95,8 +95,7 @@ Friend Class frmSubProjectSelection
 				' e.g. "a.dat" and "b.txt" give "a OR b". A name shorter than four characters
 				' raises an error, which goes to ErrorHandler.
 				sfdSaveFile.FileName = sgAdd1ProjectFileNameOnly.Substring(0, Len(sgAdd1ProjectFileNameOnly) - 4) & " OR " & sFileNameOnlyB.Substring(0, Len(sFileNameOnlyB) - 4)
-				sfdSaveFile.ShowDialog()
-				If sfdSaveFile.FileName <> vbNullString Then
+				If sfdSaveFile.ShowDialog() = System.Windows.Forms.DialogResult.OK AndAlso sfdSaveFile.FileName <> vbNullString Then
                     ' DoEvents lets the wait cursor repaint before the blocking file work starts.
                     Cursor = System.Windows.Forms.Cursors.WaitCursor
                     System.Windows.Forms.Application.DoEvents()
@@ -209,7 +208,7 @@ ErrorHandler:
 	Public Sub ChangeSubProjectFolder()
         sfdSaveFile.InitialDirectory = sgSubprojectFolder
 		sfdSaveFile.Title = "Select a folder and type a dummy file name in where you wish to save or load your subfolders from."
-		sfdSaveFile.ShowDialog()
+		If sfdSaveFile.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 		Dim iBackSlashPos As Integer = Math.Max(InStrRev(sfdSaveFile.FileName, "\"), InStrRev(sfdSaveFile.FileName, "/"))
 		If iBackSlashPos > 0 Then
 			' Example "C:\data\x.txt": InStrRev gives 8 and Substring(0, 7) gives "C:\data". The
@@ -247,9 +246,7 @@ ErrorHandler:
         sfdSaveFile.InitialDirectory = sgSubprojectFolder
         sfdSaveFile.FileName = lstFeedLists.Text
         sfdSaveFile.Title = "Enter a new name for the converted item-based subproject [can be the same]."
-        sfdSaveFile.ShowDialog()
-
-        If Not sfdSaveFile.FileName = vbNullString Then
+        If sfdSaveFile.ShowDialog() = System.Windows.Forms.DialogResult.OK AndAlso Not sfdSaveFile.FileName = vbNullString Then
             sNewProjectNameAndPath = sfdSaveFile.FileName
             GiveNewProjectNameDatExtension(sNewProjectNameAndPath)
 
@@ -312,8 +309,7 @@ ErrorHandler:
 
         If sNewName <> "" Then
             sfdSaveFile.Title = "Enter a new name for a copy of the subproject."
-            sfdSaveFile.ShowDialog()
-            If sfdSaveFile.FileName <> vbNullString Then
+            If sfdSaveFile.ShowDialog() = System.Windows.Forms.DialogResult.OK AndAlso sfdSaveFile.FileName <> vbNullString Then
                 sNewProjectNameAndPath = sfdSaveFile.FileName
                 ' A copy keeps the source's extension, so text lists stay text and .dat lists stay
                 ' .dat.
@@ -379,8 +375,7 @@ ErrorHandler:
             ' The suggested name is the source name without its four-character extension, a space,
             ' then the first and last date entries joined by a hyphen.
             sfdSaveFile.FileName = sFileNameOnly.Substring(0, Len(sFileNameOnly) - 4) & " " & cboFirstDate.Items(cboFirstDate.SelectedIndex).ToString & "-" & cboLastDate.Items(cboLastDate.SelectedIndex).ToString
-            sfdSaveFile.ShowDialog()
-            If sfdSaveFile.FileName <> vbNullString Then
+            If sfdSaveFile.ShowDialog() = System.Windows.Forms.DialogResult.OK AndAlso sfdSaveFile.FileName <> vbNullString Then
                 sNewProjectNameAndPath = sfdSaveFile.FileName
                 GiveNewProjectNameDatExtension(sNewProjectNameAndPath)
 
@@ -526,8 +521,7 @@ ErrorHandler:
             If sgIntersection2ProjectFileNameAndPath <> "" Then
                 sfdSaveFile.Title = "Enter a new name for the intersected subproject."
                 sfdSaveFile.FileName = sgIntersection1ProjectFileNameOnly.Substring(0, Len(sgIntersection1ProjectFileNameOnly) - 4) & " AND " & sgIntersection2ProjectFileNameOnly.Substring(0, Len(sgIntersection2ProjectFileNameOnly) - 4)
-                sfdSaveFile.ShowDialog()
-                If sfdSaveFile.FileName <> vbNullString Then
+                If sfdSaveFile.ShowDialog() = System.Windows.Forms.DialogResult.OK AndAlso sfdSaveFile.FileName <> vbNullString Then
                     Cursor = System.Windows.Forms.Cursors.WaitCursor
                     System.Windows.Forms.Application.DoEvents()
                     sNewProjectNameAndPath = sfdSaveFile.FileName
@@ -635,8 +629,7 @@ ErrorHandler:
         If sFileNameAndPath <> "" Then
             sfdSaveFile.Title = "Enter a new name for the inverted subproject."
             sfdSaveFile.FileName = "not " & sFileNameOnly.Substring(0, Len(sFileNameOnly) - 4)
-            sfdSaveFile.ShowDialog()
-            If sfdSaveFile.FileName <> vbNullString Then
+            If sfdSaveFile.ShowDialog() = System.Windows.Forms.DialogResult.OK AndAlso sfdSaveFile.FileName <> vbNullString Then
                 sNewProjectNameAndPath = sfdSaveFile.FileName
                 Cursor = System.Windows.Forms.Cursors.WaitCursor
                 System.Windows.Forms.Application.DoEvents()
@@ -743,9 +736,7 @@ ErrorHandler:
         ' Replaces the last three characters with "txt", e.g. "x.dat" becomes "x.txt".
         sfdSaveFile.FileName = lstFeedLists.Text.Substring(0, Len(lstFeedLists.Text) - 3) & "txt"
         sfdSaveFile.Title = "Enter a new name for the feed URL list [can be the same]."
-        sfdSaveFile.ShowDialog()
-
-        If Not sfdSaveFile.FileName = vbNullString Then
+        If sfdSaveFile.ShowDialog() = System.Windows.Forms.DialogResult.OK AndAlso Not sfdSaveFile.FileName = vbNullString Then
             sFileNameAndPath = sfdSaveFile.FileName
             Cursor = System.Windows.Forms.Cursors.WaitCursor
             System.Windows.Forms.Application.DoEvents()
@@ -790,8 +781,7 @@ ErrorHandler:
 
         If sNewName <> "" Then
             sfdSaveFile.Title = "Enter a new name for the subproject."
-            sfdSaveFile.ShowDialog()
-            If sfdSaveFile.FileName <> vbNullString Then
+            If sfdSaveFile.ShowDialog() = System.Windows.Forms.DialogResult.OK AndAlso sfdSaveFile.FileName <> vbNullString Then
                 Cursor = System.Windows.Forms.Cursors.WaitCursor
                 System.Windows.Forms.Application.DoEvents()
                 Dim sNewProjectNameAndPath As String = sfdSaveFile.FileName
@@ -911,8 +901,7 @@ ErrorHandler:
             Case "[Click here to browse for a different feed list file]"
                 ofdOpenFile.Title = "Select a file of feed IDs. Can be a pre-created DAT file or a text file listing IDs of selected feeds."
                 ofdOpenFile.InitialDirectory = sgRSSDataFolder & sgActiveProject
-                ofdOpenFile.ShowDialog()
-                If ofdOpenFile.FileName <> vbNullString Then
+                If ofdOpenFile.ShowDialog() = System.Windows.Forms.DialogResult.OK AndAlso ofdOpenFile.FileName <> vbNullString Then
                     Cursor = System.Windows.Forms.Cursors.WaitCursor
                     System.Windows.Forms.Application.DoEvents()
                     LoadSelectedSubprojectFeedIDsFromFile(ofdOpenFile.FileName, 0)
@@ -982,8 +971,7 @@ ErrorHandler:
             Case "[Browse for a text-based or different subproject item list file]"
                 ofdOpenFile.Title = "Select a file of Item IDs. Can be a pre-created DAT file or a text file listing IDs of selected items."
                 ofdOpenFile.InitialDirectory = sgSubprojectFolder
-                ofdOpenFile.ShowDialog()
-                If ofdOpenFile.FileName <> vbNullString Then
+                If ofdOpenFile.ShowDialog() = System.Windows.Forms.DialogResult.OK AndAlso ofdOpenFile.FileName <> vbNullString Then
                     ' Example "C:\s\a.dat": InStrRev gives 5, so the name is "a.dat" and the path
                     ' is "C:\s\" with its trailing backslash.
                     sFileNameOnly = s_GetFileNameOfFile(ofdOpenFile.FileName)
@@ -1011,8 +999,7 @@ ErrorHandler:
             Case "[Click here to browse for a different feed list file]"
                 ofdOpenFile.Title = "Select a file of Item IDs. Can be a pre-created DAT file or a text file listing IDs of selected feeds."
                 ofdOpenFile.InitialDirectory = sgSubprojectFolder & "\feedlists\"
-                ofdOpenFile.ShowDialog()
-                If ofdOpenFile.FileName <> vbNullString Then
+                If ofdOpenFile.ShowDialog() = System.Windows.Forms.DialogResult.OK AndAlso ofdOpenFile.FileName <> vbNullString Then
                     sFileNameOnly = s_GetFileNameOfFile(ofdOpenFile.FileName)
                     sPathOnly = ofdOpenFile.FileName.Substring(0, InStrRev(ofdOpenFile.FileName, "\"))
 
