@@ -225,9 +225,7 @@ Module modSubProject
             mdiMain.DefInstance.sfdSaveFile.Filter = "Data (*.dat)|*.dat"
             mdiMain.DefInstance.sfdSaveFile.Title = "Enter a file name for saving your data (no file name extension)."
             While bValidFileName = 0
-                mdiMain.DefInstance.sfdSaveFile.ShowDialog()
-
-                sFileNameAndPath = mdiMain.DefInstance.sfdSaveFile.FileName
+                If mdiMain.DefInstance.sfdSaveFile.ShowDialog() = System.Windows.Forms.DialogResult.OK Then sFileNameAndPath = mdiMain.DefInstance.sfdSaveFile.FileName Else sFileNameAndPath = ""
                 iPosOfFolderSeparator = Math.Max(InStrRev(sFileNameAndPath, "\"), InStrRev(sFileNameAndPath, "/"))
                 ' A result with no backslash is treated as no file chosen.
                 If iPosOfFolderSeparator < 1 Then
@@ -343,9 +341,7 @@ Module modSubProject
 
         mdiMain.DefInstance.sfdSaveFile.Title = "Enter a file name for your data (don't enter a file name extension)."
         While bValidFileName = 0
-            mdiMain.DefInstance.sfdSaveFile.ShowDialog()
-
-            sFileNameAndPath = mdiMain.DefInstance.sfdSaveFile.FileName
+            If mdiMain.DefInstance.sfdSaveFile.ShowDialog() = System.Windows.Forms.DialogResult.OK Then sFileNameAndPath = mdiMain.DefInstance.sfdSaveFile.FileName Else sFileNameAndPath = ""
             ' An empty name is treated as no file chosen.
             If sFileNameAndPath = "" Then
                 If MsgBox("No file name entered! Do you wish to quit without saving?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
