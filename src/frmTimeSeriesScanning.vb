@@ -142,8 +142,7 @@ Partial Friend Class frmTimeSeriesScanning
 
         With mdiMain.DefInstance
             .sfdSaveReports.Title = "Enter the file name of the time series file."
-            .sfdSaveReports.ShowDialog()
-            If .sfdSaveReports.FileName = "" Then
+            If .sfdSaveReports.ShowDialog() <> System.Windows.Forms.DialogResult.OK OrElse .sfdSaveReports.FileName = "" Then
                 MsgBox("Please enter a file name and try again!")
             Else
                 iDaysToJoinTogether = Val(txtDaysToJoinTogether.Text)
