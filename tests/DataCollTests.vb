@@ -158,6 +158,9 @@ Public Class DataCollTests
         Assert.Equal({"Ugc1a", "Ugc1a.r1", "Ugc1b"}, sComments.Select(Function(r) r(3)).OrderBy(Function(s) s).ToArray)
         Assert.All(sComments, Sub(r) Assert.Equal("cycling", r(0)))
         Assert.Equal("1", sComments.First(Function(r) r(3) = "Ugc1a.r1")(14))
+        ' Each row has a cell under every heading, the poster info last.
+        Dim iHeadings As Integer = File.ReadLines(sProject & "_Temp/YouTube.comments.txt").First.Split(ControlChars.Tab).Length
+        Assert.All(sComments, Sub(r) Assert.Equal(iHeadings, r.Length))
     End Sub
 
     <Fact>
@@ -297,6 +300,12 @@ Public Class DataCollTests
                            sw.Close()
                        End Sub)
         Assert.Equal({"c3", "c2", "c1"}, File.ReadAllLines(sProject & "listing.txt").Select(Function(s) s.Split(ControlChars.Tab)(7)).ToArray)
+        ' A quotation mark in a comment does not end its text.
+        Dim sAfter As String = ""
+        Dim swQuoted As New StreamWriter(sProject & "quoted.txt")
+        Reddit.ParseJsonCommentListings("{""kind"": ""Listing"", ""data"": {""children"": [{""kind"": ""t1"", ""data"": {""body"": ""She said \""go\"" and we rode on"", ""id"": ""c9""}}]}}", swQuoted, sAfter)
+        swQuoted.Close()
+        Assert.EndsWith("and we rode on", File.ReadAllLines(sProject & "quoted.txt")(0).Split(ControlChars.Tab)(10))
     End Sub
 
     <Fact>
@@ -306,6 +315,7 @@ Public Class DataCollTests
         Assert.Equal(New Date(2023, 1, 15, 10, 0, 0), TikTok.d_GetTikTokDate("1673776800"))
         Assert.InRange(TikTok.d_GetTikTokDate("3h ago"), Now.AddHours(-3).AddMinutes(-1), Now.AddHours(-3).AddMinutes(1))
         Assert.Throws(Of FormatException)(Function() TikTok.d_GetTikTokDate("yesterday"))
+        Assert.Equal(New Date(2023, 1, 8, 14, 5, 0), twitterMonitor.d_GetTwitterYouTubeOrScopusOrUnixDate("2023-01-08T14:05Z"))
     End Sub
 
     <Fact>
@@ -341,5 +351,8 @@ Public Class DataCollTests
         Assert.Equal("abc", JSON.s_GetJsonValue(sToken, "access_token", 0, sToken.Length))
         Assert.Equal("3600", JSON.s_GetJsonValue(sToken, "expires_in", 0, sToken.Length))
         Assert.Equal("", JSON.s_GetJsonValue(sToken, "scope", 0, 20))
+        ' A string ending in an escaped backslash still closes at its quote.
+        Dim sPath As String = "{""dir"": ""C:\\"", ""n"": 1}"
+        Assert.Equal(sPath.Length - 1, JSON.i_GetPositionOfContentEnd(sPath, 1, "{", "}"))
     End Sub
 End Class
