@@ -647,7 +647,7 @@ Partial Public Class Network
 
         ' AnyColor off limits the dialog to its basic colour set.
         cdgColor.AnyColor = False
-        If cdgColor.ShowDialog Then
+        If cdgColor.ShowDialog = DialogResult.OK Then
             For i = 1 To igNodeCount + igInformationalNodes
                 If bgNodeSelected(i) Then
                     cgNodeBoundary(i) = cdgColor.Color
@@ -684,7 +684,7 @@ Partial Public Class Network
         sText = InputBox("Enter the text - all nodes with descriptions containing this will be coloured the same", , "")
         If sText <> "" Then
             cdgColor.AnyColor = False
-            If cdgColor.ShowDialog Then
+            If cdgColor.ShowDialog = DialogResult.OK Then
                 For i = 1 To igNodeCount
                     ' The match is case-sensitive. Only regular nodes are coloured.
                     If sgNodeName(i).IndexOf(sText) >= 0 Then
