@@ -141,7 +141,7 @@ Partial Public Class Network
         ' Key and title nodes are stored after the network nodes in the same arrays, and they run
         ' through iLastKeyNode.
         iFirstKeyNode = igNodeCount + 1
-        iLastKeyNode = iFirstKeyNode + igInformationalNodes
+        iLastKeyNode = igNodeCount + igInformationalNodes
         If bgUseTitle Then iFirstKeyNode += 1 'miss the first which is the title
         Dim iTotalKeyNodes = iLastKeyNode + 1 - iFirstKeyNode
         ' With fewer than 4 entries the key is left as it is.
