@@ -347,6 +347,9 @@ Public Class NetworkTests
                                o_Call(f, "SelectNode", 3)
                                Click(f, "mnuSelectAllNodesWithSameColourAsSelectedNode_Click")
                                Assert.Equal({3, 6}, Enumerable.Range(1, 9).Where(Function(i) bSel(i)).ToArray)
+                               ' A cancelled colour dialog leaves the selected nodes' colour
+                               Click(f, "mnuChangeColour_Click")
+                               Assert.Equal(Color.Green, CType(o_Field(f, "cgNodeFill"), Color())(3))
 
                                o_Call(f, "SelectNode", 9)
                                TestDialogs.Answer("Renamed")
@@ -374,6 +377,15 @@ Public Class NetworkTests
                                Assert.Equal(6, f.igArrowCount)
                                Assert.Equal("B1", sNames(4))
                                Assert.Equal(-1, Array.IndexOf(sNames, "A4", 1, 7))
+
+                               ' The URL half becomes its STLD or country name; the name half stays
+                               sNames(1) = "www.agency.gov.br" & vbTab & "A1" : sNames(2) = "fr" & vbTab & "A2"
+                               TestDialogs.Answer("3", "No")
+                               Click(f, "mnuReplaceURLsWithTLDs_Click")
+                               Assert.Equal("gov.br" & vbTab & "A1", sNames(1))
+                               TestDialogs.Answer("No")
+                               Click(f, "mnuReplaceTLDsWithCountryNames_Click")
+                               Assert.Equal("France" & vbTab & "A2", sNames(2))
                            Finally
                                f.Dispose()
                            End Try
@@ -419,6 +431,10 @@ Public Class NetworkTests
                                    Dim iBoxRight As Integer = iKeyMaxX + 4
                                    Assert.Equal(Color.Black.ToArgb, bmp.GetPixel(iBoxRight, iKeyMinY + 5).ToArgb)
                                End Using
+                               ' A new key replaces the old one
+                               TestDialogs.Answer("Yes")
+                               Click(f, "mnuAddKey_Click")
+                               Assert.Equal(3, CInt(o_Field(f, "igInformationalNodes")))
                                TestDialogs.Answer("Yes")
                                Click(f, "mnuRemoveKey_Click")
                                Assert.Equal(1, CInt(o_Field(f, "igInformationalNodes")))
@@ -487,6 +503,7 @@ Public Class NetworkTests
         Dim sFolder As String = s_TempFolder()
         Dim sNet As String = s_Write(sFolder, "groups.net", TWO_GROUPS)
         Dim sClu As String = s_Write(sFolder, "groups.clu", "*Vertices 8" & vbLf & "1" & vbLf & "1" & vbLf & "2" & vbLf & "2" & vbLf & "3" & vbLf & "3" & vbLf & "3" & vbLf & "3" & vbLf)
+        Dim sClu2 As String = s_Write(sFolder, "two.clu", "*Vertices 8" & vbLf & "1" & vbLf & "1" & vbLf & "1" & vbLf & "1" & vbLf & "2" & vbLf & "2" & vbLf & "2" & vbLf & "2" & vbLf)
         TestDialogs.Ui(Sub()
                            Dim f As Network = frm_Open(sNet)
                            Try
@@ -503,6 +520,10 @@ Public Class NetworkTests
                                TestDialogs.Answer(sClu, "No")
                                Click(f, "mnuLoadPajekPartition_Click")
                                Assert.Equal({Color.Blue, Color.Blue, Color.Red, Color.Red, Color.Yellow}, cFill.Skip(1).Take(5).ToArray)
+                               ' Two partitions may be shown as shapes instead
+                               TestDialogs.Answer(sClu2, "Yes")
+                               Click(f, "mnuLoadPajekPartition_Click")
+                               Assert.Equal({"Square", "Square", "Square", "Square", "Circle"}, CType(o_Field(f, "sgNodeShape"), String()).Skip(1).Take(5).ToArray)
 
                                Click(f, "mnuCalculateNetworkStress_Click")
                                Assert.Contains("Network stress", TestDialogs.Seen.Last)
@@ -684,7 +705,9 @@ Public Class NetworkTests
         Dim sNet As String = s_Write(sFolder, "web.net", "*Vertices 2" & vbLf & "1 ""www.alpha.example""" & vbLf & "2 ""beta.example""" & vbLf & "*Arcs" & vbLf & "2 1" & vbLf)
         Dim dicPages As New Dictionary(Of String, String) From {
             {"www.alpha.example", "<html><head><title>Alpha Research Group</title></head><body><a href=""http://gamma.example/"">g</a> <a href=""http://delta.example/x.htm"">d</a></body></html>"},
-            {"beta.example", "<html><head><title>Beta Lab</title></head><body></body></html>"}}
+            {"beta.example", "<html><head><title>Beta Lab</title></head><body></body></html>"},
+            {"gamma.example", "<html><body><a href=""http://epsilon.example/"">e</a></body></html>"},
+            {"delta.example", "<html><body></body></html>"}}
         Dim lst As TcpListener = lst_StartProxy(dicPages)
         Dim oOldProxy As IWebProxy = WebRequest.DefaultWebProxy
         WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & CType(lst.LocalEndpoint, IPEndPoint).Port & "/")
@@ -703,6 +726,12 @@ Public Class NetworkTests
                                    Assert.Equal({"gamma.example", "delta.example/x.htm"}, {sNames(3), sNames(4)})
                                    Dim iSrc() As Integer = CType(o_Field(f, "igArrowSource"), Integer()), iTgt() As Integer = CType(o_Field(f, "igArrowTarget"), Integer())
                                    Assert.Equal({"2-1", "1-3", "1-4"}, Enumerable.Range(1, f.igArrowCount).Select(Function(a) iSrc(a) & "-" & iTgt(a)).ToArray)
+
+                                   ' Two levels deep: the links of a page that is already a node come from that node
+                                   TestDialogs.Answer("2", "", "")
+                                   Click(f, "mnuDownloadSelectedNodes_Click")
+                                   Assert.Equal("epsilon.example", sNames(5))
+                                   Assert.Equal({"2-1", "1-3", "1-4", "3-5"}, Enumerable.Range(1, f.igArrowCount).Select(Function(a) iSrc(a) & "-" & iTgt(a)).ToArray)
                                Finally
                                    f.Dispose()
                                End Try
