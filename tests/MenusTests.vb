@@ -313,6 +313,9 @@ Public Class MenusTests
         Assert.Equal({"UK", "France", "None", "Japan", "None"}, sgFeedCountry.Skip(1).Take(5))
         Assert.Equal({"UK", "France", "None", "Japan", "None"}, Col(sData & "p/rssindex.txt", 5))
         Assert.Equal("Done! The country selection box can now be used.", TestDialogs.Seen.Last)
+        ' Every entry of the sorted name lists is found, accented ones too.
+        Assert.Equal({"Germany", "Germany", "Germany", "Russia"},
+                     {"Munich", "Köln", "Bavaria", "Moscow, Russia"}.Select(Function(s) s_FindCountryInTwitterLocationField(s)))
     End Sub
 
     ''' <summary>Countries as getting them gives, and the country box filled, which enables the country items.</summary>
