@@ -141,12 +141,15 @@ Public Class SearchTests
         Dim frm As frmSearch = frm_OpenSearch()
         Dim sRows As New List(Of String)
         Dim sIds As String = ""
+        Dim bPaging As New List(Of Boolean)
         TestDialogs.Ui(Sub()
                            sIds = s_Search(frm, "apple")
                            sRows.Add(String.Join("|", frm.lstFeedItems.Items.Cast(Of Object).Skip(1).Select(Function(o) CStr(o).Substring(0, 6))))
                            Handle(frm, "cmdNext_Click")
+                           bPaging.AddRange({frm.cmdNext.Enabled, frm.cmdPrevious.Enabled})
                            sRows.Add(String.Join("|", frm.lstFeedItems.Items.Cast(Of Object).Skip(1).Select(Function(o) CStr(o).Substring(0, 6))))
                            Handle(frm, "cmdPrevious_Click")
+                           bPaging.AddRange({frm.cmdNext.Enabled, frm.cmdPrevious.Enabled})
                            sRows.Add(String.Join("|", frm.lstFeedItems.Items.Cast(Of Object).Skip(1).Select(Function(o) CStr(o).Substring(0, 6))))
                            frm.cboSortBy.SelectedItem = "Date (descending)"
                            sRows.Add(String.Join("|", frm.lstFeedItems.Items.Cast(Of Object).Skip(1).Select(Function(o) CStr(o).Substring(0, 6))))
@@ -154,6 +157,8 @@ Public Class SearchTests
         Assert.Equal("1,2,6,9,11,14", sIds)
         Assert.StartsWith("6 matches out of 15", frm.Text)
         Assert.Equal({"000001|000002|000006", "000009|000011|000014", "000001|000002|000006", "000014|000011|000009"}, sRows.ToArray)
+        ' Next is off on the last page and Previous on the first.
+        Assert.Equal({False, True, True, False}, bPaging.ToArray)
         ' The time series chart has one point per day with matches: 2, 2 and 2.
         Assert.Equal({2.0, 2.0, 2.0}, frm.chtRetweets.Series(0).Points.Select(Function(p) p.YValues(0)).ToArray)
     End Sub
@@ -174,14 +179,14 @@ Public Class SearchTests
     <Fact>
     Public Sub QueriesTakeWordsPhrasesBracketsExclusionsWildcardsAndDays()
         Dim frm As frmSearch = frm_OpenSearch()
-        Dim sQueries() As String = {"apple -pie", "red and pie", """apple pie""", "(apple or cherry) and red", "tea -pie -custard", "apple [2-3]", "cher*"}
+        Dim sQueries() As String = {"apple -pie", "red and pie", """apple pie""", "(apple or cherry) and red", "tea -pie -custard", "apple [2-3]", "apple[2-3]", "apple", "cher*"}
         Dim sHits As New List(Of String)
         TestDialogs.Ui(Sub()
                            For Each q In sQueries
                                sHits.Add(s_Search(frm, q))
                            Next
                        End Sub)
-        Assert.Equal({"2,6,9,11", "1,3", "1,14", "1,3", "5", "6,9,11,14", "3,13"}, sHits.ToArray)
+        Assert.Equal({"2,6,9,11", "1,3", "1,14", "1,3", "5", "6,9,11,14", "6,9,11,14", "1,2,6,9,11,14", "3,13"}, sHits.ToArray)
         ' The wildcard is offered for expansion, and the query box shows the words it stands for.
         Assert.Contains(TestDialogs.Seen, Function(s) s.Contains("Replace cher* with 1 words"))
         Assert.Equal("cherry", frm.txtSearch.Text.Trim)
@@ -244,12 +249,20 @@ Public Class SearchTests
                            frm.txtSearch.Text = "tea"
                            frm.txtRandomTweetsToSave.Text = "2"
                            frm.chkSaveToFileRandom.Checked = True
+                           frm.chkSaveToFile.Checked = True
                            frm.chkMakeNewProjectFromItems.Checked = True
                            frm.Search(False)
                            ' The same search with a new count runs again and saves a new sample.
+                           frm.chkSaveToFile.Checked = False
                            frm.chkMakeNewProjectFromItems.Checked = False
                            frm.txtRandomTweetsToSave.Text = "3"
                            bRunsAgain = frm.bgParameterChange
+                           frm.Search(False)
+                           ' Saving a sample again under the same name replaces the file, also when
+                           ' the sample is all the matches.
+                           frm.Search(False)
+                           frm.txtRandomTweetsToSave.Text = "4"
+                           frm.Search(False)
                            frm.Search(False)
                        End Sub)
         Dim sAllTexts As String = s_Report("all.txt")
@@ -263,6 +276,12 @@ Public Class SearchTests
         Assert.Equal(3, s_Report("tea__Rand 2 Texts.txt").Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries).Length)
         Assert.True(bRunsAgain)
         Assert.Equal(4, s_Report("tea__Rand 3 Texts.txt").Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries).Length)
+        Assert.Equal(5, s_Report("tea__Rand 4 Texts.txt").Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries).Length)
+        ' With both boxes ticked, the full results file holds all 4 tea texts.
+        Dim sTeaTexts As String = s_Report("tea__AllTexts.txt")
+        For Each sText In {"red cherry pie for tea", "carrots and peas for tea", "apple crumble and custard for tea", "apple pie again for tea"}
+            Assert.Contains(sText, sTeaTexts)
+        Next
         ' The new project holds the 4 tea texts and their 3 authors only.
         Assert.Contains("with 4 matching tweets", File.ReadAllText(Path.Combine(sData, "p.tea", "about.txt")))
         Assert.Equal(3, File.ReadAllLines(Path.Combine(sData, "p.tea", "rssindex.txt")).Length)
@@ -319,6 +338,14 @@ Public Class SearchTests
         Dim sPie() As String = sDiff.First(Function(r) r.StartsWith("pie" & vbTab)).Split(vbTab)
         Assert.Equal({"3", "2", "0.333333", "2", "0.500000"}, sPie.Skip(1).Take(5).Select(Function(v) v.Replace(",", "")).ToArray)
         Assert.True(File.Exists(Path.Combine(sData, "p", "reports", "Assoc - apple01vAll.log")))
+        ' Comparing each query against the texts it does not match gives one file per query.
+        TestDialogs.Answer("Inv.txt")
+        TestDialogs.Ui(Sub()
+                           frm.chkAssociationMiningCompareAgainstNonMatchingTexts.Checked = True
+                           Handle(frm, "cmdCalculateCowordFrequencies_Click")
+                       End Sub)
+        Assert.Contains("apple [6 total matches]", s_Report("Inv apple--(apple)_diffp.txt"))
+        Assert.Contains("tea [4 total matches]", s_Report("Inv tea--(tea)_diffp.txt"))
     End Sub
 
     <Fact>
@@ -393,6 +420,13 @@ Public Class SearchTests
         Assert.StartsWith("Word/Query" & vbTab, sRows(0))
         Assert.Equal({"apple", "apple", "tea", "tea"}, sRows.Skip(1).Select(Function(r) r.Split(vbTab)(0)).ToArray)
         Assert.All(sRows.Skip(3), Sub(r) Assert.Contains("tea", r.Substring(4)))
+        ' A first word with no matching texts still leaves the header at the top.
+        Dim sList2 As String = s_TempFile("words.txt", "zebra" & vbLf & "apple" & vbLf)
+        TestDialogs.Answer(sList2, "1", "1", "2", "2", "No")
+        TestDialogs.Ui(Sub() Handle(frm, "cmdWATA_Click"))
+        sRows = File.ReadAllLines(s_ChopFileNameExtension(sList2) & "Wata.txt")
+        Assert.StartsWith("Word/Query" & vbTab, sRows(0))
+        Assert.Equal({"apple", "apple"}, sRows.Skip(1).Select(Function(r) r.Split(vbTab)(0)).ToArray)
     End Sub
 
     <Fact>
