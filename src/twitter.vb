@@ -797,6 +797,7 @@ Module twitter
         'each line with M, F or U and a tab in front
         Dim sGendered As String = s_ChopFileNameExtension(sRawTweetsFile) & "_gendered.tmp"
         InferGenderFromNames_IndividualFile(sRawTweetsFile, 7, sMaleFile, sFemaleFile, sGendered)
+        If Not IO.File.Exists(sMaleFile) OrElse Not IO.File.Exists(sFemaleFile) Then Exit Sub
 
         Dim srGendered As New IO.StreamReader(sGendered)
         Dim swMale As New IO.StreamWriter(s_ChopFileNameExtension(sRawTweetsFile) & "_Male.txt")
