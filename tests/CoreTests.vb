@@ -125,8 +125,8 @@ Public Class CoreTests
                          "<!--itemstart 4 2 30/05/2013 13:00:00-->" & vbCrLf & "blue sky" & vbCrLf
         Dim sData As String = s_MakeProject(d)
         Dim sQueries() As String = {"apple", "tart pie", "red and pie", "apple or sky", "apple -green", "-red",
-                                    """apple pie""", "pie -""red cherry""", "(apple or cherry) and red", "apple -(green tart)"}
-        Dim sExpected() As String = {"1,2", "1,2,3", "1,3", "1,2,4", "1", "2,4", "1", "1", "1,3", "1"}
+                                    """apple pie""", "pie -""red cherry""", "(apple or cherry) and red", "apple -(green tart)", "red and tart -pie"}
+        Dim sExpected() As String = {"1,2", "1,2,3", "1,3", "1,2,4", "1", "2,4", "1", "1", "1,3", "1", ""}
         Dim sHits As New List(Of String)
         TestDialogs.Ui(Sub()
                            IndexProject(sData)
