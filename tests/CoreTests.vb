@@ -397,6 +397,17 @@ Public Class CoreTests
         Assert.Contains("combined with the above project(s): q", File.ReadAllText(sData & "/p + q/about.txt"))
         ' Added posts keep their time of day.
         Assert.Contains("31/05/2013 15:00:00", File.ReadAllText(sData & "/p + q/time series plain text/2013.5.31.xml"))
+        ' Merging again under an existing project's name, or with no folder given, changes nothing.
+        Dim sBefore As String = File.ReadAllText(sData & "/p + q/time series plain text/2013.6.1.xml")
+        TestDialogs.Ui(Sub()
+                           OpenProject(sData)
+                           TestDialogs.Answer("Yes", "p + q")
+                           MergeRSSProjects()
+                           TestDialogs.Answer("Yes", "p + r", "")
+                           MergeRSSProjects()
+                       End Sub)
+        Assert.Equal(sBefore, File.ReadAllText(sData & "/p + q/time series plain text/2013.6.1.xml"))
+        Assert.False(Directory.Exists(sData & "/p + r"))
     End Sub
 
     <Fact>
