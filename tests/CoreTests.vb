@@ -258,6 +258,10 @@ Public Class CoreTests
                            ' The fast merged index adds one day's pages to the main ones.
                            File.Copy(sDir & "/daily/a/index.rev.page11.dat", sDir & "/main.page11.dat")
                            CombineTwoBinaryPagedFiles32(sDir & "\main.page11.dat", sDir & "\daily\b\index.rev.page11.dat")
+                           ' Word 1000, on page 69, is stored in bytes that form no text character.
+                           SaveIndexPages(sDir & "\main1000", {1000}, {7})
+                           SaveIndexPages(sDir & "\day1000", {1000}, {8})
+                           CombineTwoBinaryPagedFiles32(sDir & "\main1000.page69.dat", sDir & "\day1000.page69.dat")
                        End Sub)
         Assert.Empty(TestDialogs.Seen)
         Assert.Equal("3:1,2", s_Pages(sDir & "/daily/a/index.rev.page11.dat"))
@@ -265,6 +269,7 @@ Public Class CoreTests
         Assert.Equal("4:1,6", s_Pages(sDir & "/complete/index.rev.page14.dat"))
         Assert.Equal("40:2", s_Pages(sDir & "/complete/index.rev.page37.dat"))
         Assert.Equal("3:1,2,5", s_Pages(sDir & "/main.page11.dat"))
+        Assert.Equal("1000:7,8", s_Pages(sDir & "/main1000.page69.dat"))
         ' Advanced1 > Test page file loading prints the pages in the reports folder.
         sgReportsFolder = sDir
         TestDialogs.Answer(sDir & "/complete/index.rev.page11.dat")
