@@ -247,6 +247,8 @@ Public Class MenusTests
             MozdehTwitterTimeSeriesAnalysis.My.MySettings.Default("WebStandInAddress") = sOldStandIn
         End Try
         Dim sLong() As String = Lines(sData & "long.txt")
+        ' The header is copied as it is, so its columns still name the data's.
+        Assert.Equal(Lines(sRaw)(0), sLong(0))
         Assert.Contains("@bob @carol flu jab today #health http://example.org/news/rain.html", sLong(1))
         Assert.Contains("a cold day at the end http://example.org/news/cycling.html", sLong(5))
         Assert.Contains("2 URLs converted and 4 not converted", TestDialogs.Seen.Last)
@@ -264,9 +266,11 @@ Public Class MenusTests
                                            iShown += 1
                                            frm.BeginInvoke(New MethodInvoker(AddressOf frm.cmdOK.PerformClick))
                                        End Sub
+        ' A tweet in the last minute of the end day.
+        File.AppendAllText(sRaw, "flu	7	2023-03-04T23:59:50.000Z	late flu" & vbLf)
         TestDialogs.Answer("3", sData & "time.txt")
         Click(Function(m) m.mnuMakeDateLimitedRawDataFile)
-        Assert.Equal({"TweetID", "2", "3", "4"}, Col(sData & "time.txt", 1))
+        Assert.Equal({"TweetID", "2", "3", "4", "7"}, Col(sData & "time.txt", 1))
     End Sub
 
     <Fact>
@@ -376,6 +380,7 @@ Public Class MenusTests
         Assert.True(mdiMain.DefInstance.mnuDetectAgeFromUserDescriptions.Enabled)
         Click(Function(m) m.mnuDetectAgeFromUserDescriptions)
         Assert.Equal({-1, 29, -1, -1, -1}, igFeedAge.Skip(1).Take(5))
+        Assert.Equal(29, mdiMain.DefInstance.i_DetectAgeFromDescription("I'm a 29 Year Old doctor"))
         Click(Function(m) m.mnuIdentifyGendersFromPronouns)
         ' By name John, Mary and Bob are male, female and male; their pronouns override that.
         Assert.Equal({MALE, NONBINARY, FEMALE, FEMALE, NOGENDER}, igFeedGender.Skip(1).Take(5))
@@ -461,6 +466,8 @@ Public Class MenusTests
         ' A lone # or @ at the end is dropped; one at the very end of a word is cut too.
         s = "a #" : m.RemoveHashtagsFromText(s, Nothing) : Assert.Equal("a ", s)
         s = "b @" : m.RemoveShortAtsFromText(s, Nothing) : Assert.Equal("b ", s)
+        ' Secure links are cut too.
+        s = "see https://t.co/ab now" : m.RemoveShortURLsFromText(s, Nothing) : Assert.Equal("see  now", s)
     End Sub
 
     <Fact>
