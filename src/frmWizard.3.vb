@@ -296,7 +296,7 @@ ErrHandler:
 	
 	Private Sub StartAndIndexNewProject()
 		
-		If sgActiveProject.LastIndexOf("\") = sgActiveProject.Length Then
+		If sgActiveProject.EndsWith("\") Then
 			sgActiveProject = sgActiveProject.Substring(0, sgActiveProject.Length - 1)
 		End If
 		
