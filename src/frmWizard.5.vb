@@ -28,13 +28,12 @@ Partial Friend Class frmWizard
         Dim sFileChosen As String = "*.txt"
 
         fbdFolderBrowser.Description = "Select folder with saved plain text tab delimited files. All *.txt files in this folder will be processed."
-        ' End stops the whole application at once, not just this routine, so cancelling here
-        ' closes the program.
+        ' Cancelling leaves this import.
         If fbdFolderBrowser.ShowDialog = Windows.Forms.DialogResult.OK Then
             sCorpusFolder = fbdFolderBrowser.SelectedPath
         Else
             ' Folder selection canceled.
-            End
+            Exit Sub
         End If
 
         ' Only the top directory is searched, not subfolders. A three-letter extension pattern
@@ -494,7 +493,7 @@ Partial Friend Class frmWizard
             sFolderWithCSVfiles = fbdFolderBrowser.SelectedPath
         Else
             ' Folder selection canceled.
-            End
+            Exit Sub
         End If
         ' Anonymisation may be needed before analysis, so it is offered before any conversion.
         Dim sAnonymise As String = InputBox("Anonymise files?" & vbCrLf & "F: Full anonymisation - @usernames replaced with numbers and user channel IDs replaced with numbers." & vbCrLf & "P: Partial anonymisation - as above but separate files created with the username/number and channelID/number indexes, and copies of original comment files saved." & vbCrLf & "N: No - no anonymisation.", "Anonymisation may be necessary for ethical purposes.", "N")
