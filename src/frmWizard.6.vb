@@ -88,9 +88,9 @@ Partial Friend Class frmWizard
         Dim sFileSearchString As String = "*comments.txt" 'allows user to choose
         Dim sLanguageGroup As String = ""
         fbdFolderBrowser.Description = "Select folder with saved TikTok comment files. All *Comments.txt files in this folder will be processed."
-        ' End stops the whole application, not just this import. The same applies to every End in
-        ' these routines.
-        If fbdFolderBrowser.ShowDialog <> Windows.Forms.DialogResult.OK Then End
+        ' Cancelling leaves this import; every End in these routines stops the whole application,
+        ' not just this import.
+        If fbdFolderBrowser.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
 
         sDataSourceFolder = fbdFolderBrowser.SelectedPath
 
@@ -176,7 +176,7 @@ Partial Friend Class frmWizard
         Dim sFileSearchString As String = "*Videos.txt" 'allows user to choose
         Dim sLanguageGroup As String = ""
         fbdFolderBrowser.Description = "Select folder with saved TikTok video files. All *videos.txt files will be processed."
-        If fbdFolderBrowser.ShowDialog <> Windows.Forms.DialogResult.OK Then End
+        If fbdFolderBrowser.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
         sDataSourceFolder = fbdFolderBrowser.SelectedPath
 
         Dim sFiles() As String = Directory.GetFiles(sDataSourceFolder, sFileSearchString)
@@ -300,7 +300,7 @@ Partial Friend Class frmWizard
         Dim sLabelColForExcludingDocuments As String = ""
 
         fbdFolderBrowser.Description = "Select folder with ONLY saved PMC citation context files"
-        If fbdFolderBrowser.ShowDialog <> Windows.Forms.DialogResult.OK Then End
+        If fbdFolderBrowser.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
         sDataSourceFolder = fbdFolderBrowser.SelectedPath
 
         Dim sFiles() As String = Directory.GetFiles(sDataSourceFolder, "*.txt")
@@ -360,7 +360,7 @@ Partial Friend Class frmWizard
         Dim sLabelColForExcludingDocuments As String = InputBox("Enter exact label(s) of set of documents to extract (leave blank for all documents, |-separated for multiple)." & ControlChars.NewLine & "You can choose which column is the label column later." & ControlChars.NewLine & "Use Webometric Analyst to filter by author country first.")
 
         fbdFolderBrowser.Description = "Select folder with ONLY saved bibliometric data files - in alphabetical date order if from different years"
-        If fbdFolderBrowser.ShowDialog <> Windows.Forms.DialogResult.OK Then End
+        If fbdFolderBrowser.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
         sDataSourceFolder = fbdFolderBrowser.SelectedPath
 
         Dim sFiles() As String = Directory.GetFiles(sDataSourceFolder, "*.txt")
