@@ -392,6 +392,9 @@ Public Class StartTests
     Public Sub Import10_PushShiftTabFiles()
         Import("pst", {"c.tab", "Author|CommentDate|SubRedditName|CommentID|Score|Comment/nann|05/01/2023 10:00:00|cooking|a1|3|Sourdough starter finally bubbling/nbob|06/01/2023 10:00:00|cooking|a2|1|Burnt the rice again/n"}, {"10", "IN", "No", "", "", "No", "1"})
         AssertImported("Reddit via PushShift batch download files, tab version", "sourdough", "rice")
+        ' No to one comment per user keeps both comments of the same user.
+        Import("pst2", {"c.tab", "Author|CommentDate|SubRedditName|CommentID|Score|Comment/nann|05/01/2023 10:00:00|cooking|a1|3|Sourdough starter finally bubbling/nann|06/01/2023 10:00:00|cooking|a2|1|Burnt the rice again/n"}, {"10", "IN", "No", "", "", "No", "1"})
+        AssertImported("Reddit via PushShift batch download files, tab version", "sourdough", "rice")
     End Sub
 
     <Fact>
@@ -411,6 +414,9 @@ Public Class StartTests
         Import("web", {"a.html", "<html><head><title>Garden news</title></head><body><p>Tomatoes ripen early this summer</p></body></html>"}, {"13", "IN"})
         AssertImported("the Web", "tomatoes")
         Assert.True(File.Exists(sRoot & "in/Web2Mozdeh.txt"))
+        ' An encoded ampersand in the title and the text becomes a plain "&".
+        Import("web2", {"b.html", "<html><head><title>Fruit &amp; veg</title></head><body><p>Peas &amp; beans</p></body></html>"}, {"13", "IN"})
+        Assert.EndsWith(vbTab & "Fruit & veg" & vbTab & "Peas & beans", File.ReadAllLines(sRoot & "in/Web2Mozdeh.txt")(1))
     End Sub
 
     <Fact>
@@ -538,6 +544,24 @@ Public Class StartTests
         Assert.False(bgIncludeAtAndHashAtWordStart)
         Assert.True(bgFilterNonASCIIFromTimeSeriesFile)
         Assert.True(bgFilterOutDuplicateItems)
+        ' Minutes saved before give way to another grouping chosen; a comments project is grouped
+        ' by day even when hour grouping was saved.
+        igSplitDataByMinutes = 15
+        frmIndexingOptions.DefInstance = Nothing
+        dOnModal(GetType(frmIndexingOptions)) = Sub(frm)
+                                                    CType(frm, frmIndexingOptions).optGroupByMonth.Checked = True
+                                                    Press(CType(frm, frmIndexingOptions).cmdOK)
+                                                End Sub
+        Run(Sub() mdiMain.DefInstance.mnuChangeIndexingOptions_Click(Nothing, EventArgs.Empty))
+        Assert.Equal(0, igSplitDataByMinutes)
+        Assert.True(bgSplitByMonth)
+        WriteFiles(sData & "garden/raw data", "a comments.txt", "x")
+        bgSplitDataByHour = True
+        bgSplitByMonth = False
+        frmIndexingOptions.DefInstance = Nothing
+        dOnModal(GetType(frmIndexingOptions)) = Sub(frm) Press(CType(frm, frmIndexingOptions).cmdOK)
+        Run(Sub() mdiMain.DefInstance.mnuChangeIndexingOptions_Click(Nothing, EventArgs.Empty))
+        Assert.False(bgSplitDataByHour)
     End Sub
 
     <Fact>
