@@ -303,6 +303,7 @@ Public Class CoreTests
         File.WriteAllText(sOut & "/feeds.txt", "2" & vbCrLf)
         File.WriteAllText(sOut & "/words.txt", "n" & vbTab & "word" & vbCrLf & "1" & vbTab & "apple" & vbCrLf & "2" & vbTab & "wine" & vbCrLf)
         File.WriteAllText(sOut & "/page.html", "<html><head><title>apple</title></head><body><p>Apples and Wine, apple pie</p></body></html>")
+        File.WriteAllText(sOut & "/tail.html", "<body>wine with apple")
         Dim sLastIDs As String
         TestDialogs.Ui(Sub()
                            IndexProject(sData)
@@ -335,6 +336,7 @@ Public Class CoreTests
                            TestDialogs.Answer(sOut & "/ts/index")
                            f.cmdSearch.PerformClick()
                            f.AnnotateWordsInWebPage(sOut & "/words.txt", 1, sOut & "/page.html")
+                           f.AnnotateWordsInWebPage(sOut & "/words.txt", 1, sOut & "/tail.html")
                        End Sub)
         ' Measure words per item
         Assert.Equal({"5", "2", "2", "3"}, File.ReadAllLines(sData & "/p/Item and Feed IDs/item word counts.txt"))
@@ -370,6 +372,8 @@ Public Class CoreTests
         Assert.Contains(">Wine</span>", sAnnotated)
         Assert.Contains(">apple</span> pie", sAnnotated)
         Assert.Equal({"Word" & vbTab & "Times found in page", "apple" & vbTab & "2", "wine" & vbTab & "1"}, File.ReadAllLines(sOut & "/page.html.annotated.txt"))
+        ' A page that ends in a word keeps that word.
+        Assert.EndsWith(">wine</span> with apple", File.ReadAllText(sOut & "/tail.html.annotated.html"))
     End Sub
 
     <Fact>
