@@ -5,7 +5,7 @@ Imports System.Reflection
 Imports System.Threading
 
 ''' <summary>
-''' The Network window and network files (issue 8): each job through the window's own handlers,
+''' The Network window and network files: each job through the window's own handlers,
 ''' opened the way the program's callers open it, and the rules the jobs rest on.
 ''' </summary>
 Public Class NetworkTests
