@@ -238,7 +238,6 @@ Partial Friend Class frmSearch
 
             End If
 
-            hv = ""
             bSearchProduced = True
             bgRestartWordFrequencyList = True
 
@@ -274,12 +273,6 @@ Partial Friend Class frmSearch
             FilterOutUnwantedMatchesUsingOnscreenFilters(iDateFrom, iDateTo, igMatchingItemID, igMatchingItemIDCount, Me)
 
             ProgressBarContinue(55)
-
-            ' Str puts a space before each non-negative number, so hz values 12 and 7 give " 12
-            ' 7".
-            For ib = 1 To ia
-                hv = hv & Str(hz(ib))
-            Next
 
             bgParameterChange = False
 

@@ -92,13 +92,12 @@ Partial Friend Class frmSearch
 
     ''' <summary>
     ''' The search state of BooleanWordSearch: hw is the query being run, hx the query of the
-    ''' last full search (so an unchanged query only redisplays), hv the word IDs of the query as
-    ''' text, ia the number of word IDs in hz(), and ic() the display order of the matches. hx, hz
-    ''' and ic must last from one call to the next.
+    ''' last full search (so an unchanged query only redisplays), ia the number of word IDs in
+    ''' hz(), and ic() the display order of the matches. hx, hz and ic must last from one call to
+    ''' the next.
     ''' </summary>
     Dim hw As String
     Dim hx As String
-    Dim hv As String
     Dim ia As Integer
     Dim hz() As Integer
     Dim ic() As Integer
