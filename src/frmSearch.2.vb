@@ -195,15 +195,15 @@ Partial Friend Class frmSearch
 
         ClearSearchTextBoxIfNecessary()
 
-        hw = txtSearch.Text 'The actual raw search term
-        FormatHashtagsAndAtsAndDollars(hw)
+        sgSearchQuery = txtSearch.Text 'The actual raw search term
+        FormatHashtagsAndAtsAndDollars(sgSearchQuery)
 
         'This asks the user for a series of filenames for different types of results, where applicable.
         'The user confirms filenames with a custom Save File Dialog box.
-        GetFileNames(hw, sNewProject, sResultsFile, sWordFrequencyFilename, sItemFrequencyFilename, sVideoResultsFilename, bAskForFilenames)
+        GetFileNames(sgSearchQuery, sNewProject, sResultsFile, sWordFrequencyFilename, sItemFrequencyFilename, sVideoResultsFilename, bAskForFilenames)
 
         ' Lowercasing comes after GetFileNames, so suggested file names keep the case as typed.
-        hw = LCase(hw) 'text only match
+        sgSearchQuery = LCase(sgSearchQuery) 'text only match
 
         LoadSubProjectIfSpecified()
 
@@ -222,11 +222,11 @@ Partial Friend Class frmSearch
         ' The match list is rebuilt only when the text differs from the last search, when a blank
         ' search has no previous matches, or when a parameter such as the first date changed.
         ' Otherwise the previous igMatchingItemID list is reused and only redisplayed.
-        If hx <> hw Or (hw = "" AndAlso igMatchingItemIDCount = 0) Or bgParameterChange Then
+        If sgLastSearchQuery <> sgSearchQuery Or (sgSearchQuery = "" AndAlso igMatchingItemIDCount = 0) Or bgParameterChange Then
 
-            hx = hw 'save the actual raw search term...
+            sgLastSearchQuery = sgSearchQuery 'save the actual raw search term...
 
-            If hw.IndexOf("]") > 0 Then
+            If sgSearchQuery.IndexOf("]") > 0 Then
                 'user has asked for the results within a certain date range:
 
                 'Date ranges are given in the format [YYYY.MM.DD#YYYY.MM.DD]
@@ -234,14 +234,14 @@ Partial Friend Class frmSearch
                 'the user can also add the suffix "+num_days_after" to run a query over the first date above and num_days_after days after it
                 '                                 "-num_days_before" to run a query over the  second date above and  num_days_before days before it
 
-                GetDateRangeFromSearch(hw, iDateFrom, iDateTo)
+                GetDateRangeFromSearch(sgSearchQuery, iDateFrom, iDateTo)
 
             End If
 
             bSearchProduced = True
             bgRestartWordFrequencyList = True
 
-            'Note that hw is now the search term as modified by the GetDateRangeFromSearch - so removes the date instructions
+            'Note that sgSearchQuery is now the search term as modified by the GetDateRangeFromSearch - so removes the date instructions
 
             ProgressBarStart(100)
 
@@ -254,19 +254,19 @@ Partial Friend Class frmSearch
                 LoadIndexOfFeedsOfAllItemsFromFile()
             End If
 
-            ia = 0
+            igSearchQueryWordIDCount = 0
             igMatchingItemIDCount = 0
 
             If bgBasicStemmingNoPlurals Then
-                RemoveAllPlurals(hw)
+                RemoveAllPlurals(sgSearchQuery)
             End If
 
             If bgPorterWordStemming Then
-                PorterAlgorithmWordList(hw)
+                PorterAlgorithmWordList(sgSearchQuery)
                 ProgressBarContinue(5)
             End If
 
-            GetArrayOfRSSItemsContainingBooleanString(hw, hz, ia, igMatchingItemID, igMatchingItemIDCount, iRecentMatchingDocumentID, iItemFeedID, Me)
+            GetArrayOfRSSItemsContainingBooleanString(sgSearchQuery, igSearchQueryWordID, igSearchQueryWordIDCount, igMatchingItemID, igMatchingItemIDCount, iRecentMatchingDocumentID, iItemFeedID, Me)
 
             ProgressBarContinue(50)
 
@@ -283,10 +283,10 @@ Partial Friend Class frmSearch
 
             igCurrentSearchMatchesCount = igMatchingItemIDCount 'set up for save as within Window
 
-            ReDim ic(igMatchingItemIDCount + 2) 'We add 2 because some pages have a CDate tacked on, so add two rows
+            ReDim igResultsIndex(igMatchingItemIDCount + 2) 'We add 2 because some pages have a CDate tacked on, so add two rows
 
             If chkSearchByVideo.Checked = False Then
-                SortResultsAsSpecifiedOnScreen(igMatchingItemID, igMatchingItemIDCount, ic)
+                SortResultsAsSpecifiedOnScreen(igMatchingItemID, igMatchingItemIDCount, igResultsIndex)
             End If
 
             If chkSearchByVideo.Checked Then
@@ -354,7 +354,7 @@ Partial Friend Class frmSearch
 
         Else
 
-            ShowItemsInListBox(igMatchingItemID, ic, igMatchingItemIDCount, hz(1), iButtonClicked, iSpam)
+            ShowItemsInListBox(igMatchingItemID, igResultsIndex, igMatchingItemIDCount, igSearchQueryWordID(1), iButtonClicked, iSpam)
 
             ProgressBarContinue(75)
             Application.DoEvents()
@@ -413,7 +413,7 @@ Partial Friend Class frmSearch
                 If sNewProject <> "" Then
 
                     'this now uses the full list of matches and draws out all items that match
-                    MakeNewProjectFromItemsMatchingSearch_ExcludeEmptyFeeds(sNewProject, hw, igMatchingItemID, igMatchingItemIDCount)
+                    MakeNewProjectFromItemsMatchingSearch_ExcludeEmptyFeeds(sNewProject, sgSearchQuery, igMatchingItemID, igMatchingItemIDCount)
                     Application.DoEvents()
 
                 End If
@@ -428,7 +428,7 @@ Partial Friend Class frmSearch
 
             If chkSearchByVideo.Checked Then
 
-                SaveFileOfCommentMatchesPerVideo(hw & ". " & igMatchingItemIDCount.ToString("N0") & " matches out of " & igLastFeedItemIDUsed.ToString("N0"), sVideoResultsFilename)
+                SaveFileOfCommentMatchesPerVideo(sgSearchQuery & ". " & igMatchingItemIDCount.ToString("N0") & " matches out of " & igLastFeedItemIDUsed.ToString("N0"), sVideoResultsFilename)
 
             End If
 

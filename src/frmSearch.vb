@@ -91,16 +91,17 @@ Partial Friend Class frmSearch
     Public bgAlwaysSaveMineAssociationToFile As Boolean
 
     ''' <summary>
-    ''' The search state of BooleanWordSearch: hw is the query being run, hx the query of the
-    ''' last full search (so an unchanged query only redisplays), ia the number of word IDs in
-    ''' hz(), and ic() the display order of the matches. hx, hz and ic must last from one call to
-    ''' the next.
+    ''' The search state of BooleanWordSearch: sgSearchQuery is the query being run,
+    ''' sgLastSearchQuery the query of the last full search (so an unchanged query only
+    ''' redisplays), igSearchQueryWordIDCount the number of word IDs in igSearchQueryWordID(), and
+    ''' igResultsIndex() the display order of the matches. sgLastSearchQuery, igSearchQueryWordID
+    ''' and igResultsIndex must last from one call to the next.
     ''' </summary>
-    Dim hw As String
-    Dim hx As String
-    Dim ia As Integer
-    Dim hz() As Integer
-    Dim ic() As Integer
+    Dim sgSearchQuery As String
+    Dim sgLastSearchQuery As String
+    Dim igSearchQueryWordIDCount As Integer
+    Dim igSearchQueryWordID() As Integer
+    Dim igResultsIndex() As Integer
 
     ''' <summary>
     ''' Set when the country labels of the project's users have changed, so the next search
