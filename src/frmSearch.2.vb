@@ -182,7 +182,7 @@ Partial Friend Class frmSearch
     Private Sub BooleanWordSearch(ByRef iButtonClicked As Integer, Optional ByVal bAskForFilenames As Boolean = True, Optional ByVal iSpam As Integer = 0, Optional ByVal sSuggestedSupbrojectFilename As String = "")
 
         Dim iItemFeedID As Integer
-        Dim iRecentMatchingDocumentID As Integer
+        Dim iMaxArraySize As Integer
 
         Dim sNewProject As String
         Dim sResultsFile As String
@@ -266,7 +266,7 @@ Partial Friend Class frmSearch
                 ProgressBarContinue(5)
             End If
 
-            GetArrayOfRSSItemsContainingBooleanString(sgSearchQuery, igSearchQueryWordID, igSearchQueryWordIDCount, igMatchingItemID, igMatchingItemIDCount, iRecentMatchingDocumentID, iItemFeedID, Me)
+            GetArrayOfRSSItemsContainingBooleanString(sgSearchQuery, igSearchQueryWordID, igSearchQueryWordIDCount, igMatchingItemID, igMatchingItemIDCount, iMaxArraySize, iItemFeedID, Me)
 
             ProgressBarContinue(50)
 
