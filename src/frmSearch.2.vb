@@ -438,9 +438,7 @@ Partial Friend Class frmSearch
                 'any subsequent queries are within the selected subproject
 
                 If sSuggestedSupbrojectFilename <> "" Then
-                    If sSuggestedSupbrojectFilename <> "" Then
-                        sNewSubproject = sSuggestedSupbrojectFilename
-                    End If
+                    sNewSubproject = sSuggestedSupbrojectFilename
                 Else
 
                     'Allow the user to suggest a name for the subproject, based on what has been entered in the search box
