@@ -693,7 +693,7 @@ Partial Friend Class frmSearch
     Private Sub CalculateCitationCounts(ByRef iMatchingItemID() As Integer, ByVal iMatchingItemIDCount As Integer, ByRef iCitationVal() As Integer, ByRef iCitationFreq() As Integer, ByRef iCitationValCount As Integer)
 
         Dim n As Integer
-        Dim i As Integer
+        Dim iCitationArraySize As Integer
         Dim iItem As Integer
         Dim iValPos As Integer
         Dim iCitCount As Integer
@@ -725,9 +725,9 @@ Partial Friend Class frmSearch
         Else
 
             ' Slots 0 to 100 start with value equal to their index and a frequency of zero.
-            i = 10000
-            ReDim iCitationVal(i)
-            ReDim iCitationFreq(i)
+            iCitationArraySize = 10000
+            ReDim iCitationVal(iCitationArraySize)
+            ReDim iCitationFreq(iCitationArraySize)
             For n = 0 To 100
                 iCitationVal(n) = n
                 iCitationFreq(n) = 0
@@ -755,10 +755,10 @@ Partial Friend Class frmSearch
                     If bCited = False Then
                         ' When every slot is used, both arrays double in step (10000 to 20000), so
                         ' the increment below always lands inside the bounds.
-                        If iCitationValCount = i Then
-                            i *= 2
-                            ReDim Preserve iCitationFreq(i)
-                            ReDim Preserve iCitationVal(i)
+                        If iCitationValCount = iCitationArraySize Then
+                            iCitationArraySize *= 2
+                            ReDim Preserve iCitationFreq(iCitationArraySize)
+                            ReDim Preserve iCitationVal(iCitationArraySize)
                         End If
                         iCitationValCount += 1
                         iCitationVal(iCitationValCount) = iCitCount
