@@ -167,7 +167,7 @@ Partial Friend Class frmSearch
         Static iNextShowItem() As Integer
         Dim iVideoID, iResultsSelectionSpan, iLastResultDisplayID As Integer
         Dim sNextLine As String
-        Dim iVideoIDIndex, iAdvance, iTotalShow As Integer
+        Dim iVideoIDIndex, iTotalShow As Integer
         Dim iMinComments As Integer
 
         iResultsSelectionSpan = Val(Me.txtNumberOfResultsToShow.Text)
@@ -229,7 +229,6 @@ Partial Friend Class frmSearch
         Me.lstFeedItems.Items.Add("Match_p=Matches/Comments  Title   [Video_ID]. Total:" & YouTubeV3.igYouTubeV3IdListCount & " videos.  Click Next Page ^ for more.  Choose any ascending/descending Sort option ^ to sort by p.")
 
         'Populate list with items 
-        iAdvance = iShowN / iResultsSelectionSpan
         ' Rows 1 to the page size are stored below, so the array needs indexes up to the page size.
         If igDisplayedListRSSItemID Is Nothing OrElse UBound(igDisplayedListRSSItemID) < iResultsSelectionSpan Then ReDim igDisplayedListRSSItemID(iResultsSelectionSpan)
 
