@@ -29,7 +29,7 @@ Partial Friend Class frmSearch
         'iButtonClicked: 0 new search; 1 next page; -1 previous page; 2 show current page
         'PURPOSE: Show the next page of Feed Items in the listbox, or the previous page if iButtonClicked is -1
         Static iFirstResultDisplayID As Integer
-        Dim iResultsID, iResultsSelectionSpan, iLastResultDisplayID, iDayOfItemID, iAdvance As Integer
+        Dim iResultsID, iResultsSelectionSpan, iLastResultDisplayID, iShownItemID, iAdvance As Integer
         Dim sEmo As String
         Dim iFirstDateID As Integer
         Dim iDay As Integer
@@ -95,13 +95,13 @@ Partial Friend Class frmSearch
         ' span of 37, first IDs 1, 38 and 75 give pages 0, 1 and 2, and a first ID of 20 gives
         ' page 0.
         Dim sText, sSpamNameList, sEmoName As String
-        Dim sngResultsID As Integer()
+        Dim iItemWordID As Integer()
         Dim iItemUBound As Integer
         For iResultsID = iFirstResultDisplayID To iLastResultDisplayID
             iItemUBound = 0
-            iDayOfItemID = iItemID(iResultsIndex(iResultsID))
+            iShownItemID = iItemID(iResultsIndex(iResultsID))
             'get the item, and just metadata if a large list (metadata and wordlist are not required in this search)
-            GetRSSItemFromIDFastForwardSequential(iDayOfItemID, sText, sngResultsID, iItemUBound, 100, iWordIDToHighlight, 0)
+            GetRSSItemFromIDFastForwardSequential(iShownItemID, sText, iItemWordID, iItemUBound, 100, iWordIDToHighlight, 0)
             If sText IsNot Nothing Then
                 If chkHideHashtagsAndAts.Checked Then RemoveHashtagsAndAtsAndDollars(sText, True, True, True) Else RemoveHBeforeHashtagsABeforeAtSBeforeDollar(sText)
             Else
@@ -111,34 +111,34 @@ Partial Friend Class frmSearch
             ' iSpam 1 marks every item on the page as spam, and -1 unmarks them. 0 leaves the
             ' flags unchanged.
             If iSpam = 1 Then
-                If bgItemIsSpam(iDayOfItemID) = False Then
-                    bgItemIsSpam(iDayOfItemID) = True
+                If bgItemIsSpam(iShownItemID) = False Then
+                    bgItemIsSpam(iShownItemID) = True
                 End If
             ElseIf iSpam = -1 Then
-                If bgItemIsSpam(iDayOfItemID) Then
-                    bgItemIsSpam(iDayOfItemID) = False
+                If bgItemIsSpam(iShownItemID) Then
+                    bgItemIsSpam(iShownItemID) = False
                 End If
             End If
 
-            iDay = i_DayOfItem(iDayOfItemID)
+            iDay = i_DayOfItem(iShownItemID)
 
-            If bgEmoLoaded Then sEmoName = "|" & igItemPosEmo(iDayOfItemID) & "|" & igItemNegEmo(iDayOfItemID) Else sEmoName = ""
+            If bgEmoLoaded Then sEmoName = "|" & igItemPosEmo(iShownItemID) & "|" & igItemNegEmo(iShownItemID) Else sEmoName = ""
 
-            If Not bgItemIsSpam Is Nothing Then If bgItemIsSpam(iDayOfItemID) Then sSpamNameList = "|s" Else sSpamNameList = ""
+            If Not bgItemIsSpam Is Nothing Then If bgItemIsSpam(iShownItemID) Then sSpamNameList = "|s" Else sSpamNameList = ""
 
             ' IDs are zero-padded to six digits, so 42 shows as 000042. Text over 130 characters
             ' is cut to its first 130 before trimming. Row 0 of the list is the header, so list
             ' row k is stored in slot k of igDisplayedListRSSItemID, which needs at least span + 1
             ' slots.
-            If Len(sText) > 130 Then Me.lstFeedItems.Items.Add(Format(iDayOfItemID, "000000") & sEmoName & sSpamNameList & " | " & s_ConvertFilenameDateToAppropriateDateSegment(sgOrderedTimeSeriesFileName(iDay)) & " | " & sText.Substring(0, 130).Trim) Else Me.lstFeedItems.Items.Add(Format(iDayOfItemID, "000000") & sEmoName & sSpamNameList & " | " & s_ConvertFilenameDateToAppropriateDateSegment(sgOrderedTimeSeriesFileName(iDay)) & " | " & sText.Trim)
+            If Len(sText) > 130 Then Me.lstFeedItems.Items.Add(Format(iShownItemID, "000000") & sEmoName & sSpamNameList & " | " & s_ConvertFilenameDateToAppropriateDateSegment(sgOrderedTimeSeriesFileName(iDay)) & " | " & sText.Substring(0, 130).Trim) Else Me.lstFeedItems.Items.Add(Format(iShownItemID, "000000") & sEmoName & sSpamNameList & " | " & s_ConvertFilenameDateToAppropriateDateSegment(sgOrderedTimeSeriesFileName(iDay)) & " | " & sText.Trim)
 
             'store some of the index so can access full feed item directly from this list box (as an alternative strategy to using this index, could create a function to get the id of the ith item in the listbox)
-            igDisplayedListRSSItemID(iResultsID - iFirstResultDisplayID + 1) = iDayOfItemID
+            igDisplayedListRSSItemID(iResultsID - iFirstResultDisplayID + 1) = iShownItemID
             ' This yields to the message loop only once per page, and only on the page that
             ' includes result 25.
             If iResultsID = 25 Then Application.DoEvents() 'allow speed control button to work in case of long delay here 
             'add each match to global word frequency list associated with match
-            If bgPageCheckedForWordFreqs(iAdvance) = False Then AddItemWordsToGlobalMatchingWordFrequencyList(sngResultsID, iItemUBound)
+            If bgPageCheckedForWordFreqs(iAdvance) = False Then AddItemWordsToGlobalMatchingWordFrequencyList(iItemWordID, iItemUBound)
         Next iResultsID
 
         ' This counts the rows shown on this page. With 100 matches and a first ID of 38 it is
