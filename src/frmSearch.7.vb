@@ -210,23 +210,23 @@ Partial Friend Class frmSearch
             End If
 
             Dim sPostDate As String
-            Dim loffset As Date, iHour, iMinute, iDay As Integer
-            Dim bAMPM As Boolean
+            Dim dItemDate As Date, iItemID, iFeedID, iCitations As Integer
+            Dim bNoFeedCountWarnings As Boolean
 
-            Dim sArtist As String = ""
+            Dim sExtraInfo As String = ""
 
             'Tidy data 20170830
             If sFullItem = "" Then
                 sFullItem = "*No text - this indicates either duplicate contents (not indexed) or non-ASCII characters."
             Else
-                modSingleFeedAnalysis.ExtractDataFromFeedItemHeading(sFullItem, loffset, iHour, iMinute, iDay, bAMPM, sArtist, sPostDate)
+                modSingleFeedAnalysis.ExtractDataFromFeedItemHeading(sFullItem, dItemDate, iItemID, iFeedID, iCitations, bNoFeedCountWarnings, sExtraInfo, sPostDate)
             End If
 
-            If sArtist <> "" Then
+            If sExtraInfo <> "" Then
                 If sVideoTitle <> "" Then
-                    sArtist = "Video: " & sVideoTitle & vbCrLf & "URL: " & sgResourceLink & vbCrLf
+                    sExtraInfo = "Video: " & sVideoTitle & vbCrLf & "URL: " & sgResourceLink & vbCrLf
                 Else
-                    sArtist = sgMozExtraInfoName & sArtist & vbCrLf
+                    sExtraInfo = sgMozExtraInfoName & sExtraInfo & vbCrLf
                 End If
             End If
 
@@ -274,7 +274,7 @@ Partial Friend Class frmSearch
                         sDescriptionAge & vbCrLf & _
                         twitter.sgItemNameHash & Format(iFeedItemIDForSQLDB) & sCitationCount & vbCrLf & _
                         "Posted: " & sPostDate & vbCrLf & _
-                        sArtist & vbCrLf & _
+                        sExtraInfo & vbCrLf & _
                         sFullItem
 
                 ' The flag is changed only when the status actually differs, so clicking an item
