@@ -521,7 +521,6 @@ Partial Friend Class frmSearch
         Dim asQueryMatchesSet() As Integer
         Dim iQueryMatchesCount As Integer
         Dim asAllTitles() As String
-        Dim asResultItemID() As Integer
         Dim iResultsCount As Integer
 
         ' The query is ByRef, so the prefixed and combined form also changes the caller's string,
