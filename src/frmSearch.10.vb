@@ -518,7 +518,7 @@ Partial Friend Class frmSearch
         'save file of randomly chosen user-specified number of texts matching a specific query in the current file and using the filters currently on screen, if required
         'The output file should be made ready before this
 
-        Dim asQueryMatchesSet() As Integer
+        Dim aiQueryMatchesSet() As Integer
         Dim iQueryMatchesCount As Integer
         Dim asAllTitles() As String
         Dim iResultsCount As Integer
@@ -545,15 +545,15 @@ Partial Friend Class frmSearch
         End If
 
         'run query
-        GetListOfComplexQueryMatches(sQueryWithEmbeddedParameters, asQueryMatchesSet, iQueryMatchesCount)
+        GetListOfComplexQueryMatches(sQueryWithEmbeddedParameters, aiQueryMatchesSet, iQueryMatchesCount)
 
         'filter out unwanted filters (e.g., gender, posneg) from array of search results above - but not for WAT and WATA files
         If bUseFiltersOnScreen = True Then
-            FilterOutUnwantedMatchesUsingOnscreenFilters(0, 0, asQueryMatchesSet, iQueryMatchesCount, Me)
+            FilterOutUnwantedMatchesUsingOnscreenFilters(0, 0, aiQueryMatchesSet, iQueryMatchesCount, Me)
         End If
 
         'build all feed itle array from item indexes
-        GetRandomItems(asQueryMatchesSet, iQueryMatchesCount, iTextsToSave, asAllTitles, iResultsCount)
+        GetRandomItems(aiQueryMatchesSet, iQueryMatchesCount, iTextsToSave, asAllTitles, iResultsCount)
 
         'sort titles into index order
         If iResultsCount > 0 Then
@@ -561,16 +561,16 @@ Partial Friend Class frmSearch
             ' Arrays are one larger than needed so that indexes 1 to iResultsCount can be used;
             ' slot 0 is left unused.
             Dim aiTextIndexes(iResultsCount + 1) As Integer 'index for random order of index feeds found by query
-            Dim aiRnd(iResultsCount + 1) As Double 'random numbers used to randomise the order of aiTextIndexes
+            Dim afRnd(iResultsCount + 1) As Double 'random numbers used to randomise the order of aiTextIndexes
 
             'put indexes into random order - initialise
             For I As Integer = 1 To iResultsCount
                 aiTextIndexes(I) = I
-                aiRnd(I) = Rnd()
+                afRnd(I) = Rnd()
             Next I
 
             'sort into random index order
-            QuickSortDoubleViaIndex(aiRnd, aiTextIndexes, 1, iResultsCount)
+            QuickSortDoubleViaIndex(afRnd, aiTextIndexes, 1, iResultsCount)
 
             If bSaveHeader = True Then
                 ' Row 0 of asAllTitles holds the column headings, and rows 1 to iResultsCount hold
