@@ -185,7 +185,7 @@ Partial Friend Class frmTimeSeriesScanning
         Dim iCount As Integer
         Dim saVals() As String
         Dim iNumbers As Integer
-        Dim iLine As String
+        Dim sLine As String
 
         ReDim fZSpikeSize(iTotalWordsInFile)
         ReDim iWordPosInTimeSeriesFileIfItWereReSorted(iTotalWordsInFile)
@@ -210,23 +210,23 @@ Partial Friend Class frmTimeSeriesScanning
         End Try
 
         'Skip past header lines, quitting if we get to the end of the file
-        iLine = LineInput(1)
+        sLine = LineInput(1)
         ' InStr = 1 means the line starts with ID and a tab, which is the column header row. Every
         ' line before it is copied unchanged.
-        Do While Not (EOF(1) Or InStr(iLine, "ID" & vbTab) = 1)
-            PrintLine(2, iLine)
-            iLine = LineInput(1)
+        Do While Not (EOF(1) Or InStr(sLine, "ID" & vbTab) = 1)
+            PrintLine(2, sLine)
+            sLine = LineInput(1)
         Loop
 
         ' With no header row, or with the header as the last line, the target gets only the copied
         ' preamble.
-        If EOF(1) Or iLine = "" Then
+        If EOF(1) Or sLine = "" Then
             FileClose(1, 2)
             Exit Sub
         End If
 
         'Write out the start of the column headers.
-        saVals = Split(iLine, vbTab)
+        saVals = Split(sLine, vbTab)
         ' UBound gives the index of the last field, not the field count.
         iNumbers = UBound(saVals)
         Dim I As Integer
@@ -245,12 +245,12 @@ Partial Friend Class frmTimeSeriesScanning
         'Now read in the whole file, storing the absolute spike size and
         'word ids for every word.
         Do While Not EOF(1)
-            iLine = LineInput(1)
-            If iLine <> "" Then
+            sLine = LineInput(1)
+            If sLine <> "" Then
                 ' iWord counts non-empty rows and must not pass iTotalWordsInFile, the arrays'
                 ' bound. The caller passes the number of rows it printed.
                 iWord = iWord + 1
-                saVals = Split(iLine, vbTab)
+                saVals = Split(sLine, vbTab)
                 iNumbers = UBound(saVals)
                 ' Rows with too few columns keep a score of 0 and an ID of 0.
                 If iNumbers > ABS_SPIKE_COL Then
@@ -306,25 +306,25 @@ Partial Friend Class frmTimeSeriesScanning
             FileOpen(1, sSourceFileName, OpenMode.Input)
         End Try
         'Skip past header lines
-        iLine = LineInput(1)
-        Do While Not (EOF(1) Or InStr(iLine, "ID" & vbTab) = 1)
-            iLine = LineInput(1)
+        sLine = LineInput(1)
+        Do While Not (EOF(1) Or InStr(sLine, "ID" & vbTab) = 1)
+            sLine = LineInput(1)
         Loop
 
         Dim sOutput() As String
         ReDim sOutput(iMaxWordsToSave)
         ' Reading stops as soon as every chosen word has been found.
         Do While Not EOF(1) And iCount < iMaxWordsToSave
-            iLine = LineInput(1)
-            If iLine <> "" Then
-                saVals = Split(iLine, vbTab)
+            sLine = LineInput(1)
+            If sLine <> "" Then
+                saVals = Split(sLine, vbTab)
                 iNumbers = UBound(saVals)	  'number of numbers should be at least 0. Ignore lines without numbers.
                 If iNumbers > ID_COL Then
                     iWord = Val(saVals(ID_COL))
                     iPosn = i_FindNumberPositionInSortedArray(iWord, iIDAtPosn, 1, iMaxWordsToSave)
                     If iPosn > 0 Then
                         'We found it
-                        sOutput(iOrigWordPos(iPosn)) = iLine
+                        sOutput(iOrigWordPos(iPosn)) = sLine
                         iCount = iCount + 1
                     End If
                 End If
@@ -375,7 +375,7 @@ Partial Friend Class frmTimeSeriesScanning
 
         On Error GoTo CopyError
         Dim I As Integer
-        Dim iLine As String
+        Dim sLine As String
         Dim iColumn As Integer
         Dim sDayData() As String
         Dim iNumbers As Integer
@@ -386,19 +386,19 @@ Partial Friend Class frmTimeSeriesScanning
         FileOpen(2, sTargetFileName, OpenMode.Output)
 
         'Skip past header lines, quitting if we get to the end of the file
-        iLine = LineInput(1)
-        Do While Not (EOF(1) Or InStr(iLine, "ID" & vbTab) = 1)
-            PrintLine(2, iLine)
-            iLine = LineInput(1)
+        sLine = LineInput(1)
+        Do While Not (EOF(1) Or InStr(sLine, "ID" & vbTab) = 1)
+            PrintLine(2, sLine)
+            sLine = LineInput(1)
         Loop
 
-        If EOF(1) Or iLine = "" Then
+        If EOF(1) Or sLine = "" Then
             FileClose(1, 2)
             Exit Sub
         End If
 
         'Write out the start of the column headers.
-        sDayData = Split(iLine, vbTab)
+        sDayData = Split(sLine, vbTab)
         iNumbers = UBound(sDayData)
         For I = 0 To LAST_NON_NUMBER_COL
             Print(2, sDayData(I) & vbTab)
@@ -435,9 +435,9 @@ Partial Friend Class frmTimeSeriesScanning
         'Now read in the word data line by line, store the word id
         'and outputting the data day by day.
         Do While Not EOF(1)
-            iLine = LineInput(1)
-            If iLine <> "" Then
-                sDayData = Split(iLine, vbTab)
+            sLine = LineInput(1)
+            If sLine <> "" Then
+                sDayData = Split(sLine, vbTab)
                 iNumbers = UBound(sDayData)
                 J = 0
                 Do While J <= LAST_NON_NUMBER_COL
