@@ -379,7 +379,7 @@ Partial Friend Class frmTimeSeriesScanning
         Dim iColumn As Integer
         Dim sDayData() As String
         Dim iNumbers As Integer
-        Dim iSum As Double
+        Dim fSum As Double
         Dim J As Integer
 
         FileOpen(1, sSourceFileName, OpenMode.Input)
@@ -452,11 +452,11 @@ Partial Friend Class frmTimeSeriesScanning
                         Print(2, sDayData(iColumn) & vbTab)
                         iColumn = iColumn + 1
                     Else
-                        iSum = Val(sDayData(iColumn))
+                        fSum = Val(sDayData(iColumn))
                         For I = 1 To iDaysToJoinTogether - 1
-                            iSum = iSum + Val(sDayData(iColumn + I))
+                            fSum = fSum + Val(sDayData(iColumn + I))
                         Next I
-                        Print(2, Format(iSum / iDaysToJoinTogether, "0.000000") & vbTab)
+                        Print(2, Format(fSum / iDaysToJoinTogether, "0.000000") & vbTab)
                         iColumn = iColumn + iDaysToJoinTogether
                     End If
                 Loop
@@ -468,12 +468,12 @@ Partial Friend Class frmTimeSeriesScanning
                     If iColumn = iNumbers Then
                         PrintLine(2, sDayData(iColumn))
                     Else
-                        iSum = Val(sDayData(iColumn))
+                        fSum = Val(sDayData(iColumn))
                         For I = iColumn + 1 To iNumbers
-                            iSum = iSum + Val(sDayData(I))
+                            fSum = fSum + Val(sDayData(I))
                         Next I
                         ' A short final group is averaged over its own length.
-                        PrintLine(2, Format((iSum / (iNumbers - iColumn + 1)), "0.000000"))
+                        PrintLine(2, Format((fSum / (iNumbers - iColumn + 1)), "0.000000"))
                     End If
                 End If
             End If
