@@ -644,7 +644,7 @@ CopyError:
 
         Static bgFirstError As Boolean = True
         Dim iWordDailyItemCount() As Integer
-        Dim iWordDailyItemOrFeedCount() As Single
+        Dim fWordPerItemOrFeedDaily() As Single
         Dim iTotalItemsOrFeedsPerDay() As Integer
         Dim iCumulativeTotalItems() As Integer
         Dim iStartCheckingDay As Integer
@@ -686,7 +686,7 @@ CopyError:
         iMinPostsToCount = Val(txtMinPostsToCount.Text)
 
         ReDim iWordDailyItemCount(igOrderedTimeSeriesFileCount)
-        ReDim iWordDailyItemOrFeedCount(igOrderedTimeSeriesFileCount)
+        ReDim fWordPerItemOrFeedDaily(igOrderedTimeSeriesFileCount)
         iMinVocabWordFrequency = CInt(Val(txtMinWordFrequency.Text))  'on each date
         iMaxVocabWordFrequency = CInt(Val(txtMaxWordFrequency.Text))  'on each date
         fMinChiSquare = Val(txtMinChiSquare.Text)
@@ -760,14 +760,14 @@ CopyError:
 
                 If iMatchingItemIDCount >= iMinVocabWordFrequency And iMatchingItemIDCount <= iMaxVocabWordFrequency Then
                     'Convert this to a word count daily time series
-                    CalculateWordFrequencyTimeSeries(iMatchingItemID, iMatchingItemIDCount, iTotalItemsOrFeedsPerDay, iWordDailyItemCount, iWordDailyItemOrFeedCount)
+                    CalculateWordFrequencyTimeSeries(iMatchingItemID, iMatchingItemIDCount, iTotalItemsOrFeedsPerDay, iWordDailyItemCount, fWordPerItemOrFeedDaily)
 
                     If optSpikeTest.Checked Then
                         'Called once to calculate z(t) [standardized counts] for all words and
                         'return the maximum spike size for each word, and the day on which it occurs.
                         'This calculation is started on iStartCheckingDay+1, but the z(t) zero day can be earlier
                         'iWordID is the zID or word number in the whole corpus
-                        CalculateMaxSpikeSizes(iWordDailyItemCount, iWordDailyItemOrFeedCount, iStartCheckingDay, iEndCheckingDay, iMinPostsToCount, fMaxRelativeSpikeSize, fMaxAbsoluteSpikeSize, iDayOfPeakAbsSpikeValue, iMovingAverage, optNoSentimentTests.Checked, Val(txtMinItemsToStartScanning.Text))
+                        CalculateMaxSpikeSizes(iWordDailyItemCount, fWordPerItemOrFeedDaily, iStartCheckingDay, iEndCheckingDay, iMinPostsToCount, fMaxRelativeSpikeSize, fMaxAbsoluteSpikeSize, iDayOfPeakAbsSpikeValue, iMovingAverage, optNoSentimentTests.Checked, Val(txtMinItemsToStartScanning.Text))
                         If fMaxRelativeSpikeSize > fMinAbsSpikeSize And fMaxAbsoluteSpikeSize > fMinZSpike Then
                             bPassedSpikeBurstOrTest = True
                         Else
@@ -777,7 +777,7 @@ CopyError:
                         If optBurstTest.Checked Then
                             ' Burst scans run to the last day of the whole series, not to the
                             ' chosen last date.
-                            CalculateMaxBurstSizes(iWordDailyItemCount, iWordDailyItemOrFeedCount, iStartCheckingDay, igOrderedTimeSeriesFileCount, fMaxRelativeSpikeSize, fMaxAbsoluteSpikeSize, iBurstDuration, iDayOfPeakAbsSpikeValue, iMovingAverage, optNoSentimentTests.Checked, Val(txtMinItemsToStartScanning.Text))
+                            CalculateMaxBurstSizes(iWordDailyItemCount, fWordPerItemOrFeedDaily, iStartCheckingDay, igOrderedTimeSeriesFileCount, fMaxRelativeSpikeSize, fMaxAbsoluteSpikeSize, iBurstDuration, iDayOfPeakAbsSpikeValue, iMovingAverage, optNoSentimentTests.Checked, Val(txtMinItemsToStartScanning.Text))
                             If fMaxRelativeSpikeSize > fMinAbsSpikeSize And fMaxAbsoluteSpikeSize > fMinZSpike Then
                                 bPassedSpikeBurstOrTest = True
                             Else
@@ -787,7 +787,7 @@ CopyError:
                             If optChiTest.Checked Then 'it's chi-square
                                 ' The daily count array is passed twice, as the count checked
                                 ' against min posts and as the chi-square counts.
-                                CalculateMaxChiSquareSizes(iWordDailyItemCount, iWordDailyItemOrFeedCount, iWordDailyItemCount, iStartCheckingDay, iEndCheckingDay, iMinPostsToCount, iTotalItemsOrFeedsPerDay, iCumulativeTotalItems, fMaxRelativeSpikeSize, fMaxAbsoluteSpikeSize, fMaxChiSquare, iDayOfPeakAbsSpikeValue, optNoSentimentTests.Checked, Val(txtMinItemsToStartScanning.Text))
+                                CalculateMaxChiSquareSizes(iWordDailyItemCount, fWordPerItemOrFeedDaily, iWordDailyItemCount, iStartCheckingDay, iEndCheckingDay, iMinPostsToCount, iTotalItemsOrFeedsPerDay, iCumulativeTotalItems, fMaxRelativeSpikeSize, fMaxAbsoluteSpikeSize, fMaxChiSquare, iDayOfPeakAbsSpikeValue, optNoSentimentTests.Checked, Val(txtMinItemsToStartScanning.Text))
                                 If fMaxChiSquare > fMinChiSquare Then
                                     bPassedSpikeBurstOrTest = True
                                 Else
@@ -806,7 +806,7 @@ CopyError:
                             ' In sentiment mode this array holds average daily sentiment, not a
                             ' proportion.
                             If optReportProportionOfFeedsPerDayContainingEachWord.Checked Then
-                                Print(10, vbTab & Format(iWordDailyItemOrFeedCount(I), "0.000000"))
+                                Print(10, vbTab & Format(fWordPerItemOrFeedDaily(I), "0.000000"))
                             Else
                                 Print(10, vbTab & Format(iWordDailyItemCount(I)))
                             End If
