@@ -184,18 +184,18 @@ Partial Friend Class frmSearch
         If igMatchingItemIDCount < 1 Then Exit Sub
 
         Dim i, a, b, c, d As Integer
-        Dim fCorpusItemCount As Integer
+        Dim iCorpusItemCount As Integer
         Dim iVocabCorpusCount() As Integer
-        ' The loop reads iVocabCorpusCount, indexed by vocabulary word ID, and fCorpusItemCount as
+        ' The loop reads iVocabCorpusCount, indexed by vocabulary word ID, and iCorpusItemCount as
         ' the per-word item counts and the size of the length-balanced reference set built from
         ' the matching item IDs.
-        modRSSFeedProcessing.MakeLengthBalancedReferenceSetVocabItemCounts(igMatchingItemID, igMatchingItemIDCount, iVocabCorpusCount, fCorpusItemCount)
+        modRSSFeedProcessing.MakeLengthBalancedReferenceSetVocabItemCounts(igMatchingItemID, igMatchingItemIDCount, iVocabCorpusCount, iCorpusItemCount)
 
         Dim iWordIndex As Integer
         ' This holds a count, not a frequency: matches plus reference-set items, so subtracting
         ' the match count below leaves the reference-set size. With 200 matches and 5000 reference
         ' items it holds 5200 and the divisor is 5000.
-        Dim fItemFrequencyInNonMatchingSet As Object = igCurrentSearchMatchesCount + fCorpusItemCount
+        Dim fItemFrequencyInNonMatchingSet As Object = igCurrentSearchMatchesCount + iCorpusItemCount
         For i = 1 To WordFrequencyComparison.igMatchingWordIDListCount
             iWordIndex = WordFrequencyComparison.igMatchingWordIDList(i)
             iIndex(i) = i
@@ -212,7 +212,7 @@ Partial Friend Class frmSearch
             a = WordFrequencyComparison.igMatchingWordIDListItemFreq(i)
             b = igCurrentSearchMatchesCount - a
             c = iVocabCorpusCount(iWordIndex)
-            d = fCorpusItemCount - c
+            d = iCorpusItemCount - c
             fChiSquare(i) = f_ChiSq(a, b, c, d, False, chkUseYatesCorrectionForChisquared.Checked)
         Next i
     End Sub
