@@ -221,8 +221,8 @@ Module modFind
         'finds sText in array of sSearchString and returns index in array, or 0 if not found, does not assume there is a wildcard in the sArray
 
         Dim iMiddle As Integer
-        Dim counter As Integer
-        Dim length As Integer
+        Dim iEntryLength As Integer
+        Dim iTextLength As Integer
         Dim lLowestIndex As Integer
         Dim lHighestIndex As Integer
 
@@ -260,7 +260,7 @@ Module modFind
         'strings are the same prior to the wildcard
 
         'first get the length of the sText to be matched
-        length = sText.Length
+        iTextLength = sText.Length
 
         'if we are not at the beginning of sArray, first check one index back to see if it has a wildcard and if the characters match
         If iLower > lLowestIndex Then
@@ -281,13 +281,13 @@ Module modFind
 
         ' Scanning from high to low returns the highest-index matching wildcard entry.
         For iMiddle = iUpper To iLower Step -1
-            counter = sArray(iMiddle).Length   'get the lenth of the current sArray term
+            iEntryLength = sArray(iMiddle).Length   'get the lenth of the current sArray term
             ' The length test skips an entry that is a lone "*".
-            If (counter > 1 AndAlso sArray(iMiddle).Substring(counter - 1, 1) = "*") Then
+            If (iEntryLength > 1 AndAlso sArray(iMiddle).Substring(iEntryLength - 1, 1) = "*") Then
                 ' This guard keeps Substring from throwing when sText is shorter than the prefix
                 ' before the wildcard.
-                If length >= (counter - 1) Then
-                    If (sText.Substring(0, counter - 1) = sArray(iMiddle).Substring(0, counter - 1)) Then
+                If iTextLength >= (iEntryLength - 1) Then
+                    If (sText.Substring(0, iEntryLength - 1) = sArray(iMiddle).Substring(0, iEntryLength - 1)) Then
                         Return iMiddle
                     End If
                 End If
