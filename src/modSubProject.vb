@@ -328,7 +328,7 @@ Module modSubProject
     Public Sub SaveSelectedSubprojectFeedIDsToFile(ByRef iFeedIDList() As Integer, ByRef iFeedIDListCount As Integer, ByRef sSuggestedFileName As String)
 
 
-        Dim iIDCounter, iPosOfFolderSeparator, bValidFileName As Integer
+        Dim iIDCounter, bValidFileName As Integer
         'Set default folder to current folder if it exists
         If Directory.Exists(sgSubprojectFolder) = False Then Directory.CreateDirectory(sgSubprojectFolder)
         If Directory.Exists(sgSubprojectFolder & "\feedlists") = False Then Directory.CreateDirectory(sgSubprojectFolder & "\feedlists")
@@ -736,7 +736,7 @@ ErrorHandler:
 
     Public Sub SaveSpamList()
         Dim sSpamListFilename As String
-        Dim iTempSpamCount, iCount, iTempItemNum As Integer
+        Dim iTempSpamCount, iCount As Integer
         sSpamListFilename = sgSubprojectFolder & "\Spam.dat"
         If Directory.Exists(sgSubprojectFolder) = False Then Directory.CreateDirectory(sgSubprojectFolder)
 
