@@ -591,10 +591,10 @@ Partial Friend Class frmSearch
     Private Sub CalculateFrequenciesOfAllWordsMatchingSearch(ByVal sSearch As String)
         'Calculate word frequencies for all items matching the current Boolean search expression that satisfy additional filters
         LoadSubProjectIfSpecified()
-        Dim iDiffusionItemList() As Integer 'RSS item IDs
-        Dim iNumberOfMatches As Integer
+        Dim iQueryWordID() As Integer 'word IDs of the query
+        Dim iQueryWordIDCount As Integer
         Dim iTimeSlice() As Integer 'ItemIDs of matching items
-        Dim iNumberOfItemsInList, iLastItem, i, iFeed, iMinAtStart, iMaxAtEnd, iMatches As Integer
+        Dim iNumberOfItemsInList, iMaxArraySize, i, iFeed, iMinAtStart, iMaxAtEnd, iCloseBracketPos As Integer
 
         LoadVocabItemCountsIfNecessary(Me)
 
@@ -618,13 +618,13 @@ Partial Friend Class frmSearch
         FormatHashtagsAndAtsAndDollars(sSearch)
 
         'iMinAtStart is the minimum start date, iMaxAtEnd is the highest end date
-        iMatches = sSearch.IndexOf("]")
-        If iMatches > 0 Then
+        iCloseBracketPos = sSearch.IndexOf("]")
+        If iCloseBracketPos > 0 Then
             GetDateRangeFromSearch(sSearch, iMinAtStart, iMaxAtEnd)
         End If
 
         'Standard code to get set of items containing words in Boolean search expression sSearch
-        modRSSItemsIndex.GetArrayOfRSSItemsContainingBooleanString(sSearch, iDiffusionItemList, iNumberOfMatches, iTimeSlice, iNumberOfItemsInList, iLastItem, iFeed, Nothing)
+        modRSSItemsIndex.GetArrayOfRSSItemsContainingBooleanString(sSearch, iQueryWordID, iQueryWordIDCount, iTimeSlice, iNumberOfItemsInList, iMaxArraySize, iFeed, Nothing)
 
         'NB although ItemIDs always increase monotonically within one file (e.g. through Twitter tracking)
         ' this is not always true when there are multiple files being loaded into the one array
@@ -632,20 +632,20 @@ Partial Friend Class frmSearch
 
         Dim iOneArrayLength As Integer = 100000 'MUST dimension this as large as number of words in article per file (most that will be extracted)
 
-        Dim igFeedItemIDList(iOneArrayLength) As Integer
+        Dim iItemWordID(iOneArrayLength) As Integer
         Dim iSize As Integer
 
 
         ProgressBarStart(iNumberOfItemsInList)
         For i = 1 To iNumberOfItemsInList
             iSize = 0
-            modRSSItemsIndex.GetRSSItemFromIDFastForwardSequential_Array(iTimeSlice(i), igFeedItemIDList, iSize, iOneArrayLength, False)
+            modRSSItemsIndex.GetRSSItemFromIDFastForwardSequential_Array(iTimeSlice(i), iItemWordID, iSize, iOneArrayLength, False)
             ' The word count is capped to fit the buffer, so a longer item contributes only its
             ' first 100000 words.
             If iSize > 100000 Then iSize = 100000
 
             'Highly optimised routine that adds each word ID to the global matching word frequency list
-            WordFrequencyComparison.AddItemWordsToGlobalMatchingWordFrequencyList(igFeedItemIDList, iSize)
+            WordFrequencyComparison.AddItemWordsToGlobalMatchingWordFrequencyList(iItemWordID, iSize)
 
             ' Progress updates every 100 items, e.g. "200/1000 (20.0%)", and DoEvents keeps the
             ' window responsive during long counts.
