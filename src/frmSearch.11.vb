@@ -32,8 +32,8 @@ Partial Friend Class frmSearch
         Dim iFeedID As Integer
 
         'For creating a weighted network with no edges between items if the weight is lower than that expected at random
-        Dim igOverallWordFrequency(,) As Integer
-        Dim igCoMatchWithBasicQuery(,) As Integer
+        Dim iOverallWordFrequency(,) As Integer
+        Dim iCoMatchWithBasicQuery(,) As Integer
         Dim irCoMatchWeights(,) As Double 'TF network
         Dim irCoMatchWeightsWithBasicQuery(,) As Double 'Query-normalised network
         Dim irMaxTermFreq() As Single
@@ -50,8 +50,8 @@ Partial Friend Class frmSearch
 
         ' Index 0 of every array is left unused to match the blank first entry of the query list,
         ' so nodes run from 1 to UBound.
-        ReDim igOverallWordFrequency(UBound(sQueryListFirstBlank), UBound(sQueryListFirstBlank))
-        ReDim igCoMatchWithBasicQuery(UBound(sQueryListFirstBlank), UBound(sQueryListFirstBlank))
+        ReDim iOverallWordFrequency(UBound(sQueryListFirstBlank), UBound(sQueryListFirstBlank))
+        ReDim iCoMatchWithBasicQuery(UBound(sQueryListFirstBlank), UBound(sQueryListFirstBlank))
         ReDim irCoMatchWeightsWithBasicQuery(UBound(sQueryListFirstBlank), UBound(sQueryListFirstBlank)) 'Query-normalised network
         ReDim irCoMatchWeights(UBound(sQueryListFirstBlank), UBound(sQueryListFirstBlank)) 'TF network
         ReDim irMaxTermFreq(UBound(sQueryListFirstBlank)) 'Stores the maximum edge weight of each term
@@ -167,15 +167,15 @@ Partial Friend Class frmSearch
                 Call GetArrayOfRSSItemsContainingBooleanString((sQueryOrgAndTerm), iMatch, iMatchCount, iMatchWithBasicQuery, iMatchWithBasicQueryCount, iMatchOrgAndCountWithBasicQuery, iFeedID)
 
                 'Store the total number of RSS Items that matched the pair of terms
-                igOverallWordFrequency(j, i) = iMatchWithBasicQueryCount 'Symmetric graph
-                igOverallWordFrequency(i, j) = igOverallWordFrequency(j, i)
+                iOverallWordFrequency(j, i) = iMatchWithBasicQueryCount 'Symmetric graph
+                iOverallWordFrequency(i, j) = iOverallWordFrequency(j, i)
 
                 'TF-normalised edge weight
                 If irTotalRSSItemsContainingTerms(i) > 0 AndAlso irTotalRSSItemsContainingTerms(j) > 0 Then
                     ' TF weight is the pair count divided by the product of the two single-term
                     ' counts, so 6 shared texts for terms in 20 and 30 texts gives 6/600 = 0.01.
                     ' The guard avoids dividing by zero when either term matches nothing.
-                    irCoMatchWeights(i, j) = igOverallWordFrequency(i, j) / (irTotalRSSItemsContainingTerms(i) * irTotalRSSItemsContainingTerms(j))
+                    irCoMatchWeights(i, j) = iOverallWordFrequency(i, j) / (irTotalRSSItemsContainingTerms(i) * irTotalRSSItemsContainingTerms(j))
                 Else
                     irCoMatchWeights(i, j) = 0
                 End If
@@ -200,15 +200,15 @@ Partial Friend Class frmSearch
                         PorterAlgorithmWordList(sQueryAndTerm)
                     End If
                     Call GetArrayOfRSSItemsContainingBooleanString((sQueryAndTerm), iMatch, iMatchCount, iMatchWithBasicQuery, iMatchWithBasicQueryCount, iMatchOrgAndCountWithBasicQuery, iFeedID)
-                    igCoMatchWithBasicQuery(j, i) = iMatchWithBasicQueryCount 'Symmetric graph may not be required for this matrix
-                    igCoMatchWithBasicQuery(i, j) = igCoMatchWithBasicQuery(j, i)
+                    iCoMatchWithBasicQuery(j, i) = iMatchWithBasicQueryCount 'Symmetric graph may not be required for this matrix
+                    iCoMatchWithBasicQuery(i, j) = iCoMatchWithBasicQuery(j, i)
                     'Calculate query-normalised edge weight
-                    If (igCoMatchWithBasicQuery(j, i) / iMatchCount2 > (igOverallWordFrequency(i, j) - igCoMatchWithBasicQuery(j, i)) / (igLastFeedItemIDUsed - iMatchCount2)) Then
+                    If (iCoMatchWithBasicQuery(j, i) / iMatchCount2 > (iOverallWordFrequency(i, j) - iCoMatchWithBasicQuery(j, i)) / (igLastFeedItemIDUsed - iMatchCount2)) Then
                         'If Q[X & Y, Q] / Q[Q} > Q[X & Y, Z] / Z[Q] then calculate
                         'Q[X & Y, Q] / Q[Q} - Q[X & Y, Z] / Z[Q] (i.e. P(X & Y | Q) - P(X & Y| Z))
 
-                        irCoMatchWeightsWithBasicQuery(i, j) = igCoMatchWithBasicQuery(j, i) / iMatchCount2
-                        irCoMatchWeightsWithBasicQuery(i, j) = irCoMatchWeightsWithBasicQuery(i, j) - ((igOverallWordFrequency(i, j) - igCoMatchWithBasicQuery(j, i)) / (igLastFeedItemIDUsed - iMatchCount2))
+                        irCoMatchWeightsWithBasicQuery(i, j) = iCoMatchWithBasicQuery(j, i) / iMatchCount2
+                        irCoMatchWeightsWithBasicQuery(i, j) = irCoMatchWeightsWithBasicQuery(i, j) - ((iOverallWordFrequency(i, j) - iCoMatchWithBasicQuery(j, i)) / (igLastFeedItemIDUsed - iMatchCount2))
                     Else
                         irCoMatchWeightsWithBasicQuery(i, j) = 0
                     End If
@@ -235,9 +235,9 @@ Partial Friend Class frmSearch
         Next i
 
         'Display edges in Pajek format, symmetric networks produced for PageRank and pagerank code requires subtraction of 1 from the normal start index of 1
-        Call Matrices.SaveMatrixToPajekFileGenericWithNodeInfo(False, sQueryListFirstBlank, irMaxTermFreq, Nothing, UBound(sQueryListFirstBlank), igOverallWordFrequency, sSavePajekFile, True, False)
+        Call Matrices.SaveMatrixToPajekFileGenericWithNodeInfo(False, sQueryListFirstBlank, irMaxTermFreq, Nothing, UBound(sQueryListFirstBlank), iOverallWordFrequency, sSavePajekFile, True, False)
         'Display edges in matrix format
-        Call Matrices.SaveMatrixToMatrixFile(sQueryListFirstBlank, igOverallWordFrequency, UBound(sQueryListFirstBlank), s_ChopFileNameExtension(sSavePajekFile) & " matrix.txt")
+        Call Matrices.SaveMatrixToMatrixFile(sQueryListFirstBlank, iOverallWordFrequency, UBound(sQueryListFirstBlank), s_ChopFileNameExtension(sSavePajekFile) & " matrix.txt")
         'Display edges in Pajek format, symmetric networks produced for PageRank and pagerank code requires subtraction of 1 from the normal start index of 1
         Call Matrices.SaveMatrixToPajekFileGenericWithNodeInfo(False, sQueryListFirstBlank, irLogNormalisedMaxTermFreq, Nothing, UBound(sQueryListFirstBlank), irCoMatchWeights, sSavePajekFileTFNormalised, False, False)
         ' The query-normalised network and its matrix are written only when a basic query was
@@ -246,7 +246,7 @@ Partial Friend Class frmSearch
             'Display edges in Pajek format, symmetric networks produced for PageRank and pagerank code requires subtraction of 1 from the normal start index of 1
             Call Matrices.SaveMatrixToPajekFileGenericWithNodeInfo(False, sQueryListFirstBlank, irLogNormalisedMaxTermFreq, Nothing, UBound(sQueryListFirstBlank), irCoMatchWeightsWithBasicQuery, sSavePajekFileQueryNormalised, False, False)
             'Display edges in matrix format
-            Call Matrices.SaveMatrixToMatrixFile(sQueryListFirstBlank, igCoMatchWithBasicQuery, UBound(sQueryListFirstBlank), s_ChopFileNameExtension(sSavePajekFileQueryNormalised) & " with query matrix.txt")
+            Call Matrices.SaveMatrixToMatrixFile(sQueryListFirstBlank, iCoMatchWithBasicQuery, UBound(sQueryListFirstBlank), s_ChopFileNameExtension(sSavePajekFileQueryNormalised) & " with query matrix.txt")
         End If
         ProgressBarStop()
     End Sub
@@ -573,7 +573,7 @@ Partial Friend Class frmSearch
     Public Sub PossiblyExpandWildcards(ByRef sText As String)
         Dim iCount As Integer
         Dim vTerms() As String
-        Dim bgExpanded As Boolean
+        Dim bExpanded As Boolean
 
         Dim sbWildcardsSoptions As New System.Text.StringBuilder(10000)
         Dim sWildcardAdd As String
@@ -627,12 +627,12 @@ Partial Friend Class frmSearch
                     ' wildcard term.
                     If sWildcardAdd <> "" Then
                         vTerms(iCount) = sWildcardAdd
-                        bgExpanded = True
+                        bExpanded = True
                     End If
                 End If
             End If
         Next
-        If bgExpanded Then
+        If bExpanded Then
             'Convert the terms back into text and replace in original text box
             sText = s_ConvertArrayToList(vTerms, 0, UBound(vTerms), " ").Replace("  ", " ")
         End If

@@ -14,13 +14,13 @@ Partial Friend Class frmSearch
         If igVocabTotalWords < 1 Then Exit Sub
 
         Try
-            Dim sgFilesToDelete() As String = IO.Directory.GetFiles(sgRSSDataFolder & sgActiveProject & "time series date sorted", "*.xml")
+            Dim sFilesToDelete() As String = IO.Directory.GetFiles(sgRSSDataFolder & sgActiveProject & "time series date sorted", "*.xml")
             ' GetFiles returns an empty array when nothing matches, and UBound of that is -1.
-            If UBound(sgFilesToDelete) < 0 Then Exit Sub
+            If UBound(sFilesToDelete) < 0 Then Exit Sub
             Dim i As Integer
-            For i = 0 To UBound(sgFilesToDelete)
+            For i = 0 To UBound(sFilesToDelete)
                 ' Only days already turned into plain text go; the others are still to be indexed.
-                If IO.File.Exists(sgRSSDataFolder & sgActiveProject & "time series plain text\" & s_GetFileNameOfFile(sgFilesToDelete(i))) Then System.IO.File.Delete(sgFilesToDelete(i))
+                If IO.File.Exists(sgRSSDataFolder & sgActiveProject & "time series plain text\" & s_GetFileNameOfFile(sFilesToDelete(i))) Then System.IO.File.Delete(sFilesToDelete(i))
             Next i
         Catch ex As Exception
 

@@ -344,18 +344,18 @@ ErrorHandler:
 
         Dim iArray() As Integer
         Dim iCount, iFirstID, iLastID, iNewSubProjectCount As Integer
-        Dim iCountStartDay, igCountEndDay As Integer
+        Dim iCountStartDay, iCountEndDay As Integer
         Dim iItemCount As Integer
 
         Dim sNewProjectNameAndPath As String
 
         ' SelectedIndex is zero-based, while days in the ordered time series are numbered from 1.
         iCountStartDay = cboFirstDate.SelectedIndex + 1
-        igCountEndDay = cboLastDate.SelectedIndex + 1
+        iCountEndDay = cboLastDate.SelectedIndex + 1
 
 
         ' The full range is refused because the result would hold the same items as the source.
-        If igCountEndDay = igOrderedTimeSeriesFileCount And iCountStartDay = 1 Then
+        If iCountEndDay = igOrderedTimeSeriesFileCount And iCountStartDay = 1 Then
             MsgBox("You must select a date range other than the full time period!")
             Exit Sub
         End If
@@ -397,7 +397,7 @@ ErrorHandler:
                     Else
                         iFirstID = igOrderedTimeSeriesLastItemTodayID(iCountStartDay - 1) + 1
                     End If
-                    iLastID = igOrderedTimeSeriesLastItemTodayID(igCountEndDay)
+                    iLastID = igOrderedTimeSeriesLastItemTodayID(iCountEndDay)
 
 
                     ' If the start day is after the end day the range is empty, and a file with a
