@@ -34,12 +34,12 @@ Partial Friend Class frmSearch
         'For creating a weighted network with no edges between items if the weight is lower than that expected at random
         Dim iOverallWordFrequency(,) As Integer
         Dim iCoMatchWithBasicQuery(,) As Integer
-        Dim irCoMatchWeights(,) As Double 'TF network
-        Dim irCoMatchWeightsWithBasicQuery(,) As Double 'Query-normalised network
-        Dim irMaxTermFreq() As Single
-        Dim irTotalRSSItemsContainingTerms() As Single
-        Dim irLogNormalisedMaxTermFreq() As Single
-        Dim rOverallMaxMatch As Single
+        Dim fCoMatchWeights(,) As Double 'TF network
+        Dim fCoMatchWeightsWithBasicQuery(,) As Double 'Query-normalised network
+        Dim fMaxTermFreq() As Single
+        Dim fTotalRSSItemsContainingTerms() As Single
+        Dim fLogNormalisedMaxTermFreq() As Single
+        Dim fOverallMaxMatch As Single
         Dim iQueryCount As Integer
         Dim sQuery2 As String
 
@@ -52,11 +52,11 @@ Partial Friend Class frmSearch
         ' so nodes run from 1 to UBound.
         ReDim iOverallWordFrequency(UBound(sQueryListFirstBlank), UBound(sQueryListFirstBlank))
         ReDim iCoMatchWithBasicQuery(UBound(sQueryListFirstBlank), UBound(sQueryListFirstBlank))
-        ReDim irCoMatchWeightsWithBasicQuery(UBound(sQueryListFirstBlank), UBound(sQueryListFirstBlank)) 'Query-normalised network
-        ReDim irCoMatchWeights(UBound(sQueryListFirstBlank), UBound(sQueryListFirstBlank)) 'TF network
-        ReDim irMaxTermFreq(UBound(sQueryListFirstBlank)) 'Stores the maximum edge weight of each term
-        ReDim irTotalRSSItemsContainingTerms(UBound(sQueryListFirstBlank))
-        ReDim irLogNormalisedMaxTermFreq(UBound(sQueryListFirstBlank))
+        ReDim fCoMatchWeightsWithBasicQuery(UBound(sQueryListFirstBlank), UBound(sQueryListFirstBlank)) 'Query-normalised network
+        ReDim fCoMatchWeights(UBound(sQueryListFirstBlank), UBound(sQueryListFirstBlank)) 'TF network
+        ReDim fMaxTermFreq(UBound(sQueryListFirstBlank)) 'Stores the maximum edge weight of each term
+        ReDim fTotalRSSItemsContainingTerms(UBound(sQueryListFirstBlank))
+        ReDim fLogNormalisedMaxTermFreq(UBound(sQueryListFirstBlank))
 
         LoadSubProjectIfSpecified()
         WordFrequencyComparison.bgRestartWordFrequencyList = False
@@ -127,7 +127,7 @@ Partial Friend Class frmSearch
             Call GetArrayOfRSSItemsContainingBooleanString((sQuery2), iMatch, iMatchCount, iMatchWithBasicQuery _
                                                           , iMatchWithBasicQueryCount, iMatchOrgAndCountWithBasicQuery, iFeedID)
             ' Per-term text counts, later used as the denominators of the TF weight.
-            irTotalRSSItemsContainingTerms(i) = iMatchWithBasicQueryCount
+            fTotalRSSItemsContainingTerms(i) = iMatchWithBasicQueryCount
 
         Next i
 
@@ -171,22 +171,22 @@ Partial Friend Class frmSearch
                 iOverallWordFrequency(i, j) = iOverallWordFrequency(j, i)
 
                 'TF-normalised edge weight
-                If irTotalRSSItemsContainingTerms(i) > 0 AndAlso irTotalRSSItemsContainingTerms(j) > 0 Then
+                If fTotalRSSItemsContainingTerms(i) > 0 AndAlso fTotalRSSItemsContainingTerms(j) > 0 Then
                     ' TF weight is the pair count divided by the product of the two single-term
                     ' counts, so 6 shared texts for terms in 20 and 30 texts gives 6/600 = 0.01.
                     ' The guard avoids dividing by zero when either term matches nothing.
-                    irCoMatchWeights(i, j) = iOverallWordFrequency(i, j) / (irTotalRSSItemsContainingTerms(i) * irTotalRSSItemsContainingTerms(j))
+                    fCoMatchWeights(i, j) = iOverallWordFrequency(i, j) / (fTotalRSSItemsContainingTerms(i) * fTotalRSSItemsContainingTerms(j))
                 Else
-                    irCoMatchWeights(i, j) = 0
+                    fCoMatchWeights(i, j) = 0
                 End If
-                irCoMatchWeights(j, i) = irCoMatchWeights(i, j)
+                fCoMatchWeights(j, i) = fCoMatchWeights(i, j)
 
                 'Store max weights for term 1 and term 2 seperately for normalisation
-                If irCoMatchWeights(i, j) > irMaxTermFreq(i) Then
-                    irMaxTermFreq(i) = CSng(irCoMatchWeights(i, j))
+                If fCoMatchWeights(i, j) > fMaxTermFreq(i) Then
+                    fMaxTermFreq(i) = CSng(fCoMatchWeights(i, j))
                 End If
-                If irCoMatchWeights(i, j) > irMaxTermFreq(j) Then
-                    irMaxTermFreq(j) = CSng(irCoMatchWeights(i, j))
+                If fCoMatchWeights(i, j) > fMaxTermFreq(j) Then
+                    fMaxTermFreq(j) = CSng(fCoMatchWeights(i, j))
                 End If
 
                 'Find the number of RSS Items that match the QueryAndTerm and BasicQuery if specified
@@ -207,12 +207,12 @@ Partial Friend Class frmSearch
                         'If Q[X & Y, Q] / Q[Q} > Q[X & Y, Z] / Z[Q] then calculate
                         'Q[X & Y, Q] / Q[Q} - Q[X & Y, Z] / Z[Q] (i.e. P(X & Y | Q) - P(X & Y| Z))
 
-                        irCoMatchWeightsWithBasicQuery(i, j) = iCoMatchWithBasicQuery(j, i) / iMatchCount2
-                        irCoMatchWeightsWithBasicQuery(i, j) = irCoMatchWeightsWithBasicQuery(i, j) - ((iOverallWordFrequency(i, j) - iCoMatchWithBasicQuery(j, i)) / (igLastFeedItemIDUsed - iMatchCount2))
+                        fCoMatchWeightsWithBasicQuery(i, j) = iCoMatchWithBasicQuery(j, i) / iMatchCount2
+                        fCoMatchWeightsWithBasicQuery(i, j) = fCoMatchWeightsWithBasicQuery(i, j) - ((iOverallWordFrequency(i, j) - iCoMatchWithBasicQuery(j, i)) / (igLastFeedItemIDUsed - iMatchCount2))
                     Else
-                        irCoMatchWeightsWithBasicQuery(i, j) = 0
+                        fCoMatchWeightsWithBasicQuery(i, j) = 0
                     End If
-                    irCoMatchWeightsWithBasicQuery(j, i) = irCoMatchWeightsWithBasicQuery(i, j)
+                    fCoMatchWeightsWithBasicQuery(j, i) = fCoMatchWeightsWithBasicQuery(i, j)
                 End If
 
             Next j
@@ -220,31 +220,31 @@ Partial Friend Class frmSearch
 
         'Calculate the normalised weights
         For i = 1 To UBound(sQueryListFirstBlank)
-            If irMaxTermFreq(i) > rOverallMaxMatch Then
-                rOverallMaxMatch = irMaxTermFreq(i)
+            If fMaxTermFreq(i) > fOverallMaxMatch Then
+                fOverallMaxMatch = fMaxTermFreq(i)
             End If
         Next i
         For i = 1 To UBound(sQueryListFirstBlank)
             ' Scales node values so the largest becomes 10 and the rest keep their proportions.
-            If rOverallMaxMatch > 0 Then irMaxTermFreq(i) = irMaxTermFreq(i) / rOverallMaxMatch * 10
+            If fOverallMaxMatch > 0 Then fMaxTermFreq(i) = fMaxTermFreq(i) / fOverallMaxMatch * 10
         Next
         'Log the normalised values for network analysis
         For i = 1 To UBound(sQueryListFirstBlank)
             ' Log(1 + x) keeps 0 at 0 and maps the 0 to 10 range onto 0 to about 2.40.
-            irLogNormalisedMaxTermFreq(i) = CSng(Log(1 + irMaxTermFreq(i)))
+            fLogNormalisedMaxTermFreq(i) = CSng(Log(1 + fMaxTermFreq(i)))
         Next i
 
         'Display edges in Pajek format, symmetric networks produced for PageRank and pagerank code requires subtraction of 1 from the normal start index of 1
-        Call Matrices.SaveMatrixToPajekFileGenericWithNodeInfo(False, sQueryListFirstBlank, irMaxTermFreq, Nothing, UBound(sQueryListFirstBlank), iOverallWordFrequency, sSavePajekFile, True, False)
+        Call Matrices.SaveMatrixToPajekFileGenericWithNodeInfo(False, sQueryListFirstBlank, fMaxTermFreq, Nothing, UBound(sQueryListFirstBlank), iOverallWordFrequency, sSavePajekFile, True, False)
         'Display edges in matrix format
         Call Matrices.SaveMatrixToMatrixFile(sQueryListFirstBlank, iOverallWordFrequency, UBound(sQueryListFirstBlank), s_ChopFileNameExtension(sSavePajekFile) & " matrix.txt")
         'Display edges in Pajek format, symmetric networks produced for PageRank and pagerank code requires subtraction of 1 from the normal start index of 1
-        Call Matrices.SaveMatrixToPajekFileGenericWithNodeInfo(False, sQueryListFirstBlank, irLogNormalisedMaxTermFreq, Nothing, UBound(sQueryListFirstBlank), irCoMatchWeights, sSavePajekFileTFNormalised, False, False)
+        Call Matrices.SaveMatrixToPajekFileGenericWithNodeInfo(False, sQueryListFirstBlank, fLogNormalisedMaxTermFreq, Nothing, UBound(sQueryListFirstBlank), fCoMatchWeights, sSavePajekFileTFNormalised, False, False)
         ' The query-normalised network and its matrix are written only when a basic query was
         ' given.
         If sBasicQuery <> "" Then
             'Display edges in Pajek format, symmetric networks produced for PageRank and pagerank code requires subtraction of 1 from the normal start index of 1
-            Call Matrices.SaveMatrixToPajekFileGenericWithNodeInfo(False, sQueryListFirstBlank, irLogNormalisedMaxTermFreq, Nothing, UBound(sQueryListFirstBlank), irCoMatchWeightsWithBasicQuery, sSavePajekFileQueryNormalised, False, False)
+            Call Matrices.SaveMatrixToPajekFileGenericWithNodeInfo(False, sQueryListFirstBlank, fLogNormalisedMaxTermFreq, Nothing, UBound(sQueryListFirstBlank), fCoMatchWeightsWithBasicQuery, sSavePajekFileQueryNormalised, False, False)
             'Display edges in matrix format
             Call Matrices.SaveMatrixToMatrixFile(sQueryListFirstBlank, iCoMatchWithBasicQuery, UBound(sQueryListFirstBlank), s_ChopFileNameExtension(sSavePajekFileQueryNormalised) & " with query matrix.txt")
         End If
