@@ -710,7 +710,7 @@ Friend Class frmTimeSeriesGraph
     ''' </summary>
     Private Sub BucketDataSeries(iMinDataPoints As Integer, iMaxDataPoints As Integer, iBucketSize As Integer, ByRef iDataCount() As Integer, ByRef fVal() As Double)
         Dim iMinDateToCopyFrom As Integer = 1
-        Dim iTotal As Double
+        Dim fTotal As Double
         Dim iTotalCount As Integer
         Dim i, j As Integer
         Dim fAv As Double
@@ -722,11 +722,11 @@ Friend Class frmTimeSeriesGraph
                 ' A single day that fills a bucket on its own is left unchanged, because its
                 ' weighted average is its own value.
                 If iMinDateToCopyFrom < i Then
-                    iTotal = 0
+                    fTotal = 0
                     For j = iMinDateToCopyFrom To i
-                        iTotal += iDataCount(j) * fVal(j)
+                        fTotal += iDataCount(j) * fVal(j)
                     Next j
-                    fAv = iTotal / iTotalCount
+                    fAv = fTotal / iTotalCount
                     For j = iMinDateToCopyFrom To i
                         fVal(j) = fAv
                     Next j
@@ -737,12 +737,12 @@ Friend Class frmTimeSeriesGraph
         Next i
 
         If iMinDateToCopyFrom <= iMaxDataPoints Then
-            iTotal = 0
+            fTotal = 0
             For j = iMinDateToCopyFrom To iMaxDataPoints
-                iTotal += iDataCount(j) * fVal(j)
+                fTotal += iDataCount(j) * fVal(j)
             Next j
             If iTotalCount > 0 Then
-                fAv = iTotal / iTotalCount
+                fAv = fTotal / iTotalCount
             Else
                 ' A tail with no items copies the value of the last bucket, or 0 when no bucket
                 ' closed at all.
