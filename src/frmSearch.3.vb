@@ -513,11 +513,11 @@ nextline:
         ' Each item adds at most one entry, so count + 1 slots are enough and slot 0 stays unused.
         Dim sTokenList(iMatchingItemIDCount + 1) As String
         Dim sItemText As String
-        Dim iStartsAtPosition As Integer
+        Dim iItemDay As Integer
         Dim iFrequency(iMatchingItemIDCount + 1) As Integer
+        Dim iLessPointer(iMatchingItemIDCount + 1) As Integer
+        Dim iMorePointer(iMatchingItemIDCount + 1) As Integer
         Dim iFirstSeenDay(iMatchingItemIDCount + 1) As Integer
-        Dim iListPosition(iMatchingItemIDCount + 1) As Integer
-        Dim iAndHashIDList(iMatchingItemIDCount + 1) As Integer
         Dim iTokenCount As Integer
         Dim iFrequenciesReturned As Integer
         Dim iPrintedFrequencies As Integer
@@ -534,11 +534,11 @@ nextline:
                 Application.DoEvents()
             End If
 
-            iStartsAtPosition = i_DayOfItem(iMatchingItemID(i))
+            iItemDay = i_DayOfItem(iMatchingItemID(i))
 
             If bGetFullText Then
 
-                sItemText = s_GetFeedItem(sgRSSDataFolder & sgActiveProject & "time series plain text\" & sgOrderedTimeSeriesFileName(iStartsAtPosition) & ".xml", iMatchingItemID(i))
+                sItemText = s_GetFeedItem(sgRSSDataFolder & sgActiveProject & "time series plain text\" & sgOrderedTimeSeriesFileName(iItemDay) & ".xml", iMatchingItemID(i))
                 'remove any headers
                 j = sItemText.IndexOf("-->")
                 ' The header marker is only removed when it is not at the start, and j + 4 skips
@@ -552,9 +552,9 @@ nextline:
 
             iTokenCount = 1
 
-            j = i_GetTriePositionForStringAndRecordCount(sItemText, iTokenCount, sTokenList, iFrequency, iFirstSeenDay, iListPosition, iFrequenciesReturned)
+            j = i_GetTriePositionForStringAndRecordCount(sItemText, iTokenCount, sTokenList, iFrequency, iLessPointer, iMorePointer, iFrequenciesReturned)
             ' The earliest day index seen for each entry is stored, and 0 means none yet.
-            If iAndHashIDList(j) = 0 OrElse iStartsAtPosition < iAndHashIDList(j) Then iAndHashIDList(j) = iStartsAtPosition
+            If iFirstSeenDay(j) = 0 OrElse iItemDay < iFirstSeenDay(j) Then iFirstSeenDay(j) = iItemDay
         Next i
 
         'sort result.
@@ -576,7 +576,7 @@ nextline:
             If iFrequency(iSortedListPosition(i)) >= iMinFreq Then
                 DeFormatHashtagsAndAtsAndDollars(sTokenList(iSortedListPosition(i)))
                 iPrintedFrequencies = iPrintedFrequencies + 1
-                wFile.WriteLine(iFrequency(iSortedListPosition(i)) & vbTab & s_ConvertFilenameDateToDateAndTime(sgOrderedTimeSeriesFileName(iAndHashIDList(iSortedListPosition(i)))) & vbTab & sTokenList(iSortedListPosition(i)))
+                wFile.WriteLine(iFrequency(iSortedListPosition(i)) & vbTab & s_ConvertFilenameDateToDateAndTime(sgOrderedTimeSeriesFileName(iFirstSeenDay(iSortedListPosition(i)))) & vbTab & sTokenList(iSortedListPosition(i)))
             End If
         Next i
         wFile.Close()
