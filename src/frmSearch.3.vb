@@ -505,7 +505,7 @@ nextline:
         iFirstDay = cboFirstDate.SelectedIndex + 1
         iFirstItem = i_GetIDOfFirstItemOnOrBeforeDay(iMatchingItemID, iMatchingItemIDCount, iFirstDay)
     End Sub
-    Private Sub MakeListOfItemMatchFrequencies(ByRef iMatchingItemID() As Integer, ByVal iMatchingItemIDCount As Integer, ByVal iMinFreq As Integer, ByRef sItemFrequencyFileName As String, ByVal bGetFullText As String, ByRef frmForm As Form)
+    Private Sub MakeListOfItemMatchFrequencies(ByRef iMatchingItemID() As Integer, ByVal iMatchingItemIDCount As Integer, ByVal iMinFreq As Integer, ByRef sItemFrequencyFileName As String, ByVal bGetFullText As Boolean, ByRef frmForm As Form)
 
         'Makes a list of terms and frequencies using the tokens across all feeds.
         'The output is a text frequency file. 
