@@ -139,16 +139,16 @@ Partial Friend Class frmSearch
     End Function
 
     Private Function s_LabelsForQueryResults() As String
-        Dim sS As New StringBuilder(10000)
+        Dim sb As New StringBuilder(10000)
         Dim i, k As Integer
 
-        sS.Append(vbCrLf & "Matches" & vbTab & "Label" & vbCrLf)
+        sb.Append(vbCrLf & "Matches" & vbTab & "Label" & vbCrLf)
 
         For i = 1 To igProjectLabelsCount
             Try
                 ' Any exception for a label silently drops that row.
                 If igSearchMatchLabelsFreq(i) > 0 Then
-                    sS.Append(igSearchMatchLabelsFreq(i) & vbTab & sgProjectLabels(i) & vbCrLf)
+                    sb.Append(igSearchMatchLabelsFreq(i) & vbTab & sgProjectLabels(i) & vbCrLf)
                     k = k + 1
                 End If
             Catch ex As Exception
@@ -157,17 +157,17 @@ Partial Friend Class frmSearch
         Next i
 
         ' k counts labels with at least one match, not individual matches.
-        sS.Append(vbCrLf & k & " matches" & vbCrLf)
+        sb.Append(vbCrLf & k & " matches" & vbCrLf)
 
-        Return sS.ToString()
+        Return sb.ToString()
     End Function
 
     Private Function s_CountriesForQueryResults() As String
-        Dim sS As New StringBuilder(10000)
+        Dim sb As New StringBuilder(10000)
         Dim i, iTotal As Integer
         Dim iTempRanking(igProjectCountriesCount) As Integer
 
-        sS.Append(vbCrLf & "Matches" & vbTab & "%" & vbTab & "Country" & vbCrLf)
+        sb.Append(vbCrLf & "Matches" & vbTab & "%" & vbTab & "Country" & vbCrLf)
 
 
         For i = 1 To igProjectCountriesCount
@@ -185,22 +185,22 @@ Partial Friend Class frmSearch
             Try
                 If igSearchMatchCountriesFreq(iTempRanking(i)) > 0 Then
                     ' The percentage is of all country matches; 30 of 120 shows "25.0%".
-                    sS.Append(igSearchMatchCountriesFreq(iTempRanking(i)) & vbTab & Format(igSearchMatchCountriesFreq(iTempRanking(i)) / iTotal, "0.0%") & vbTab & sgProjectCountries(iTempRanking(i)) & vbCrLf)
+                    sb.Append(igSearchMatchCountriesFreq(iTempRanking(i)) & vbTab & Format(igSearchMatchCountriesFreq(iTempRanking(i)) / iTotal, "0.0%") & vbTab & sgProjectCountries(iTempRanking(i)) & vbCrLf)
                 End If
             Catch ex As Exception
 
             End Try
         Next i
 
-        Return sS.ToString()
+        Return sb.ToString()
     End Function
 
     Private Function s_UsersForQueryResults() As String
-        Dim sS As New StringBuilder(10000)
+        Dim sb As New StringBuilder(10000)
         Dim i, iTotal As Integer
         Dim iTempRanking(igSearchMatchUserIdCount) As Integer
 
-        sS.Append(vbCrLf & "Matches" & vbTab & "%" & vbTab & "User" & vbCrLf)
+        sb.Append(vbCrLf & "Matches" & vbTab & "%" & vbTab & "User" & vbCrLf)
 
 
         For i = 1 To igSearchMatchUserIdCount
@@ -218,21 +218,21 @@ Partial Friend Class frmSearch
             Try
                 ' Unlike the country list, every user is printed, including any with no matches;
                 ' sgFeedURL is indexed by user ID, not by rank.
-                sS.Append(igSearchMatchUserIdFreq(iTempRanking(i)) & vbTab & Format(igSearchMatchUserIdFreq(iTempRanking(i)) / iTotal, "0.0%") & vbTab & sgFeedURL(igSearchMatchUserId(iTempRanking(i))) & vbCrLf)
+                sb.Append(igSearchMatchUserIdFreq(iTempRanking(i)) & vbTab & Format(igSearchMatchUserIdFreq(iTempRanking(i)) / iTotal, "0.0%") & vbTab & sgFeedURL(igSearchMatchUserId(iTempRanking(i))) & vbCrLf)
             Catch ex As Exception
 
             End Try
         Next i
 
-        Return sS.ToString()
+        Return sb.ToString()
     End Function
 
     Private Function s_GendersForQueryResults() As String
-        Dim sS As New StringBuilder(10000)
+        Dim sb As New StringBuilder(10000)
         Dim iGender As Integer
         Dim iTotal As Integer
 
-        sS.Append(vbCrLf & "Matches" & vbTab & "%" & vbTab & "Gender" & vbCrLf)
+        sb.Append(vbCrLf & "Matches" & vbTab & "%" & vbTab & "Gender" & vbCrLf)
 
         ' The percentage base is male, female and nonbinary only, and rows for other genders are
         ' shown against that same base.
@@ -245,13 +245,13 @@ Partial Friend Class frmSearch
         ' Frequencies are stored at gender + 1, so gender -1 sits at index 0. Gender 0 is listed
         ' with a count but no percentage.
         If igSearchMatchGendersFreq(iGender + 1) > 0 Then
-            sS.Append(igSearchMatchGendersFreq(iGender + 1) & vbTab & vbTab & s_GenderName(iGender) & vbCrLf)
+            sb.Append(igSearchMatchGendersFreq(iGender + 1) & vbTab & vbTab & s_GenderName(iGender) & vbCrLf)
         End If
 
         'now other popular genders
         iGender = -1
         If igSearchMatchGendersFreq(iGender + 1) > 0 Then
-            sS.Append(igSearchMatchGendersFreq(iGender + 1) & vbTab & Format(igSearchMatchGendersFreq(iGender + 1) / iTotal, "0.0%") & vbTab & s_GenderName(iGender) & vbCrLf)
+            sb.Append(igSearchMatchGendersFreq(iGender + 1) & vbTab & Format(igSearchMatchGendersFreq(iGender + 1) / iTotal, "0.0%") & vbTab & s_GenderName(iGender) & vbCrLf)
         End If
 
         ' Genders 1 to 9 read indexes 2 to 10, and an index the array lacks is skipped by the
@@ -259,14 +259,14 @@ Partial Friend Class frmSearch
         For iGender = 1 To 9
             Try
                 If igSearchMatchGendersFreq(iGender + 1) > 0 Then
-                    sS.Append(igSearchMatchGendersFreq(iGender + 1) & vbTab & Format(igSearchMatchGendersFreq(iGender + 1) / iTotal, "0.0%") & vbTab & s_GenderName(iGender) & vbCrLf)
+                    sb.Append(igSearchMatchGendersFreq(iGender + 1) & vbTab & Format(igSearchMatchGendersFreq(iGender + 1) / iTotal, "0.0%") & vbTab & s_GenderName(iGender) & vbCrLf)
                 End If
             Catch ex As Exception
 
             End Try
         Next iGender
 
-        Return sS.ToString()
+        Return sb.ToString()
     End Function
 
     Private Function s_MakeSentimentInfo(ByRef fPosProportion() As Double, fNegProportion() As Double, ByRef iPosTexts() As Integer, ByRef iNegTexts() As Integer) As String
