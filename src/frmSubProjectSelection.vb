@@ -44,7 +44,7 @@ Friend Class frmSubProjectSelection
 		Static sgAdd1ProjectPathOnly As String
 		Dim sFileNameAndPathB As String
 		Dim sFileNameOnlyB As String
-		Dim sPathOnlyB_Renamed As String
+		Dim sPathOnlyB As String
 		Dim sNewName As String
 		Dim sNewProjectNameAndPath As String
 		Dim iArrayA() As Integer
@@ -73,13 +73,13 @@ Friend Class frmSubProjectSelection
 		Else
 			'Normal option - save items in the selected projects
 			If optProcessItemLists.Checked = True Then 
-                sFileNameAndPathB = s_ChooseItemListFileName(lstSubProjects.Text, sFileNameOnlyB, sPathOnlyB_Renamed)
+                sFileNameAndPathB = s_ChooseItemListFileName(lstSubProjects.Text, sFileNameOnlyB, sPathOnlyB)
                 ' sNewName holds the second subproject's path, not the output name. When it is
                 ' empty nothing usable was chosen, and the first choice stays stored.
                 sNewName = sFileNameAndPathB
                 sfdSaveFile.InitialDirectory = sgSubprojectFolder
             Else
-                sFileNameAndPathB = s_ChooseFeedListFileName(lstFeedLists.Text, sFileNameOnlyB, sPathOnlyB_Renamed)
+                sFileNameAndPathB = s_ChooseFeedListFileName(lstFeedLists.Text, sFileNameOnlyB, sPathOnlyB)
                 sNewName = sFileNameAndPathB
                 sfdSaveFile.InitialDirectory = sgRSSDataFolder & sgActiveProject & "subprojects\feedlists\"
             End If
