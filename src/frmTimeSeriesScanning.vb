@@ -1749,11 +1749,11 @@ CombineError:
     ''' </summary>
     Public Function f_ChiSq(ByRef iAo As Integer, ByRef iBo As Integer, ByRef iCo As Integer, ByRef iDo As Integer) As Single
         Dim fUnder5 As Single
-        Dim fTotal As Single
+        Dim fExpectedC As Single
         Dim iTotal As Integer
-        Dim fScore As Single
-        Dim fEo As Single
-        Dim fFo As Single
+        Dim fExpectedD As Single
+        Dim fExpectedA As Single
+        Dim fExpectedB As Single
 
         ' This is an Integer sum, so counts totalling more than Integer.MaxValue raise an overflow
         ' error here.
@@ -1761,40 +1761,40 @@ CombineError:
         If iTotal = 0 Then
             f_ChiSq = 0
         Else
-            ' fEo, fFo, fTotal and fScore are the expected counts for iAo, iBo, iCo and iDo: row
-            ' total times column total over the grand total. E.g. 10, 90, 20 and 880 give a total
-            ' of 1000 and expected counts 3, 97, 27 and 873.
-            fEo = (iAo + iBo) / iTotal * (iAo + iCo)
-            fFo = (iAo + iBo) / iTotal * (iBo + iDo)
-            fTotal = (iCo + iDo) / iTotal * (iAo + iCo)
-            fScore = (iCo + iDo) / iTotal * (iBo + iDo)
+            ' fExpectedA, fExpectedB, fExpectedC and fExpectedD are the expected counts for iAo,
+            ' iBo, iCo and iDo: row total times column total over the grand total. E.g. 10, 90, 20
+            ' and 880 give a total of 1000 and expected counts 3, 97, 27 and 873.
+            fExpectedA = (iAo + iBo) / iTotal * (iAo + iCo)
+            fExpectedB = (iAo + iBo) / iTotal * (iBo + iDo)
+            fExpectedC = (iCo + iDo) / iTotal * (iAo + iCo)
+            fExpectedD = (iCo + iDo) / iTotal * (iBo + iDo)
             ' A zero expected count means the word never occurs or one row is empty. Returning 0
             ' avoids dividing by zero, and such days never pass a chi-square threshold.
-            If fEo = 0 Then
+            If fExpectedA = 0 Then
                 f_ChiSq = 0
             Else
-                If fFo = 0 Then
+                If fExpectedB = 0 Then
                     f_ChiSq = 0
                 Else
-                    If fTotal = 0 Then
+                    If fExpectedC = 0 Then
                         f_ChiSq = 0
                     Else
-                        If fScore = 0 Then
+                        If fExpectedD = 0 Then
                             f_ChiSq = 0
                         Else
                             ' If any expected count is under 5, all four terms get the 0.5
                             ' continuity correction. In the example above 3 is under 5, so the
                             ' score is 42.25/3 + 42.25/97 + 42.25/27 + 42.25/873, about 16.1.
-                            If fEo < 5 Then
+                            If fExpectedA < 5 Then
                                 fUnder5 = 0.5
                             Else
-                                If fFo < 5 Then
+                                If fExpectedB < 5 Then
                                     fUnder5 = 0.5
                                 Else
-                                    If fTotal < 5 Then
+                                    If fExpectedC < 5 Then
                                         fUnder5 = 0.5
                                     Else
-                                        If fScore < 5 Then
+                                        If fExpectedD < 5 Then
                                             fUnder5 = 0.5
                                         End If
                                     End If
@@ -1802,9 +1802,9 @@ CombineError:
                             End If
                             If fUnder5 > 0 Then
                                 'correct for discreteness of values
-                                f_ChiSq = (Abs(fEo - iAo) - 0.5) ^ 2 / fEo + (Abs(fFo - iBo) - 0.5) ^ 2 / fFo + (Abs(fTotal - iCo) - 0.5) ^ 2 / fTotal + (Abs(fScore - iDo) - 0.5) ^ 2 / fScore
+                                f_ChiSq = (Abs(fExpectedA - iAo) - 0.5) ^ 2 / fExpectedA + (Abs(fExpectedB - iBo) - 0.5) ^ 2 / fExpectedB + (Abs(fExpectedC - iCo) - 0.5) ^ 2 / fExpectedC + (Abs(fExpectedD - iDo) - 0.5) ^ 2 / fExpectedD
                             Else
-                                f_ChiSq = (fEo - iAo) ^ 2 / fEo + (fFo - iBo) ^ 2 / fFo + (fTotal - iCo) ^ 2 / fTotal + (fScore - iDo) ^ 2 / fScore
+                                f_ChiSq = (fExpectedA - iAo) ^ 2 / fExpectedA + (fExpectedB - iBo) ^ 2 / fExpectedB + (fExpectedC - iCo) ^ 2 / fExpectedC + (fExpectedD - iDo) ^ 2 / fExpectedD
                             End If
 
                         End If
