@@ -1,6 +1,6 @@
 Partial Friend Class mdiMain
     Inherits System.Windows.Forms.Form
-    Private gv As frmWordFrequencyAnalysis
+    Private frmgWordFrequencyAnalysis As frmWordFrequencyAnalysis
 
 
     ''' <summary>
@@ -471,18 +471,18 @@ Partial Friend Class mdiMain
     End Sub
 
     Private Sub mnuWordFrequencyAnalysisSubprojects_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuWordFrequencyAnalysisSubprojects.Click
-        If gv Is Nothing Then
-            gv = New frmWordFrequencyAnalysis
+        If frmgWordFrequencyAnalysis Is Nothing Then
+            frmgWordFrequencyAnalysis = New frmWordFrequencyAnalysis
         End If
         Try
-            gv.MdiParent = Me
-            gv.Show()
-            gv.BringToFront()
+            frmgWordFrequencyAnalysis.MdiParent = Me
+            frmgWordFrequencyAnalysis.Show()
+            frmgWordFrequencyAnalysis.BringToFront()
         Catch ex As Exception
-            gv = New frmWordFrequencyAnalysis
-            gv.MdiParent = Me
-            gv.Show()
-            gv.BringToFront()
+            frmgWordFrequencyAnalysis = New frmWordFrequencyAnalysis
+            frmgWordFrequencyAnalysis.MdiParent = Me
+            frmgWordFrequencyAnalysis.Show()
+            frmgWordFrequencyAnalysis.BringToFront()
         End Try
     End Sub
 
