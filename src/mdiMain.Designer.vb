@@ -10,9 +10,9 @@ Partial Class mdiMain
     'Form overrides dispose to clean up the component list.
     Protected Overrides Sub Dispose(ByVal Disposing As Boolean)
         If Disposing Then
-            If Not gu Then
+            If Not bgTerminated Then
                 MDIForm_Terminate_Renamed()
-                gu = True
+                bgTerminated = True
             End If
             If Not (components Is Nothing) Then
                 components.Dispose()

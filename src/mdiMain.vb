@@ -99,6 +99,6 @@ Partial Friend Class mdiMain
     ''' <summary>
     ''' Set once Dispose has run MDIForm_Terminate_Renamed, so that step runs only once.
     ''' </summary>
-    Private gu As Boolean
+    Private bgTerminated As Boolean
 
 End Class
