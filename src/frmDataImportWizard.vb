@@ -10,7 +10,7 @@ Public Class frmDataImportWizard
     ''' Incremented once per subfolder entered during the crawl walk; as a field it is shared by
     ''' every recursion level.
     ''' </summary>
-    Dim ds As Integer 'ProgBar
+    Dim igFoldersDone As Integer 'ProgBar
 
 #End Region
 
@@ -451,13 +451,13 @@ Public Class frmDataImportWizard
 
         Dim sDir As String
         For Each sDir In Directory.GetDirectories(sFolder)
-            ds = ds + 1
-            ' With no folders counted the percentage stays 0. Example: ds 25 of 200 gives 0.125,
+            igFoldersDone = igFoldersDone + 1
+            ' With no folders counted the percentage stays 0. Example: igFoldersDone 25 of 200 gives 0.125,
             ' shown as "12.5%". The title is updated only after that subfolder has been processed.
-            If iFoldersTotal > 0 Then dPercentageComplete = ds / iFoldersTotal
+            If iFoldersTotal > 0 Then dPercentageComplete = igFoldersDone / iFoldersTotal
             ConvertTripAdvisorReviewsInCrawlToTabDelimited(sDir, iFoldersTotal, dStartTime, swOut, frmForm)
-            frmForm.Text = Format(dPercentageComplete, "0.0%") & " " & ds & "/" & iFoldersTotal & ". " & s_TimeLeftHrs(dStartTime, Now(), ds, iFoldersTotal) & " " & sDir
-            ProgressBarContinue(ds)
+            frmForm.Text = Format(dPercentageComplete, "0.0%") & " " & igFoldersDone & "/" & iFoldersTotal & ". " & s_TimeLeftHrs(dStartTime, Now(), igFoldersDone, iFoldersTotal) & " " & sDir
+            ProgressBarContinue(igFoldersDone)
             Application.DoEvents()
         Next
     End Sub
