@@ -251,7 +251,7 @@ Public Class frmDataImportWizard
         Dim sr As New StreamReader(sTextFilename)
         Try
             ' ChrW(8220) is the left curly double quote, for titles copied with typographic quotes.
-            Dim cQuoter As String = ChrW(8220)
+            Dim sLeftCurlyQuote As String = ChrW(8220)
             Dim sTitle As String, sDate As String
             Dim sAuthor As String, sReviewText As String
             ' Each file's name without extension becomes the Label of all its reviews.
@@ -294,7 +294,7 @@ Public Class frmDataImportWizard
                             ' because the length passed is negative.
                             sTitle = sIn.Substring(1, sIn.Length - 2)
 
-                        ElseIf sIn.IndexOf(cQuoter) = 0 Then
+                        ElseIf sIn.IndexOf(sLeftCurlyQuote) = 0 Then
                             sTitle = sIn.Substring(1, sIn.Length - 2)
 
                         End If
