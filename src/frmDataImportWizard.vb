@@ -55,7 +55,6 @@ Public Class frmDataImportWizard
         ' The import reads every *.txt file in the folder holding the save file, not only the save
         ' file.
         Dim sSaveFilePath As String = s_GetPathOfFile(sSaveFile)
-        Dim sExportFiles() As String = Directory.GetFiles(fbdFolderBrowser.SelectedPath, "*.txt")
         Dim bBackwards As Boolean = False
         Dim bSentences, bHTML As Boolean
         Me.Text = "Exporting to Mozdeh..."
