@@ -183,36 +183,36 @@ Public Class frmMozdehConversionOptions
     Public Sub GuessColumns(ByRef sHeaders() As String)
 
         Dim bAuthorFound As Boolean, bNameFound As Boolean
-        Dim iii As Int32
+        Dim iHeader As Int32
 
         txtExtraInfoCol1.Text = "-1"
         txtExtraInfoCol2.Text = "-1"
 
         ' Column numbers are 1-based, so header index 0 becomes "1". When several headers match
         ' the same field, the last one wins. The label column is never guessed.
-        For iii = 0 To UBound(sHeaders)
-            If sHeaders(iii).Length > 2 Then '"text" is 4 letters and is what most files have so no point looping unless a longer string
+        For iHeader = 0 To UBound(sHeaders)
+            If sHeaders(iHeader).Length > 2 Then '"text" is 4 letters and is what most files have so no point looping unless a longer string
                 ' This lowercases the caller's array in place.
-                sHeaders(iii) = sHeaders(iii).ToLower
+                sHeaders(iHeader) = sHeaders(iHeader).ToLower
                 ' The order of these tests decides ties: a header containing both "text" and
                 ' "author" goes to the text column.
-                If sHeaders(iii).IndexOf("text") >= 0 OrElse sHeaders(iii).IndexOf("title") >= 0 Then
-                    txtTweetTextCol.Text = CStr(iii + 1)
-                ElseIf sHeaders(iii).IndexOf("authorid") >= 0 Then 'only one "id" so this must come first
-                    txtAuthorIDorURLCol.Text = CStr(iii + 1)
+                If sHeaders(iHeader).IndexOf("text") >= 0 OrElse sHeaders(iHeader).IndexOf("title") >= 0 Then
+                    txtTweetTextCol.Text = CStr(iHeader + 1)
+                ElseIf sHeaders(iHeader).IndexOf("authorid") >= 0 Then 'only one "id" so this must come first
+                    txtAuthorIDorURLCol.Text = CStr(iHeader + 1)
                     bNameFound = True
-                ElseIf sHeaders(iii).IndexOf("author") >= 0 Then
-                    txtTweetAuthorCol.Text = CStr(iii + 1)
+                ElseIf sHeaders(iHeader).IndexOf("author") >= 0 Then
+                    txtTweetAuthorCol.Text = CStr(iHeader + 1)
                     bAuthorFound = True
-                ElseIf sHeaders(iii).IndexOf("date") >= 0 OrElse sHeaders(iii).IndexOf("year") >= 0 Then
-                    txtTweetDateCol.Text = CStr(iii + 1)
-                ElseIf sHeaders(iii).IndexOf("gender") >= 0 OrElse sHeaders(iii).IndexOf("female") >= 0 Then
-                    txtGenderColumn.Text = CStr(iii + 1)
-                ElseIf sHeaders(iii).IndexOf("retweets") >= 0 OrElse sHeaders(iii).IndexOf("citations") >= 0 OrElse sHeaders(iii).IndexOf("score") >= 0 OrElse sHeaders(iii).IndexOf("rating") >= 0 Then
-                    txtTweetRetweetCol.Text = CStr(iii + 1)
+                ElseIf sHeaders(iHeader).IndexOf("date") >= 0 OrElse sHeaders(iHeader).IndexOf("year") >= 0 Then
+                    txtTweetDateCol.Text = CStr(iHeader + 1)
+                ElseIf sHeaders(iHeader).IndexOf("gender") >= 0 OrElse sHeaders(iHeader).IndexOf("female") >= 0 Then
+                    txtGenderColumn.Text = CStr(iHeader + 1)
+                ElseIf sHeaders(iHeader).IndexOf("retweets") >= 0 OrElse sHeaders(iHeader).IndexOf("citations") >= 0 OrElse sHeaders(iHeader).IndexOf("score") >= 0 OrElse sHeaders(iHeader).IndexOf("rating") >= 0 Then
+                    txtTweetRetweetCol.Text = CStr(iHeader + 1)
                 End If
             End If
-        Next iii
+        Next iHeader
 
         ' When only an author ID header was found, the author name uses that same column.
         If bAuthorFound = False And bNameFound Then
@@ -402,7 +402,7 @@ Public Class frmMozdehConversionOptions
     Private Sub ReformatJkDataFilesIfNecessary()
 
         Dim sFiles() As String
-        Dim iii As Int32, iTweetCount As Int32
+        Dim iFile As Int32, iTweetCount As Int32
         Dim sOutputLine As String, sBits() As String
         Dim OldTextStrea As IO.StreamReader = Nothing
         Dim NewTextStrea As IO.StreamWriter = Nothing
@@ -430,15 +430,15 @@ Public Class frmMozdehConversionOptions
         ' The file list was taken before the renames, so the new .txt files written in this loop
         ' are not picked up again.
         Try
-            For iii = 0 To UBound(sFiles)
+            For iFile = 0 To UBound(sFiles)
 
                 'Move the files over
-                File.Move(sFiles(iii), sFiles(iii) & ".bak")
+                File.Move(sFiles(iFile), sFiles(iFile) & ".bak")
                 Application.DoEvents()
 
                 'Create stream reader and writer
-                OldTextStrea = New System.IO.StreamReader(sFiles(iii) & ".bak")
-                NewTextStrea = New System.IO.StreamWriter(sFiles(iii))
+                OldTextStrea = New System.IO.StreamReader(sFiles(iFile) & ".bak")
+                NewTextStrea = New System.IO.StreamWriter(sFiles(iFile))
 
                 ' The first line is copied with only its quotes removed and skips the seven-field
                 ' test, so a header row survives.
@@ -476,7 +476,7 @@ Public Class frmMozdehConversionOptions
                 OldTextStrea.Close()
                 NewTextStrea.Close()
 
-            Next iii
+            Next iFile
 
         Finally
             If OldTextStrea IsNot Nothing Then OldTextStrea.Close()
