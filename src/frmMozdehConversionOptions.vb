@@ -402,7 +402,7 @@ Public Class frmMozdehConversionOptions
     Private Sub ReformatJkDataFilesIfNecessary()
 
         Dim sFiles() As String
-        Dim iFile As Int32, iTweetCount As Int32
+        Dim iFile As Int32
         Dim sOutputLine As String, sBits() As String
         Dim OldTextStrea As IO.StreamReader = Nothing
         Dim NewTextStrea As IO.StreamWriter = Nothing
