@@ -426,9 +426,9 @@ Friend Class frmVariousFeedOperations
     Private Sub cmdProduceNewProjectFromFeedList_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdProduceNewProjectFromFeedList.Click
         ' This holds an Integer: -1 when the box is ticked and 0 otherwise, as
         ' CreateNewProjectFromSelectedFeeds receives it.
-        Dim bIgnorelist As Integer
+        Dim iIgnoreList As Integer
         If chkIgnoreList.Checked Then
-            bIgnorelist = True
+            iIgnoreList = True
         End If
 
         If MsgBox("This may take a long time, hours if you have a lot of data. Are you sure you want to do this?", vbYesNoCancel) = MsgBoxResult.Yes Then
@@ -436,7 +436,7 @@ Friend Class frmVariousFeedOperations
             If ofdOpenFile.ShowDialog() = Windows.Forms.DialogResult.OK AndAlso ofdOpenFile.FileName <> "" Then
                 Me.Text = "Working..."
                 Cursor = Cursors.WaitCursor
-                CreateNewProjectFromSelectedFeeds(ofdOpenFile.FileName, bIgnorelist, 0, "")
+                CreateNewProjectFromSelectedFeeds(ofdOpenFile.FileName, iIgnoreList, 0, "")
                 Me.Text = Assembly.GetExecutingAssembly.GetName.Name
                 Cursor = Cursors.Default
             Else
