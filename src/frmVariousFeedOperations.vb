@@ -92,7 +92,6 @@ Friend Class frmVariousFeedOperations
         Dim i As Integer
         Dim iWordIndexes() As Integer, iWordsSortedToNormal() As Integer, iWordFreq() As Integer
         Dim sWebPage As String
-        Dim sLen As String
 
         iWordCount = i_CountLinesInFile(sWordListFileName, False)
         ' The arrays are sized from the full line count including the header line, and entries
@@ -121,11 +120,10 @@ Friend Class frmVariousFeedOperations
         PermutationInverse(iWordsSortedToNormal, iWordIndexes, iWordCount) ' create the rank array (array element = original line number of this rank)
 
         FileOpen(1, sWebPageFileName, OpenMode.Binary)
-        sLen = LOF(1)
 
         ' The buffer is pre-filled to the file's length so FileGet reads the whole page into one
         ' string.
-        sWebPage = Space(CInt(sLen))
+        sWebPage = Space(CInt(LOF(1)))
         FileGet(1, sWebPage)
         FileClose(1)
 
