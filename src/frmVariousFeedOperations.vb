@@ -247,8 +247,6 @@ Friend Class frmVariousFeedOperations
         ' Ensure that you make the new project active once this is done
         If MsgBox("This may take a long time, several hours if you have a lot of data. Are you sure you want to do this?", vbYesNoCancel) = MsgBoxResult.Yes Then
             Dim sInactiveFileName As String
-            Dim iNinetyDaysWOUpdat As Integer
-            Dim iPurgeOldFiles As Integer
             Dim sNewProjectName As String
 
             Me.Text = "Working..."
@@ -258,9 +256,7 @@ Friend Class frmVariousFeedOperations
             sInactiveFileName = sgRSSDataFolder & sgActiveProject & "inactiveFeeds.txt"
             ' With both flags 0, the first call writes the list of feeds to drop into
             ' inactiveFeeds.txt. The second call reads that file back.
-            iNinetyDaysWOUpdat = 0
-            iPurgeOldFiles = 0
-            SaveFileOFEmptyOrOldFeeds(sInactiveFileName, iNinetyDaysWOUpdat, iPurgeOldFiles)
+            SaveFileOFEmptyOrOldFeeds(sInactiveFileName, 0, 0)
 
             ' now make new project
 
@@ -269,9 +265,7 @@ Friend Class frmVariousFeedOperations
             sInactiveFileName = sgRSSDataFolder & sgActiveProject & "inactiveFeeds.txt"
             ' -1 is True in VB, so the second call treats the listed feeds as feeds to exclude,
             ' matching the ignore-list flag passed from cmdProduceNewProjectFromFeedList_Click.
-            iPurgeOldFiles = -1
-            iNinetyDaysWOUpdat = -1
-            CreateNewProjectFromSelectedFeeds(sInactiveFileName, iPurgeOldFiles, iNinetyDaysWOUpdat, sNewProjectName)
+            CreateNewProjectFromSelectedFeeds(sInactiveFileName, -1, -1, sNewProjectName)
 
             Me.Text = Assembly.GetExecutingAssembly.GetName.Name
             Cursor = Cursors.Default
