@@ -276,9 +276,9 @@ Partial Friend Class frmWizard
             ' "AskScience, science" gives "AskScience" and "science". A blank answer leaves the
             ' array Nothing, meaning all subreddits.
             saSubReddits = sContainsText.Trim.Split(",")
-            For igListItem As Integer = 0 To saSubReddits.Length - 1
-                If saSubReddits(igListItem).IndexOf(" ") < 0 Then Continue For
-                saSubReddits(igListItem) = saSubReddits(igListItem).Trim
+            For iSubReddit As Integer = 0 To saSubReddits.Length - 1
+                If saSubReddits(iSubReddit).IndexOf(" ") < 0 Then Continue For
+                saSubReddits(iSubReddit) = saSubReddits(iSubReddit).Trim
             Next
         End If
 
