@@ -302,7 +302,7 @@ Partial Friend Class frmWizard
 
         'New way of doing things which avoids having to call the converter multiple times
         'Loop through the list of files in sSelectedFolder. For each of these, call the initiateintermediaryfileparsing with a filename for the ts file comprising bundling the filename and ts
-        Dim sFileNameNoExtension As String
+        Dim sTabFileName As String
         ' "*.*" takes every file in the folder, which is why the folder must hold only PushShift
         ' files.
         Dim saSourceFiles As String() = Directory.GetFiles(sSelectedFolder, "*.*")
@@ -310,8 +310,8 @@ Partial Friend Class frmWizard
         For iIndex = 0 To UBound(saSourceFiles)
             ' Each source file gets its own .tab file in the tab folder, named after it, so the
             ' later conversion reads one file per source.
-            sFileNameNoExtension = sTabSelectedFolder & "\" & modBasicFileOperations.s_GetFileNameOfFile(saSourceFiles(iIndex)) & ".tab"
-            Reddit.InitiatePushShiftRedditCommentDownloadedFileParsingShort(sFileNameNoExtension, swIntermediateFile)
+            sTabFileName = sTabSelectedFolder & "\" & modBasicFileOperations.s_GetFileNameOfFile(saSourceFiles(iIndex)) & ".tab"
+            Reddit.InitiatePushShiftRedditCommentDownloadedFileParsingShort(sTabFileName, swIntermediateFile)
             Me.Text = "Processing " & iIndex + 1 & "/" & UBound(saSourceFiles) + 1 & " " & saSourceFiles(iIndex)
             ' DoEvents lets the title update paint during a long run. It also lets other UI events
             ' run before the parse starts.
