@@ -423,7 +423,6 @@ Partial Friend Class frmWizard
         cmdImportData.Enabled = False
 
         Dim iChoice As String
-        Dim sImportFormatChoice As String
         Dim sMsg As String
         sMsg = "Where is your data from?" & vbCrLf &
             "1 TikTok comments collected by Mozdeh" & vbCrLf &
