@@ -422,7 +422,7 @@ Partial Friend Class frmWizard
         ' it here.
         cmdImportData.Enabled = False
 
-        Dim iChoice As String
+        Dim sImportFormatChoice As String
         Dim sMsg As String
         sMsg = "Where is your data from?" & vbCrLf &
             "1 TikTok comments collected by Mozdeh" & vbCrLf &
@@ -440,9 +440,9 @@ Partial Friend Class frmWizard
             "13 Web pages (some formats), including crawled TripAdvisor web pages" & vbCrLf &
             "0 Quit"
         ' Cancel returns an empty string, which matches no case, so nothing is imported.
-        iChoice = InputBox(sMsg, "Input format choice [One label per ID]", "2").Trim
+        sImportFormatChoice = InputBox(sMsg, "Input format choice [One label per ID]", "2").Trim
 
-        Select Case iChoice
+        Select Case sImportFormatChoice
             Case "0"
                 cmdImportData.Enabled = True
                 Exit Sub
