@@ -471,8 +471,8 @@ Partial Friend Class frmWizard
             Case "12"
                 ConvertTextFilesToMozdehFormat()
             Case "13"
-                Dim choice As New frmDataImportWizard
-                choice.ShowDialog()
+                Dim frmImportWizard As New frmDataImportWizard
+                frmImportWizard.ShowDialog()
                 ' The active project name gets a trailing backslash before the project is opened,
                 ' as it does after the text import.
                 sgActiveProject = sgActiveProject & "\"
