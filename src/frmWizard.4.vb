@@ -483,11 +483,6 @@ Partial Friend Class frmWizard
 
     Private Sub ConvertTextFilesToMozdehFormat()
         Dim sTextFolder As String
-        Dim bUseVideoIDInReply As Boolean = False
-        Dim bUseVideoIDInChannel As Boolean = False
-        Dim bUseChannelIDInReply As Boolean = False
-        Dim bChannelFoldersExist As Boolean = False
-        Dim bUseURLInVideo As Boolean = False
         Dim sReplyFilter As String = "*.txt"
         fbdFolderBrowser.Description = "Select folder with saved plain text files. All *.txt files in this folder will be processed."
         ' Cancelling the folder dialog leaves this import.
