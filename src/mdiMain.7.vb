@@ -427,7 +427,7 @@ Partial Friend Class mdiMain
         Dim iLabelsAllCitesIndx(iAllCount) As Integer
         ' This buffer holds one label's citations at a time. It is sized by the total post count
         ' so that the male, female and all-users passes can each reuse it.
-        Dim iLabelsMaleCitesClass(iAllCount) As Integer
+        Dim iClassCites(iAllCount) As Integer
 
         For iPos = 1 To iMaleCount
             iLabelsMaleIndex(iPos) = iPos
@@ -452,54 +452,54 @@ Partial Friend Class mdiMain
             ' results are stored at that label's position.
             If iPos > 1 AndAlso iLabelsMalePtrsApply(iLabelsMaleIndex(iPos)) <> iLabelsMalePtrsApply(iLabelsMaleIndex(iPos - 1)) Then
                 ' the label has changed so process the data for the previous label
-                Stats.ConfidenceIntervalGeometric1(iLabelsMaleCitesClass, iClassCount, fMaleGeomeanCitations(iLabelsMalePtrsApply(iLabelsMaleIndex(iPos - 1))), fMaleGeomeanCitationsL95(iLabelsMalePtrsApply(iLabelsMaleIndex(iPos - 1))), fMaleGeomeanCitationsU95(iLabelsMalePtrsApply(iLabelsMaleIndex(iPos - 1))))
+                Stats.ConfidenceIntervalGeometric1(iClassCites, iClassCount, fMaleGeomeanCitations(iLabelsMalePtrsApply(iLabelsMaleIndex(iPos - 1))), fMaleGeomeanCitationsL95(iLabelsMalePtrsApply(iLabelsMaleIndex(iPos - 1))), fMaleGeomeanCitationsU95(iLabelsMalePtrsApply(iLabelsMaleIndex(iPos - 1))))
 
                 ' set up the new class
                 iClassCount = 1
-                iLabelsMaleCitesClass(iClassCount) = iLabelsMale(iLabelsMaleIndex(iPos))
+                iClassCites(iClassCount) = iLabelsMale(iLabelsMaleIndex(iPos))
             Else
                 ' the label is the same as before
                 iClassCount += 1
-                iLabelsMaleCitesClass(iClassCount) = iLabelsMale(iLabelsMaleIndex(iPos))
+                iClassCites(iClassCount) = iLabelsMale(iLabelsMaleIndex(iPos))
             End If
         Next iPos
 
         ' process the last label
-        If iMaleCount > 0 Then Stats.ConfidenceIntervalGeometric1(iLabelsMaleCitesClass, iClassCount, fMaleGeomeanCitations(iLabelsMalePtrsApply(iLabelsMaleIndex(iMaleCount))), fMaleGeomeanCitationsL95(iLabelsMalePtrsApply(iLabelsMaleIndex(iMaleCount))), fMaleGeomeanCitationsU95(iLabelsMalePtrsApply(iLabelsMaleIndex(iMaleCount))))
+        If iMaleCount > 0 Then Stats.ConfidenceIntervalGeometric1(iClassCites, iClassCount, fMaleGeomeanCitations(iLabelsMalePtrsApply(iLabelsMaleIndex(iMaleCount))), fMaleGeomeanCitationsL95(iLabelsMalePtrsApply(iLabelsMaleIndex(iMaleCount))), fMaleGeomeanCitationsU95(iLabelsMalePtrsApply(iLabelsMaleIndex(iMaleCount))))
 
         ' repeat the above for the female-tweeted label citations
         iClassCount = 0
         For iPos = 1 To iFemaleCount
             If iPos > 1 AndAlso iLabelsFemalePtrsApply(iLabelsFemaleIndex(iPos)) <> iLabelsFemalePtrsApply(iLabelsFemaleIndex(iPos - 1)) Then
-                Stats.ConfidenceIntervalGeometric1(iLabelsMaleCitesClass, iClassCount, fFemaleGeomeanCitations(iLabelsFemalePtrsApply(iLabelsFemaleIndex(iPos - 1))), fFemaleGeomeanCitationsL95(iLabelsFemalePtrsApply(iLabelsFemaleIndex(iPos - 1))), fFemaleGeomeanCitationsU95(iLabelsFemalePtrsApply(iLabelsFemaleIndex(iPos - 1))))
+                Stats.ConfidenceIntervalGeometric1(iClassCites, iClassCount, fFemaleGeomeanCitations(iLabelsFemalePtrsApply(iLabelsFemaleIndex(iPos - 1))), fFemaleGeomeanCitationsL95(iLabelsFemalePtrsApply(iLabelsFemaleIndex(iPos - 1))), fFemaleGeomeanCitationsU95(iLabelsFemalePtrsApply(iLabelsFemaleIndex(iPos - 1))))
                 iClassCount = 1
-                iLabelsMaleCitesClass(iClassCount) = iLabelsFemale(iLabelsFemaleIndex(iPos))
+                iClassCites(iClassCount) = iLabelsFemale(iLabelsFemaleIndex(iPos))
             Else
                 ' the label is the same as before
                 iClassCount += 1
-                iLabelsMaleCitesClass(iClassCount) = iLabelsFemale(iLabelsFemaleIndex(iPos))
+                iClassCites(iClassCount) = iLabelsFemale(iLabelsFemaleIndex(iPos))
             End If
         Next iPos
 
         ' process the last label
-        If iFemaleCount > 0 Then Stats.ConfidenceIntervalGeometric1(iLabelsMaleCitesClass, iClassCount, fFemaleGeomeanCitations(iLabelsFemalePtrsApply(iLabelsFemaleIndex(iFemaleCount))), fFemaleGeomeanCitationsL95(iLabelsFemalePtrsApply(iLabelsFemaleIndex(iFemaleCount))), fFemaleGeomeanCitationsU95(iLabelsFemalePtrsApply(iLabelsFemaleIndex(iFemaleCount))))
+        If iFemaleCount > 0 Then Stats.ConfidenceIntervalGeometric1(iClassCites, iClassCount, fFemaleGeomeanCitations(iLabelsFemalePtrsApply(iLabelsFemaleIndex(iFemaleCount))), fFemaleGeomeanCitationsL95(iLabelsFemalePtrsApply(iLabelsFemaleIndex(iFemaleCount))), fFemaleGeomeanCitationsU95(iLabelsFemalePtrsApply(iLabelsFemaleIndex(iFemaleCount))))
 
         ' repeat the above for the all tweeted label citations
         iClassCount = 0
         For iPos = 1 To iAllCount
             If iPos > 1 AndAlso iLabelsAllCitesPtrs(iLabelsAllCitesIndx(iPos)) <> iLabelsAllCitesPtrs(iLabelsAllCitesIndx(iPos - 1)) Then
-                Stats.ConfidenceIntervalGeometric1(iLabelsMaleCitesClass, iClassCount, fAllGeomeanCitations(iLabelsAllCitesPtrs(iLabelsAllCitesIndx(iPos - 1))), fAllGeomeanCitationsL95(iLabelsAllCitesPtrs(iLabelsAllCitesIndx(iPos - 1))), fAllGeomeanCitationsU95(iLabelsAllCitesPtrs(iLabelsAllCitesIndx(iPos - 1))))
+                Stats.ConfidenceIntervalGeometric1(iClassCites, iClassCount, fAllGeomeanCitations(iLabelsAllCitesPtrs(iLabelsAllCitesIndx(iPos - 1))), fAllGeomeanCitationsL95(iLabelsAllCitesPtrs(iLabelsAllCitesIndx(iPos - 1))), fAllGeomeanCitationsU95(iLabelsAllCitesPtrs(iLabelsAllCitesIndx(iPos - 1))))
                 iClassCount = 1
-                iLabelsMaleCitesClass(iClassCount) = iLabelsAllCites(iLabelsAllCitesIndx(iPos))
+                iClassCites(iClassCount) = iLabelsAllCites(iLabelsAllCitesIndx(iPos))
             Else
                 ' the label is the same as before
                 iClassCount += 1
-                iLabelsMaleCitesClass(iClassCount) = iLabelsAllCites(iLabelsAllCitesIndx(iPos))
+                iClassCites(iClassCount) = iLabelsAllCites(iLabelsAllCitesIndx(iPos))
             End If
         Next iPos
 
         ' process the last label
-        Stats.ConfidenceIntervalGeometric1(iLabelsMaleCitesClass, iClassCount, fAllGeomeanCitations(iLabelsAllCitesPtrs(iLabelsAllCitesIndx(iAllCount))), fAllGeomeanCitationsL95(iLabelsAllCitesPtrs(iLabelsAllCitesIndx(iAllCount))), fAllGeomeanCitationsU95(iLabelsAllCitesPtrs(iLabelsAllCitesIndx(iAllCount))))
+        Stats.ConfidenceIntervalGeometric1(iClassCites, iClassCount, fAllGeomeanCitations(iLabelsAllCitesPtrs(iLabelsAllCitesIndx(iAllCount))), fAllGeomeanCitationsL95(iLabelsAllCitesPtrs(iLabelsAllCitesIndx(iAllCount))), fAllGeomeanCitationsU95(iLabelsAllCitesPtrs(iLabelsAllCitesIndx(iAllCount))))
     End Sub
 
     Public Sub GetTrieOfLabelsInProjectAndFrequencies(ByRef sLabels() As String, ByRef iLabelsLessPtr() As Integer, ByRef iLabelsMorePtr() As Integer, ByRef iLabelsFreq() As Integer, ByRef iLabelsCount As Integer)
