@@ -510,7 +510,7 @@ Partial Friend Class mdiMain
         Dim iPtr As Integer
         Dim slines() As String
         Dim sFeedLine As String
-        Dim sw As IO.StreamReader = Nothing
+        Dim srIndex As IO.StreamReader = Nothing
 
 
         ' initialise the number of labels already in the list
@@ -523,7 +523,7 @@ Partial Friend Class mdiMain
         iLabelsCount = 0
 
         Try
-            sw = New System.IO.StreamReader(sgRSSDataFolder + "\" + sgActiveProject + "\Rssindex.txt")
+            srIndex = New System.IO.StreamReader(sgRSSDataFolder + "\" + sgActiveProject + "\Rssindex.txt")
         Catch ex As Exception
             ' End stops the whole application after the message, so this method never returns
             ' without the index file.
@@ -531,7 +531,7 @@ Partial Friend Class mdiMain
             End
         End Try
 
-        sFeedLine = sw.ReadLine
+        sFeedLine = srIndex.ReadLine
         Do Until sFeedLine Is Nothing
             ' Empty lines are skipped. The label is the fourth tab-separated field, so lines with
             ' fewer than four fields add nothing.
@@ -552,9 +552,9 @@ Partial Friend Class mdiMain
                     iPtr = Trie.i_GetTriePositionForStringAndRecordCount(slines(3), 1, sLabels, iLabelsFreq, iLabelsLessPtr, iLabelsMorePtr, iLabelsCount)
                 End If
             End If
-            sFeedLine = sw.ReadLine
+            sFeedLine = srIndex.ReadLine
         Loop
-        sw.Close()
+        srIndex.Close()
     End Sub
 
     Public Sub GetTrieOfCountriesInProjectAndFrequencies(ByRef sCountries() As String, ByRef iCountriesLessPtr() As Integer, ByRef iCountriesMorePtr() As Integer, ByRef iCountriesFreq() As Integer, ByRef iCountriesCount As Integer)
