@@ -507,7 +507,6 @@ Partial Friend Class mdiMain
         ' only used for labels as a post processor
         ' does not resort the Trie
 
-        Dim iPtr As Integer
         Dim slines() As String
         Dim sFeedLine As String
         Dim srIndex As IO.StreamReader = Nothing
@@ -549,7 +548,7 @@ Partial Friend Class mdiMain
                 End If
 
                 If UBound(slines) > 2 Then
-                    iPtr = Trie.i_GetTriePositionForStringAndRecordCount(slines(3), 1, sLabels, iLabelsFreq, iLabelsLessPtr, iLabelsMorePtr, iLabelsCount)
+                    Trie.i_GetTriePositionForStringAndRecordCount(slines(3), 1, sLabels, iLabelsFreq, iLabelsLessPtr, iLabelsMorePtr, iLabelsCount)
                 End If
             End If
             sFeedLine = srIndex.ReadLine
@@ -561,7 +560,7 @@ Partial Friend Class mdiMain
         ' gets a Trie of the countries in the project and their frequency of occurrence in one pass
 
         ' countries Trie variables
-        Dim iFeed, iPtr, iAllocSize As Integer
+        Dim iFeed, iAllocSize As Integer
 
         ' initialise the number of countries already in the list
         ' assume some maximum number for initial allocation of memory
@@ -588,7 +587,7 @@ Partial Friend Class mdiMain
             ' Add each feed's country (if it has one) to the Trie and get its position in alphabetic order
             If Not sgFeedCountry(iFeed) Is Nothing AndAlso sgFeedCountry(iFeed) <> "" Then
                 ' Feeds with a missing or empty country are not counted.
-                iPtr = Trie.i_GetTriePositionForStringAndRecordCount(sgFeedCountry(iFeed), 1, sCountries, iCountriesFreq, iCountriesLessPtr, iCountriesMorePtr, iCountriesCount)
+                Trie.i_GetTriePositionForStringAndRecordCount(sgFeedCountry(iFeed), 1, sCountries, iCountriesFreq, iCountriesLessPtr, iCountriesMorePtr, iCountriesCount)
             End If
         Next iFeed
     End Sub
