@@ -430,7 +430,6 @@ Partial Friend Class mdiMain
 
 	Public Sub RemoveShortURLsFromCol(ByRef sSourceFile As String, ByVal iSourceCol As Integer, ByVal sMainResultsFile As String, ByVal sURLListFile As String)
 
-		Dim iSourceColForInputString As Integer
 		Dim iParts As Integer
 
 		Dim srSourceFile As StreamReader
@@ -440,7 +439,6 @@ Partial Friend Class mdiMain
 		Dim sTextLine As String
 		Dim sSeparator() As String
 
-		iSourceColForInputString = 10000
 		' Converts the 1-based column to an index into the split fields.
 		iSourceCol = iSourceCol - 1
 
@@ -553,7 +551,6 @@ Partial Friend Class mdiMain
 
 	Public Sub RemoveHashtagsFromCol(ByRef sSourceFile As String, ByVal iSourceCol As Integer, ByVal sTargetFile As String, ByVal sHashtagListFile As String)
 
-		Dim iSourceColForInputString As Integer
 		Dim iParts As Integer
 
 		Dim srSourceFile As StreamReader
@@ -563,7 +560,6 @@ Partial Friend Class mdiMain
 		Dim sTextLine As String
 		Dim sSeparator() As String
 
-		iSourceColForInputString = 10000
 		' Same rules as the short-link pass: 1-based column, empty lines dropped, other lines
 		' copied unchanged.
 		iSourceCol = iSourceCol - 1
