@@ -185,7 +185,6 @@ Partial Class mdiMain
         Dim sLine As String
         Dim sItems() As String
         Dim iCol As Int32
-        Dim bProgress As Boolean
 
         iTextCol -= 1
 
@@ -203,7 +202,6 @@ Partial Class mdiMain
                     ' line is processed too.
                     If sLine.IndexOf(vbTab) > 0 Then
                         ' tab-delimitered
-                        bProgress = True
                         sItems = sLine.Split(vbTab)
                         If UBound(sItems) >= iTextCol Then
                             sItems(iTextCol) = s_RemoveStopwords(sItems(iTextCol), bConvertToLowerCase, sStopWord, iStopWordCount)
@@ -222,7 +220,6 @@ Partial Class mdiMain
                     End If
                 End If
                 sLine = srText.ReadLine
-                bProgress = False
             End While
         Finally
             srText.Close()
