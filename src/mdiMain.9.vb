@@ -3,7 +3,6 @@ Partial Class mdiMain
 
     Sub RemoveAtsFromCol(ByRef sSourceFile As String,
                         ByVal iSourceCol As Int32, ByVal sTargetFile As String, ByVal sAtListFile As String)
-        Dim iChunk As Int32 = 10000
         Dim iCol As Int32
 
         ' Users number columns from 1, while the split array starts at 0.
@@ -354,7 +353,6 @@ Partial Class mdiMain
 
     End Sub
     Sub RemoveRetweetsFromCol(ByRef sSourceFile As String, ByVal iSourceCol As Int32, ByVal sTargetFile As String, ByVal sRetweetFile As String)
-        Dim iChunk As Int32 = 10000
 
         iSourceCol -= 1
         Dim srSource As System.IO.StreamReader
@@ -437,7 +435,6 @@ Partial Class mdiMain
     End Sub
     Sub RemoveViaAtTweetsFromCol(ByRef sSourceFile As String, ByVal iSourceCol As Int32,
                                  ByVal sTargetFile As String, ByVal sRetweetFile As String)
-        Dim iChunk As Int32 = 10000
 
         iSourceCol -= 1
         Dim srSource As System.IO.StreamReader
