@@ -256,8 +256,6 @@ Partial Friend Class mdiMain
 
     Private Sub mnuMineAssociationsSeparatelyByLabel_Click(sender As Object, e As EventArgs) Handles mnuMineAssociationsSeparatelyByLabel.Click
 
-        Dim bok As Boolean = False
-
         Call frmSearch.DefInstance.WordFrequenciesForLabelMatches()
     End Sub
 
