@@ -38,9 +38,9 @@ Public Class frmUtilities
     ''' Reads the time-series file and writes both reports, overwriting any existing report files.
     ''' </summary>
     Private Sub ListAllItemsInFile(ByRef sInputRSSItemList As String, ByRef sOutputRSSItemInfoList As String, ByRef sOutputFeedItemInfoList As String)
-        Dim StreamReader1 As StreamReader
-        Dim StreamWriter1 As StreamWriter
-        Dim StreamWriter2 As StreamWriter
+        Dim srItemList As StreamReader
+        Dim swItemInfo As StreamWriter
+        Dim swFeedInfo As StreamWriter
         Dim sInputLine As String
         Dim siUnderscore As Integer
         Dim iItemHitCounter As Integer
@@ -48,19 +48,19 @@ Public Class frmUtilities
         Dim sFeedURL As String
         Dim iFeedStartDate As String
 
-        StreamReader1 = New StreamReader(sInputRSSItemList)
-        StreamWriter1 = New StreamWriter(sOutputRSSItemInfoList)
-        StreamWriter2 = New StreamWriter(sOutputFeedItemInfoList)
+        srItemList = New StreamReader(sInputRSSItemList)
+        swItemInfo = New StreamWriter(sOutputRSSItemInfoList)
+        swFeedInfo = New StreamWriter(sOutputFeedItemInfoList)
 
         Try
-            sInputLine = StreamReader1.ReadLine
+            sInputLine = srItemList.ReadLine
             While sInputLine IsNot Nothing
                 siUnderscore = sInputLine.IndexOf("<!--itemstart ")
                 If siUnderscore >= 0 Then
                     ' Assumes the marker starts the line: drops its 14 characters and the last 3
                     ' characters, so a 40-character line keeps 23.
                     sInputLine = sInputLine.Substring(14, sInputLine.Length - 17)
-                    StreamWriter1.WriteLine(sInputLine)
+                    swItemInfo.WriteLine(sInputLine)
                     ' Needs at least four space-separated fields: field 1 is the feed URL, fields 2
                     ' and 3 the start date and time; fewer fields throw.
                     sInputLineParts = sInputLine.Split(New Char() {" "c})
@@ -70,20 +70,20 @@ Public Class frmUtilities
                         iItemHitCounter += 1
                     Else
                         ' Skips writing before the first feed is seen, while the count is still zero.
-                        If iItemHitCounter > 0 Then StreamWriter2.WriteLine(sFeedURL & " " & iItemHitCounter.ToString & " " & iFeedStartDate)
+                        If iItemHitCounter > 0 Then swFeedInfo.WriteLine(sFeedURL & " " & iItemHitCounter.ToString & " " & iFeedStartDate)
                         iItemHitCounter = 1
                         iFeedStartDate = sInputLineParts(2) & " " & sInputLineParts(3)
                         sFeedURL = sInputLineParts(1)
                     End If
                 End If
-                sInputLine = StreamReader1.ReadLine
+                sInputLine = srItemList.ReadLine
             End While
             ' Writes the last run, which the loop never reaches; with no item lines this writes " 0 ".
-            StreamWriter2.WriteLine(sFeedURL & " " & iItemHitCounter.ToString & " " & iFeedStartDate)
+            swFeedInfo.WriteLine(sFeedURL & " " & iItemHitCounter.ToString & " " & iFeedStartDate)
         Finally
-            StreamReader1.Close()
-            StreamWriter1.Close()
-            StreamWriter2.Close()
+            srItemList.Close()
+            swItemInfo.Close()
+            swFeedInfo.Close()
         End Try
     End Sub
 
@@ -110,16 +110,16 @@ Public Class frmUtilities
 
     Sub CheckAllURLsInFile(ByRef sFileName As String)
 
-        Dim StreamReader1 As StreamReader
+        Dim srURLs As StreamReader
         Dim sLine As String
 
-        StreamReader1 = New StreamReader(sFileName)
-        sLine = StreamReader1.ReadLine
+        srURLs = New StreamReader(sFileName)
+        sLine = srURLs.ReadLine
         While Not (sLine Is Nothing)
             CheckURI(sLine)
-            sLine = StreamReader1.ReadLine
+            sLine = srURLs.ReadLine
         End While
-        StreamReader1.Close()
+        srURLs.Close()
 
         MsgBox("Finished")
     End Sub
