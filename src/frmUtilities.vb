@@ -42,7 +42,7 @@ Public Class frmUtilities
         Dim swItemInfo As StreamWriter
         Dim swFeedInfo As StreamWriter
         Dim sInputLine As String
-        Dim siUnderscore As Integer
+        Dim iItemStartPos As Integer
         Dim iItemHitCounter As Integer
         Dim sInputLineParts() As String
         Dim sFeedURL As String
@@ -55,8 +55,8 @@ Public Class frmUtilities
         Try
             sInputLine = srItemList.ReadLine
             While sInputLine IsNot Nothing
-                siUnderscore = sInputLine.IndexOf("<!--itemstart ")
-                If siUnderscore >= 0 Then
+                iItemStartPos = sInputLine.IndexOf("<!--itemstart ")
+                If iItemStartPos >= 0 Then
                     ' Assumes the marker starts the line: drops its 14 characters and the last 3
                     ' characters, so a 40-character line keeps 23.
                     sInputLine = sInputLine.Substring(14, sInputLine.Length - 17)
