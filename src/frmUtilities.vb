@@ -46,7 +46,7 @@ Public Class frmUtilities
         Dim iItemHitCounter As Integer
         Dim sInputLineParts() As String
         Dim sFeedURL As String
-        Dim iFeedStartDate As String
+        Dim sFeedStartDate As String
 
         srItemList = New StreamReader(sInputRSSItemList)
         swItemInfo = New StreamWriter(sOutputRSSItemInfoList)
@@ -70,16 +70,16 @@ Public Class frmUtilities
                         iItemHitCounter += 1
                     Else
                         ' Skips writing before the first feed is seen, while the count is still zero.
-                        If iItemHitCounter > 0 Then swFeedInfo.WriteLine(sFeedURL & " " & iItemHitCounter.ToString & " " & iFeedStartDate)
+                        If iItemHitCounter > 0 Then swFeedInfo.WriteLine(sFeedURL & " " & iItemHitCounter.ToString & " " & sFeedStartDate)
                         iItemHitCounter = 1
-                        iFeedStartDate = sInputLineParts(2) & " " & sInputLineParts(3)
+                        sFeedStartDate = sInputLineParts(2) & " " & sInputLineParts(3)
                         sFeedURL = sInputLineParts(1)
                     End If
                 End If
                 sInputLine = srItemList.ReadLine
             End While
             ' Writes the last run, which the loop never reaches; with no item lines this writes " 0 ".
-            swFeedInfo.WriteLine(sFeedURL & " " & iItemHitCounter.ToString & " " & iFeedStartDate)
+            swFeedInfo.WriteLine(sFeedURL & " " & iItemHitCounter.ToString & " " & sFeedStartDate)
         Finally
             srItemList.Close()
             swItemInfo.Close()
