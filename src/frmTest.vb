@@ -27,42 +27,42 @@ Friend Class frmTest
 
     'FORUM
     Private Sub cmdTestIndex_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdTestIndex.Click
-        Dim lgTestSearchWordID As Integer
-        Dim lgMinId As Integer, lgMaxId As Integer
-        Dim igForumPostIds() As Integer
-        Dim lgForumPostCount As Integer, lgStart As Integer
+        Dim iTestSearchWordID As Integer
+        Dim iMinId As Integer, iMaxId As Integer
+        Dim iForumPostIds() As Integer
+        Dim iForumPostCount As Integer, iStart As Integer
 
         Me.Cursor = Cursors.WaitCursor
         ' Lets the wait cursor paint before the long loop starts.
         System.Windows.Forms.Application.DoEvents()
 
         Text1.Text = ""
-        lgMinId = Val(txtMin.Text)
-        lgMaxId = Val(txtMax.Text)
+        iMinId = Val(txtMin.Text)
+        iMaxId = Val(txtMax.Text)
 
         ' Both ends are included, so 1108 to 1111 tests four IDs. If the minimum is above the
         ' maximum, nothing runs.
-        For lgTestSearchWordID = lgMinId To lgMaxId
+        For iTestSearchWordID = iMinId To iMaxId
             ' Reset before each call so the zero check below applies to this ID alone.
-            lgForumPostCount = 0
+            iForumPostCount = 0
 
-            Call GetArrayOfRSSItemsContainingWord(lgTestSearchWordID, igForumPostIds, lgForumPostCount, lgStart)
+            Call GetArrayOfRSSItemsContainingWord(iTestSearchWordID, iForumPostIds, iForumPostCount, iStart)
 
-            If lgForumPostCount = 0 Then
-                Me.Text = Format(lgForumPostCount) & " matches found! (ID=" & Format(lgTestSearchWordID) & ")"
+            If iForumPostCount = 0 Then
+                Me.Text = Format(iForumPostCount) & " matches found! (ID=" & Format(iTestSearchWordID) & ")"
                 System.Windows.Forms.Application.DoEvents()
                 ' IDs with no matches are always listed, whether or not the box is checked.
-                Text1.Text = Text1.Text & " Err" & Str(lgTestSearchWordID)
+                Text1.Text = Text1.Text & " Err" & Str(iTestSearchWordID)
             Else
-                If chkShowAllResults.Checked = True Then Text1.Text = Text1.Text & "WordID: " & Str(lgTestSearchWordID) & " matches:" & Str(lgForumPostCount) & vbCrLf
+                If chkShowAllResults.Checked = True Then Text1.Text = Text1.Text & "WordID: " & Str(iTestSearchWordID) & " matches:" & Str(iForumPostCount) & vbCrLf
             End If
             System.Windows.Forms.Application.DoEvents()
             ' The title shows progress once every 100 IDs.
-            If lgTestSearchWordID Mod 100 = 0 Then
-                Me.Text = Str(lgTestSearchWordID)
+            If iTestSearchWordID Mod 100 = 0 Then
+                Me.Text = Str(iTestSearchWordID)
             End If
 
-        Next lgTestSearchWordID
+        Next iTestSearchWordID
         Me.Cursor = Windows.Forms.Cursors.Default
     End Sub
 
