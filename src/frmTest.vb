@@ -73,7 +73,7 @@ Friend Class frmTest
         Dim iFirstCount As Integer
         Dim iSecondCount As Integer
         Dim i As Integer
-        Dim sgMsg As String
+        Dim sMsg As String
         iFirstCount = 7
         iSecondCount = 6
 
@@ -94,21 +94,21 @@ Friend Class frmTest
         iSecondArray(6) = 11
 
         For i = 1 To iFirstCount
-            sgMsg = sgMsg & Str(iFirstArray(i))
+            sMsg = sMsg & Str(iFirstArray(i))
         Next i
-        sgMsg = sgMsg & vbCrLf
+        sMsg = sMsg & vbCrLf
         For i = 1 To iSecondCount
-            sgMsg = sgMsg & Str(iSecondArray(i))
+            sMsg = sMsg & Str(iSecondArray(i))
         Next i
 
         Call AddSecondOrderedArrayToFirstOrderedArrayInOrderIgnoreDuplicates(iFirstArray, iFirstCount, iSecondArray, iSecondCount)
 
-        sgMsg = sgMsg & vbCrLf & vbCrLf
+        sMsg = sMsg & vbCrLf & vbCrLf
 
         For i = 1 To iFirstCount
-            sgMsg = sgMsg & Str(iFirstArray(i))
+            sMsg = sMsg & Str(iFirstArray(i))
         Next i
-        MsgBox(sgMsg)
+        MsgBox(sMsg)
     End Sub
 
     Private Sub cmdShowBinaryFileContents_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdShowBinaryFileContents.Click
