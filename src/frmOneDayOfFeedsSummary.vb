@@ -109,17 +109,17 @@ Friend Class frmOneDayOfFeedsSummary
         ' Row 0 holds the column header, so SelectedIndex equals the 1-based item number plus the
         ' offset. For example, with 1500 items and only the last 1000 shown, the offset is 500 and
         ' row 1 maps to item 501.
-        Dim objectIDdisplayed As Integer = lstFeedItems.SelectedIndex + igDisplayedFeedItemListOffset
+        Dim iDisplayedItem As Integer = lstFeedItems.SelectedIndex + igDisplayedFeedItemListOffset
         'show text in text box
-        txtFeedItem.Text = sgFeedItemText(objectIDdisplayed)
-        txtItemHTML.Text = s_GetFeedItem(sgRSSDataFolder & sgActiveProject & "time series\" & sgOrderedTimeSeriesFileName(igSelectedTimeSeries) & ".xml", objectIDdisplayed)
+        txtFeedItem.Text = sgFeedItemText(iDisplayedItem)
+        txtItemHTML.Text = s_GetFeedItem(sgRSSDataFolder & sgActiveProject & "time series\" & sgOrderedTimeSeriesFileName(igSelectedTimeSeries) & ".xml", iDisplayedItem)
 
         Dim wordcount As Integer
         Dim wordarray() As Integer
         Dim xmlfilename As String
         'get the saved feed item
         xmlfilename = sgRSSDataFolder & sgActiveProject & "daily index\" & sgOrderedTimeSeriesFileName(igSelectedTimeSeries) & "\raw"
-        Call LoadYValuesFromBinaryFilesInPages(xmlfilename, wordarray, wordcount, i, 3, igFeedItemID(objectIDdisplayed), 0, 0)
+        Call LoadYValuesFromBinaryFilesInPages(xmlfilename, wordarray, wordcount, i, 3, igFeedItemID(iDisplayedItem), 0, 0)
         txtSavedFeed.Text = s_ConvertArrayToStringUsingVocabulary(wordarray, 1, wordcount, 1000, 0, 0)
 
         If txtSavedFeed.Text = "" Then txtSavedFeed.Text = "Item empty or not available yet"
