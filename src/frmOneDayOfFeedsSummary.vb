@@ -116,10 +116,10 @@ Friend Class frmOneDayOfFeedsSummary
 
         Dim wordcount As Integer
         Dim wordarray() As Integer
-        Dim xmlfilename As String
+        Dim sBaseFileNameAndPath As String
         'get the saved feed item
-        xmlfilename = sgRSSDataFolder & sgActiveProject & "daily index\" & sgOrderedTimeSeriesFileName(igSelectedTimeSeries) & "\raw"
-        Call LoadYValuesFromBinaryFilesInPages(xmlfilename, wordarray, wordcount, i, 3, igFeedItemID(iDisplayedItem), 0, 0)
+        sBaseFileNameAndPath = sgRSSDataFolder & sgActiveProject & "daily index\" & sgOrderedTimeSeriesFileName(igSelectedTimeSeries) & "\raw"
+        Call LoadYValuesFromBinaryFilesInPages(sBaseFileNameAndPath, wordarray, wordcount, i, 3, igFeedItemID(iDisplayedItem), 0, 0)
         txtSavedFeed.Text = s_ConvertArrayToStringUsingVocabulary(wordarray, 1, wordcount, 1000, 0, 0)
 
         If txtSavedFeed.Text = "" Then txtSavedFeed.Text = "Item empty or not available yet"
