@@ -135,12 +135,12 @@ Friend Class frmOneDayOfFeedsSummary
     End Sub
 
     ''' <summary>
-    ''' Renumbers the itemstart markers in every ordered time series file. linecount is never reset,
+    ''' Renumbers the itemstart markers in every ordered time series file. iItemNumber is never reset,
     ''' so numbering runs on across all files.
     ''' </summary>
     Public Sub InsertConsecutiveFeedNumbers()
 
-        Dim linecount As Integer
+        Dim iItemNumber As Integer
 
         On Error GoTo ErrorHandler
 
@@ -159,10 +159,10 @@ Friend Class frmOneDayOfFeedsSummary
                 currentline = LineInput(1)
 
                 If InStr(currentline, "<!--itemstart ") > 0 Then
-                    linecount = linecount + 1
+                    iItemNumber = iItemNumber + 1
                     ' Str adds a leading space before the number. Everything after the first 13
                     ' characters is kept, so the marker is expected at the start of the line.
-                    PrintLine(2, "<!--itemstart" & Str(linecount) & Mid(currentline, 14))
+                    PrintLine(2, "<!--itemstart" & Str(iItemNumber) & Mid(currentline, 14))
                 Else
                     PrintLine(2, currentline)
                 End If
