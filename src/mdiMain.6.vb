@@ -424,7 +424,7 @@ Partial Friend Class mdiMain
     Private Sub CountItemsPerFeedPerDay(ByVal sMatchText As String, ByVal bReportZeros As Boolean, ByVal sOutputFileName As String)
         'Counts the number of items by each feed ID per day in the time series files.
         'Helper proc for mnuCountItemsPerFeedPerDay_Click
-        Dim iItemID As Integer, iOF, iFeed As Integer
+        Dim iItemID As Integer, iOrderedFile, iFeed As Integer
         ' These arrays are indexed by feed ID from 1 to igFeedCount. Index 0 is unused.
         Dim iCounts(igFeedCount) As Integer
         Dim bSelectedFeeds(igFeedCount) As Boolean
@@ -447,18 +447,18 @@ Partial Friend Class mdiMain
 
         swrResults = New System.IO.StreamWriter(sOutputFileName)
 
-        For iOF = 1 To igOrderedTimeSeriesFileCount
-            ' igOrderedTimeSeriesLastItemTodayID holds cumulative last item IDs, so file iOF
+        For iOrderedFile = 1 To igOrderedTimeSeriesFileCount
+            ' igOrderedTimeSeriesLastItemTodayID holds cumulative last item IDs, so file iOrderedFile
             ' covers the items just after the previous file's last ID. With last IDs 0, 50 and
             ' 120, file 2 covers items 51 to 120.
-            For iItemID = igOrderedTimeSeriesLastItemTodayID(iOF - 1) + 1 To igOrderedTimeSeriesLastItemTodayID(iOF)
+            For iItemID = igOrderedTimeSeriesLastItemTodayID(iOrderedFile - 1) + 1 To igOrderedTimeSeriesLastItemTodayID(iOrderedFile)
                 iCounts(igFeedOfItem(iItemID)) += 1
             Next
 
             For iFeed = 1 To igFeedCount
                 If bSelectedFeeds(iFeed) Then
                     If bReportZeros OrElse iCounts(iFeed) > 0 Then
-                        swrResults.WriteLine(iFeed & vbTab & sgOrderedTimeSeriesFileName(iOF) & vbTab & iCounts(iFeed))
+                        swrResults.WriteLine(iFeed & vbTab & sgOrderedTimeSeriesFileName(iOrderedFile) & vbTab & iCounts(iFeed))
                     End If
                 End If
                 ' Counts are reset for every feed, selected or not, so totals never carry over
