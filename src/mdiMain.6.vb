@@ -106,7 +106,7 @@ Partial Friend Class mdiMain
 
     End Sub
     Public Function i_SaveVocabMatchingSearch(ByVal sSearch As String, ByVal sSaveFile As String) As Integer
-        Dim iw, il As Integer, iCount As Integer
+        Dim iWord, iSearchLength As Integer, iCount As Integer
         Dim swrSaveData As System.IO.StreamWriter
 
         Try
@@ -117,14 +117,14 @@ Partial Friend Class mdiMain
             Return 0
         End Try
 
-        il = sSearch.Length
+        iSearchLength = sSearch.Length
         ' The vocabulary is 1-based, running from 1 to igVocabTotalWords.
-        For iw = 1 To igVocabTotalWords
+        For iWord = 1 To igVocabTotalWords
             ' The length check stops Substring from throwing on words shorter than the prefix.
             ' Matching is case-sensitive, so "a@" matches "a@bc" but not "A@bc" or "a".
-            If il <= sgVocab(iw).Length Then
-                If sgVocab(iw).Substring(0, il) = sSearch Then
-                    swrSaveData.WriteLine(sgVocab(iw) & vbTab & igVocabCount(iw))
+            If iSearchLength <= sgVocab(iWord).Length Then
+                If sgVocab(iWord).Substring(0, iSearchLength) = sSearch Then
+                    swrSaveData.WriteLine(sgVocab(iWord) & vbTab & igVocabCount(iWord))
                     iCount += 1
                 End If
             End If
