@@ -322,7 +322,7 @@ Partial Friend Class mdiMain
     Private Sub mnuTestPageFileLoading_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuTestPageFileLoading.Click
         Dim sOrigFilter As String
         Dim pf As PagedFile
-        Dim srdSaveData As IO.StreamWriter
+        Dim swrSaveData As IO.StreamWriter
 
         sOrigFilter = ofdOpenFile.Filter
         ofdOpenFile.Title = "Select a binary paged file"
@@ -332,9 +332,9 @@ Partial Friend Class mdiMain
             pf = New PagedFile
             pf.b_LoadAllPageFileData(ofdOpenFile.FileName, True)
             ' Output goes to the reports folder, and any earlier file there is overwritten.
-            srdSaveData = New System.IO.StreamWriter(sgReportsFolder & "\del page file.txt", False)
-            pf.PrintPages(srdSaveData)
-            srdSaveData.Close()
+            swrSaveData = New System.IO.StreamWriter(sgReportsFolder & "\del page file.txt", False)
+            pf.PrintPages(swrSaveData)
+            swrSaveData.Close()
             ofdOpenFile.Filter = sOrigFilter
         End If
     End Sub
