@@ -164,10 +164,10 @@ Partial Friend Class mdiMain
     Public Sub RenumberFeedIDsConsecutivePerFile(ByVal sFolder As String)
         Dim sFiles() As String, sFile As String
         Dim iMaxFeedID As Integer
-        Dim sbOriginalFeedIDs(), sbNewFeedIDs() As Integer
-        Dim sbPosOfSBFeedIDs() As Integer
+        Dim iOriginalFeedIDs(), iFeedIDLessPtr() As Integer
+        Dim iFeedIDMorePtr() As Integer
         Dim iFeedIDCount, iMaxFeedIDCount As Integer
-        Dim iSBFeedID, iNewID As Integer
+        Dim iNewFeedID, iNewID As Integer
         Dim sFeedLine, sFeedURL As String
         Dim srdOriginal As System.IO.StreamReader
         Dim swrNew As System.IO.StreamWriter
@@ -175,9 +175,9 @@ Partial Friend Class mdiMain
         Dim iLanguage, iCountry, iByteLength As Integer
 
         iMaxFeedIDCount = 20000
-        ReDim sbOriginalFeedIDs(iMaxFeedIDCount)
-        ReDim sbNewFeedIDs(iMaxFeedIDCount)
-        ReDim sbPosOfSBFeedIDs(iMaxFeedIDCount)
+        ReDim iOriginalFeedIDs(iMaxFeedIDCount)
+        ReDim iFeedIDLessPtr(iMaxFeedIDCount)
+        ReDim iFeedIDMorePtr(iMaxFeedIDCount)
 
         sFiles = System.IO.Directory.GetFiles(sFolder, "*.xml")
 
@@ -215,15 +215,15 @@ Partial Friend Class mdiMain
                     ' 80000.
                     If iFeedIDCount = iMaxFeedIDCount Then
                         iMaxFeedIDCount *= 2
-                        ReDim Preserve sbOriginalFeedIDs(iMaxFeedIDCount)
-                        ReDim Preserve sbNewFeedIDs(iMaxFeedIDCount)
-                        ReDim Preserve sbPosOfSBFeedIDs(iMaxFeedIDCount)
+                        ReDim Preserve iOriginalFeedIDs(iMaxFeedIDCount)
+                        ReDim Preserve iFeedIDLessPtr(iMaxFeedIDCount)
+                        ReDim Preserve iFeedIDMorePtr(iMaxFeedIDCount)
                     End If
 
                     ' The value parsed into iCountry is replaced by a number that is consecutive
                     ' within this file, and that number is written into the rebuilt heading.
-                    iSBFeedID = i_GetTriePositionForInteger(iCountry, sbOriginalFeedIDs, sbNewFeedIDs, sbPosOfSBFeedIDs, iFeedIDCount, 0)
-                    WriteDataToFeedItemHeading(swrNew, dPostDate, iLanguage, iSBFeedID, iByteLength, sFeedURL)
+                    iNewFeedID = i_GetTriePositionForInteger(iCountry, iOriginalFeedIDs, iFeedIDLessPtr, iFeedIDMorePtr, iFeedIDCount, 0)
+                    WriteDataToFeedItemHeading(swrNew, dPostDate, iLanguage, iNewFeedID, iByteLength, sFeedURL)
                 Else
                     swrNew.WriteLine(sFeedLine)
                 End If
@@ -237,7 +237,7 @@ Partial Friend Class mdiMain
                 ' Each line holds a new ID and the original value stored at that index, so the
                 ' rewritten IDs can be traced back.
                 For iNewID = 1 To iFeedIDCount
-                    swrNew.WriteLine(iNewID & vbTab & sbOriginalFeedIDs(iNewID))
+                    swrNew.WriteLine(iNewID & vbTab & iOriginalFeedIDs(iNewID))
                 Next
                 swrNew.Close()
             Catch exErr As Exception
