@@ -40,15 +40,8 @@ Partial Friend Class mdiMain
     End Sub
 
     Private Sub mdiMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim bDebugging, bGeneratingEmails, bRemoveOldFeedsAndClassifications, bAdvancedOptions, bAggregate As Boolean
-
         mnuSetMaxDaysBeforeAndAfterTodayToCollect.Text = "Alter max days before (" & igDaysBeforeFeedToCollect.ToString & ") and after (" & igDaysAfterFeedToCollect.ToString & ") today to collect/index"
 
-        bDebugging = False
-        bGeneratingEmails = False
-        bRemoveOldFeedsAndClassifications = False
-        bAdvancedOptions = False
-        bAggregate = True
         mnuAggregate.Visible = False
         mnuTest.Visible = False
         mnuSaveRssIndex.Visible = False
