@@ -182,7 +182,7 @@ Partial Friend Class mdiMain
         Dim bGotURL As Boolean = False
         Dim iPauseLength As Integer = 60 'seconds to pause at google when 503 quota hit
         Dim i_503Call As Integer
-        Dim sTime As Date = Now()
+        Dim dStartTime As Date = Now()
 
         httpClass.bgCheckHeaderBeforeDownloading = False
         ' sgHTML is cleared so that an empty response is not confused with the page from an
@@ -199,7 +199,7 @@ Partial Friend Class mdiMain
             If httpClass.sgHTML.IndexOf("<title>503 Over Quota</title>") < 0 Then bGotURL = True
             i_503Call += 1
             If Not bGotURL Then
-                frmForm.Text = "Pause " & i_503Call & " due to 503 over quota from " & Format(sTime, "General Date")
+                frmForm.Text = "Pause " & i_503Call & " due to 503 over quota from " & Format(dStartTime, "General Date")
                 Application.DoEvents()
                 Threading.Thread.Sleep(iPauseLength * 1000)
             End If
