@@ -220,11 +220,6 @@ Partial Friend Class mdiMain
     End Function
     Public Function s_GetLongURL(ByVal sURL As String, ByRef frmForm As System.Windows.Forms.Form, Optional ByVal iTimeoutSecs As Integer = 30) As String
 
-        Dim bGotURL As Boolean = False
-        Dim iPauseLength As Integer = 60 'seconds to pause at google when 503 quota hit
-
-        Dim sTime As Date = Now()
-
         httpClass.bgCheckHeaderBeforeDownloading = False
         httpClass.sgHTML = "" 'make sure doesn't think already done and just reads the web page
 
@@ -243,11 +238,6 @@ Partial Friend Class mdiMain
 
     End Function
     Public Function s_GetUnshortURL(ByVal sURL As String, ByRef frmForm As System.Windows.Forms.Form, Optional ByVal iTimeoutSecs As Integer = 30) As String
-
-        Dim bGotURL As Boolean = False
-        Dim iPauseLength As Integer = 60 'seconds to pause at google when 503 quota hit
-
-        Dim sTime As Date = Now()
 
         httpClass.bgCheckHeaderBeforeDownloading = False
         httpClass.sgHTML = "" 'make sure doesn't think already done and just reads the web page
