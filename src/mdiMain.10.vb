@@ -103,30 +103,30 @@ Partial Friend Class mdiMain
 
     End Sub
     Private Function s_ConvertShortURL(ByRef sShortURL As String, ByVal iMillisecondsDelay As Integer, ByVal iService As Integer) As String
-        Static gi_TRIE_INITIAL_CAPACITY As Integer = 100000
-        Static igTrieNexts(gi_TRIE_INITIAL_CAPACITY) As Integer
-        Static igTrieSiblings(gi_TRIE_INITIAL_CAPACITY) As Integer
-        Static igTrieLastNode As Integer
-        Static sgTrieKeysReversed(gi_TRIE_INITIAL_CAPACITY) As String 'The Trie stores the keys in reverse as Forward order is not supported
-        Static sgTrieCalcValues(gi_TRIE_INITIAL_CAPACITY) As String
+        Static iTrieCapacity As Integer = 100000
+        Static iTrieNexts(iTrieCapacity) As Integer
+        Static iTrieSiblings(iTrieCapacity) As Integer
+        Static iTrieLastNode As Integer
+        Static sTrieKeysReversed(iTrieCapacity) As String 'The Trie stores the keys in reverse as Forward order is not supported
+        Static sTrieCalcValues(iTrieCapacity) As String
 
         Dim iTriePosition As Integer
         Dim sTemp As String
         ' Growth happens before the lookup, so the lookup always has room to add a node. 100000
         ' becomes 200000, and all four arrays must stay the same size.
-        If igTrieLastNode = gi_TRIE_INITIAL_CAPACITY Then
-            gi_TRIE_INITIAL_CAPACITY = gi_TRIE_INITIAL_CAPACITY * 2
-            ReDim Preserve sgTrieKeysReversed(gi_TRIE_INITIAL_CAPACITY)
-            ReDim Preserve sgTrieCalcValues(gi_TRIE_INITIAL_CAPACITY)
-            ReDim Preserve igTrieNexts(gi_TRIE_INITIAL_CAPACITY)
-            ReDim Preserve igTrieSiblings(gi_TRIE_INITIAL_CAPACITY)
+        If iTrieLastNode = iTrieCapacity Then
+            iTrieCapacity = iTrieCapacity * 2
+            ReDim Preserve sTrieKeysReversed(iTrieCapacity)
+            ReDim Preserve sTrieCalcValues(iTrieCapacity)
+            ReDim Preserve iTrieNexts(iTrieCapacity)
+            ReDim Preserve iTrieSiblings(iTrieCapacity)
 
         End If
-        iTriePosition = i_GetTriePositionForString(sShortURL, sgTrieKeysReversed, igTrieNexts, igTrieSiblings, igTrieLastNode, False)
+        iTriePosition = i_GetTriePositionForString(sShortURL, sTrieKeysReversed, iTrieNexts, iTrieSiblings, iTrieLastNode, False)
         ' Any node other than the newest counts as already resolved, even when its stored value is
         ' empty. Only a key just added to the trie leads to a web lookup.
-        If sgTrieCalcValues(iTriePosition) <> "" Or iTriePosition < igTrieLastNode Then
-            Return sgTrieCalcValues(iTriePosition)
+        If sTrieCalcValues(iTriePosition) <> "" Or iTriePosition < iTrieLastNode Then
+            Return sTrieCalcValues(iTriePosition)
         Else
             ' The pause is taken only before an uncached lookup. It spaces out requests to the
             ' expansion service, and DoEvents keeps the form responsive.
@@ -147,7 +147,7 @@ Partial Friend Class mdiMain
                 Case 3
                     sTemp = s_GetUnshortURL(sShortURL, Me)
             End Select
-            sgTrieCalcValues(iTriePosition) = sTemp
+            sTrieCalcValues(iTriePosition) = sTemp
             Return sTemp
         End If
 
