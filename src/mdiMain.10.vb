@@ -493,15 +493,15 @@ Partial Friend Class mdiMain
     End Sub
 
     Private Sub mnuListTimesDatesUsed_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuListTimesDatesUsed.Click
-        Dim sl As String
-        Dim s As Integer
+        Dim sList As String
+        Dim iTimeSeries As Integer
         ' Entry 1 is always listed, even when the count is zero. The output has the form "1:name;
         ' 2:name".
-        sl = "1:" & sgOrderedTimeSeriesFileName(1)
-        For s = 2 To igOrderedTimeSeriesFileCount
-            sl = sl & "; " & s & ":" & sgOrderedTimeSeriesFileName(s)
-        Next s
-        MsgBox(sl, , "Times/dates in time series. [Enter to close this dialog box]")
+        sList = "1:" & sgOrderedTimeSeriesFileName(1)
+        For iTimeSeries = 2 To igOrderedTimeSeriesFileCount
+            sList = sList & "; " & iTimeSeries & ":" & sgOrderedTimeSeriesFileName(iTimeSeries)
+        Next iTimeSeries
+        MsgBox(sList, , "Times/dates in time series. [Enter to close this dialog box]")
     End Sub
 
     Private Sub mnuListTweetsFromOneTweeter_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuListTweetsFromOneTweeter.Click
