@@ -575,14 +575,14 @@ Partial Friend Class mdiMain
     Public Sub ConvertToTFIDF(ByRef fLabelTermVector(,) As Double, ByVal iFirstLabel As Integer, ByVal iLastlabel As Integer, ByVal iFirstTerm As Integer, ByVal iLastTerm As Integer)
 
         Dim i, j As Integer
-        Dim fTotalLabels As Integer
+        Dim iTotalLabels As Integer
         Dim iLabelOccurrencesOfTerm As Integer
         Dim fMaxTermFreq As Double
         Dim fIDF As Double
         Dim bTDF_IDF As Boolean = True 'or just NTDF as in Rose and Kitchin
 
         ' Number of labels in the range. For example, labels 1 to 4 give 4.
-        fTotalLabels = iLastlabel - iFirstLabel + 1
+        iTotalLabels = iLastlabel - iFirstLabel + 1
         'need to delete common words such as THE first
 
         For j = iFirstTerm To iLastTerm
@@ -594,7 +594,7 @@ Partial Friend Class mdiMain
             Next
             ' A term found in every label would get IDF ln(1) = 0, so it is zeroed here before
             ' normalising.
-            If fTotalLabels = iLabelOccurrencesOfTerm Then
+            If iTotalLabels = iLabelOccurrencesOfTerm Then
                 'delete this word
                 For i = iFirstLabel To iLastlabel
                     If fLabelTermVector(i, j) > 0.0# Then
@@ -639,11 +639,11 @@ Partial Friend Class mdiMain
                     iLabelOccurrencesOfTerm += 1
                 End If
             Next
-            If iLabelOccurrencesOfTerm > 0 AndAlso iLabelOccurrencesOfTerm < fTotalLabels Then
+            If iLabelOccurrencesOfTerm > 0 AndAlso iLabelOccurrencesOfTerm < iTotalLabels Then
 
                 ' For example, with 4 labels, a term in 1 label is weighted by ln 4 ≈ 1.386, and a
                 ' term in 2 labels by ln 2 ≈ 0.693.
-                fIDF = Math.Log(fTotalLabels / iLabelOccurrencesOfTerm)
+                fIDF = Math.Log(iTotalLabels / iLabelOccurrencesOfTerm)
 
                 For i = iFirstLabel To iLastlabel
                     If fLabelTermVector(i, j) > 0.0# Then
