@@ -579,7 +579,6 @@ Partial Friend Class mdiMain
         Dim iLabelOccurrencesOfTerm As Integer
         Dim fMaxTermFreq As Double
         Dim fIDF As Double
-        Dim bTDF_IDF As Boolean = True 'or just NTDF as in Rose and Kitchin
 
         ' Number of labels in the range. For example, labels 1 to 4 give 4.
         iTotalLabels = iLastlabel - iFirstLabel + 1
