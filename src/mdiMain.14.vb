@@ -743,7 +743,7 @@ Partial Friend Class mdiMain
 
                     ' Opened for appending in UTF-8, so earlier entries in the details file are
                     ' kept.
-                    Dim srWrite As New System.IO.StreamWriter(sUserDetailsFile, True, System.Text.Encoding.UTF8)
+                    Dim swUserDetails As New System.IO.StreamWriter(sUserDetailsFile, True, System.Text.Encoding.UTF8)
                     Dim i As Integer
                     For i = 1 To igFeedCount
                         ' Feeds still without a country are set to "None" in memory, and their
@@ -751,11 +751,11 @@ Partial Friend Class mdiMain
                         If sgFeedCountry(i) = "" Then
                             sgFeedCountry(i) = "None"
                             If i Mod 1000 = 0 Then Debug.WriteLine("Adding to RSSFeedData.txt " & i)
-                            srWrite.WriteLine(sgFeedURL(i) & vbTab)
+                            swUserDetails.WriteLine(sgFeedURL(i) & vbTab)
                         End If
 
                     Next
-                    srWrite.Close()
+                    swUserDetails.Close()
 
 
                 Case Windows.Forms.DialogResult.No
