@@ -57,15 +57,15 @@ Partial Friend Class mdiMain
 
                 ' Every feed still without a country is set to "None" in memory. Its URL is
                 ' appended to the saved file with an empty country field.
-                Dim srOut As New System.IO.StreamWriter(sMozdehUserInfoFile, True, System.Text.Encoding.UTF8)
+                Dim swOut As New System.IO.StreamWriter(sMozdehUserInfoFile, True, System.Text.Encoding.UTF8)
 
                 For i As Integer = 1 To igFeedCount
                     If sgFeedCountry(i) = "" Then
                         sgFeedCountry(i) = "None"
-                        srOut.WriteLine(sgFeedURL(i) & vbTab)
+                        swOut.WriteLine(sgFeedURL(i) & vbTab)
                     End If
                 Next i
-                srOut.Close()
+                swOut.Close()
 
             ElseIf iCheck = MsgBoxResult.No Then
                 'nothing, use the file countries
@@ -89,7 +89,7 @@ Partial Friend Class mdiMain
         System.Windows.Forms.Application.DoEvents()
 
         Dim sr As System.IO.StreamReader = New System.IO.StreamReader(sOldFilename)
-        Dim srOut As IO.StreamWriter = New IO.StreamWriter(sFilename)
+        Dim swOut As IO.StreamWriter = New IO.StreamWriter(sFilename)
 
         Dim sLine As String = sr.ReadLine
         Do Until sLine Is Nothing
@@ -124,22 +124,22 @@ Partial Friend Class mdiMain
                     End If
 
                     If (i > 0 And i <= igFeedCount) Then
-                        srOut.WriteLine(sLine & vbTab & sgFeedCountry(i))
+                        swOut.WriteLine(sLine & vbTab & sgFeedCountry(i))
                     Else
-                        srOut.WriteLine(sLine)
+                        swOut.WriteLine(sLine)
                     End If
                 Catch ex As Exception
                 End Try
 
             Else
-                srOut.WriteLine(sLine)
+                swOut.WriteLine(sLine)
             End If
             sLine = sr.ReadLine
         Loop
 
         sr.Close()
 
-        srOut.Close()
+        swOut.Close()
 
     End Sub
 
@@ -151,7 +151,7 @@ Partial Friend Class mdiMain
         MoveFileToNextFreeFilename(sFilename, sOldFilename)
 
         Dim sr As System.IO.StreamReader = New System.IO.StreamReader(sOldFilename)
-        Dim srOut As IO.StreamWriter = New IO.StreamWriter(sFilename)
+        Dim swOut As IO.StreamWriter = New IO.StreamWriter(sFilename)
 
         Dim sLine As String = sr.ReadLine
         Dim cLines() As String
@@ -165,16 +165,16 @@ Partial Friend Class mdiMain
                 ' SaveRSSIndexWithCountries, the URL is not compared.
                 iFeed = Val(cLines(0))
                 If iFeed > 0 And iFeed <= igFeedCount Then
-                    srOut.WriteLine(sLine & vbTab & sgFeedCountry(iFeed))
+                    swOut.WriteLine(sLine & vbTab & sgFeedCountry(iFeed))
                 Else
-                    srOut.WriteLine(sLine)
+                    swOut.WriteLine(sLine)
                 End If
             ElseIf UBound(cLines) >= 4 Then
                 iFeed = Val(cLines(0))
                 If iFeed > 0 And iFeed <= igFeedCount Then cLines(5) = sgFeedCountry(iFeed)
-                SaveArrayToFile(cLines, srOut)
+                SaveArrayToFile(cLines, swOut)
             Else
-                srOut.WriteLine(sLine)
+                swOut.WriteLine(sLine)
             End If
 
             sLine = sr.ReadLine
@@ -182,7 +182,7 @@ Partial Friend Class mdiMain
 
         sr.Close()
 
-        srOut.Close()
+        swOut.Close()
 
     End Sub
 
@@ -208,17 +208,17 @@ Partial Friend Class mdiMain
         If System.IO.File.Exists(sMozdehUserInfoFile) Then bOpenedOK = True
         'assume that if the file exists it is open
 
-        Dim srOut As New System.IO.StreamWriter(sMozdehUserInfoFile, True, System.Text.Encoding.UTF8)
+        Dim swOut As New System.IO.StreamWriter(sMozdehUserInfoFile, True, System.Text.Encoding.UTF8)
 
         If Not bOpenedOK Then
-            srOut.WriteLine("UserName" & vbTab & "Country" & vbTab & "DisplayName" & vbTab & "Location" & vbTab & "Description")
+            swOut.WriteLine("UserName" & vbTab & "Country" & vbTab & "DisplayName" & vbTab & "Location" & vbTab & "Description")
         End If
 
 
         ' The project file is overwritten, while the shared user file above is appended to.
-        Dim srProjectCountrysOut As New IO.StreamWriter(sProjectUserInfoFile, False, System.Text.Encoding.UTF8)
+        Dim swProjectCountrysOut As New IO.StreamWriter(sProjectUserInfoFile, False, System.Text.Encoding.UTF8)
 
-        b_GetUserCountriesFromTwitter = twitter.b_GetTwitterUserInfoFromUsernameList(iFeedsNeeded, iFeedNeededCount, srOut, srProjectCountrysOut, Me)
+        b_GetUserCountriesFromTwitter = twitter.b_GetTwitterUserInfoFromUsernameList(iFeedsNeeded, iFeedNeededCount, swOut, swProjectCountrysOut, Me)
         ' The project file just written holds each user found with a country column.
         If b_GetUserCountriesFromTwitter Then i_PopulateUserCountriesFromMozdehFileV1(sProjectUserInfoFile, sUsers, iUsersLessPtr, iUsersMorePtr, iUsersId, iUsersCount, Me)
 
