@@ -91,15 +91,13 @@ Friend Class frmIndexingOptions
             ' An empty folder gives UBound of -1, so the count is 0 days.
             iNumberOfDays = UBound(sXMLFiles) + 1
 
-            Dim dFileSize As Long
             Dim fi As System.IO.FileInfo
 
             Dim dTotalFileSize As Double
 
             For i As Integer = 0 To UBound(sXMLFiles)
                 fi = New System.IO.FileInfo(sXMLFiles(i))
-                dFileSize = fi.Length
-                dTotalFileSize += dFileSize
+                dTotalFileSize += fi.Length
             Next i
 
             ' For example, 2,560,000 bytes / 1024 = 2500 KB.
