@@ -497,7 +497,7 @@ Public Class frmSentimentAnalysis
     End Sub
     Private Sub ListAverageSentimentOfAllFeeds(ByRef sFileName As String)
         Dim swOut As System.IO.StreamWriter
-        Dim iFeedID, iRSSItemID, r, iItemID As Integer
+        Dim iFeedID, r As Integer
 
         ' The index loads before the sentiment check, so it loads even when the command then
         ' stops. The output file is created only after the check passes.
@@ -511,7 +511,7 @@ Public Class frmSentimentAnalysis
         swOut = New System.IO.StreamWriter(sFileName)
 
         Dim fAvPosEmo, fAvNegEmo As Single
-        Dim iDiscussedItemTotal, iArticleTotal, iPosEmoTotal, iNegEmoTotal As Integer
+        Dim iArticleTotal, iPosEmoTotal, iNegEmoTotal As Integer
         Dim fAvPosEmoScaled, fAvNegEmoScaled As Single
         Dim iEmoArticleTotal As Integer
         Dim iFirstValueInRange, iLastValueInRange, j As Integer
