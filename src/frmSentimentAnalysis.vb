@@ -497,7 +497,7 @@ Public Class frmSentimentAnalysis
     End Sub
     Private Sub ListAverageSentimentOfAllFeeds(ByRef sFileName As String)
         Dim swOut As System.IO.StreamWriter
-        Dim iFeedID, r As Integer
+        Dim iFeedID, iItemID As Integer
 
         ' The index loads before the sentiment check, so it loads even when the command then
         ' stops. The output file is created only after the check passes.
@@ -539,10 +539,10 @@ Public Class frmSentimentAnalysis
 
             'loop through results and calculate average score
             For j = iFirstValueInRange To iLastValueInRange
-                r = igFeedIndexItemList(j)
-                iPosEmoTotal += igItemPosEmo(r)
-                iNegEmoTotal += igItemNegEmo(r)
-                If igItemPosEmo(r) > 1 OrElse igItemNegEmo(r) > 1 Then
+                iItemID = igFeedIndexItemList(j)
+                iPosEmoTotal += igItemPosEmo(iItemID)
+                iNegEmoTotal += igItemNegEmo(iItemID)
+                If igItemPosEmo(iItemID) > 1 OrElse igItemNegEmo(iItemID) > 1 Then
                     iEmoArticleTotal += 1
                 End If
                 iArticleTotal += 1
