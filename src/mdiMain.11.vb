@@ -145,7 +145,7 @@ Partial Friend Class mdiMain
     Private Sub mnuMakeNetworkOfPostSimilarityBetweenLabels_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuMakeNetworkOfPostSimilarityBetweenLabels.Click
         'Make a network of the similarity of polarity within labels
         'Use a low similarity threshold of 0.01. So if you increase it in Mozdeh you get fewer edges.
-        Dim sTermList As String, sTerms() As String, iTerms As Integer
+        Dim sTermList As String, sTerms() As String
         'Start with getting a list of terms from the user
         Dim sMessage As String = "Enter a space or comma-separated list of terms to make the network from, or leave blank to use all terms."
         sMessage = sMessage & vbCrLf & "Similarity between labels will be based on the cosine similarity between labels on the basis of the number of posts for each label that contain the listed terms."
@@ -219,7 +219,7 @@ Partial Friend Class mdiMain
             GetTrieOfLabelsInProjectAndFrequencies(sTempLabels, iTempLabelCount, iTempLabelIndex, iTempLabelFrequency, iTempLabels)
 
             ' These arrays are indexed 1 to iTempLabels. Index 0 is allocated but never used.
-            Dim iRank(iTempLabels) As Integer, sRankedLabels(iTempLabels) As String, bLabelAllocated(iTempLabels) As Boolean
+            Dim iRank(iTempLabels) As Integer, sRankedLabels(iTempLabels) As String
             For iLabels = 1 To iTempLabels
                 iRank(iLabels) = iLabels
             Next
