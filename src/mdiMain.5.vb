@@ -397,7 +397,6 @@ CreateFolder:
 
         Dim sDir As String
         Dim i As Integer
-        Dim iStartOfFeedId As Integer
         Dim iEndOfFeedId As Integer
         Dim bEndOfFeed As Boolean
         Dim iFeedID As Integer
