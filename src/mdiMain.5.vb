@@ -392,7 +392,7 @@ CreateFolder:
     Public Sub mnuWordSearchAndTimeSeries_Popup(eventSender As Object, eventArgs As EventArgs) Handles mnuWordSearchAndTimeSeries.Popup
         mnuWordSearchAndTimeSeries_Click(eventSender, eventArgs)
     End Sub
-    Sub ListFirstIDinEachFeed_delete(ByRef bUsePlainTextFolder As Integer)
+    Sub ListFirstIDinEachFeed_delete(ByRef iUsePlainTextFolder As Integer)
         On Error GoTo ListFirstIDinEachFeed
 
         Dim sDir As String
@@ -404,7 +404,7 @@ CreateFolder:
         Dim sOutputFile As String
         Cursor = Cursors.WaitCursor
 
-        If bUsePlainTextFolder Then
+        If iUsePlainTextFolder Then
             sDir = sgRSSDataFolder & sgActiveProject & "time series plain text\"
             sOutputFile = sgRSSDataFolder & sgActiveProject & "FirstFeedIDsPlainText.txt"
         Else
@@ -412,7 +412,7 @@ CreateFolder:
             sOutputFile = sgRSSDataFolder & sgActiveProject & "FirstFeedIDs.txt"
         End If
 
-        LoadTimeSeriesFileListIntoGlobalVariables(Not bUsePlainTextFolder)
+        LoadTimeSeriesFileListIntoGlobalVariables(Not iUsePlainTextFolder)
 
         ' File number 2 holds the output for the whole loop. File number 1 is reopened for each
         ' time series file.
