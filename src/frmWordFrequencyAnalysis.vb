@@ -398,7 +398,6 @@ Public Class frmWordFrequencyAnalysis
         'chi-square used to balance out low frequency words
 
         'put chi-square scores for each term into array
-        Dim bUseSmoothing As Boolean = False
         Dim dExpectALL_A, dExpectALL_B, dExpectNOTALL_A, dExpectNOTALL_B As Double
         Dim hits_one_One, hits_noALL_One, hits_All_two, hits_noALL_Two, hits_all, hits_noAll As Double
         Dim non_hits_all_One, non_hits_all_Two, non_hits_all As Double
