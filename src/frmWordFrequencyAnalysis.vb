@@ -80,7 +80,7 @@ Public Class frmWordFrequencyAnalysis
         'loads vocabulary word frequencies from saved file
         Dim rsReadStream As System.IO.StreamReader
         Dim sLine As String
-        Dim aArray() As String
+        Dim sFields() As String
         Dim iDimensionBasedOnFileLength As Integer
 
         'returns false if file doesn't exist so that search is made
@@ -93,14 +93,14 @@ Public Class frmWordFrequencyAnalysis
         Do While Not sLine Is Nothing
 
             If Not sLine = "" Then
-                aArray = Split(sLine, vbTab)
+                sFields = Split(sLine, vbTab)
 
-                If Not UBound(aArray) < 2 Then
+                If Not UBound(sFields) < 2 Then
                     iDimensionBasedOnFileLength = iDimensionBasedOnFileLength + 1
                     ' Word numbers start at 1 and follow file line order. Lines with fewer than
                     ' three tab fields are skipped without using a number, and Val turns a
                     ' non-numeric count into 0.
-                    iVocabItemCount(iDimensionBasedOnFileLength) = Val(aArray(2))
+                    iVocabItemCount(iDimensionBasedOnFileLength) = Val(sFields(2))
                 End If
 
             End If
