@@ -81,7 +81,7 @@ Public Class frmWordFrequencyAnalysis
         Dim rsReadStream As System.IO.StreamReader
         Dim sLine As String
         Dim sFields() As String
-        Dim iDimensionBasedOnFileLength As Integer
+        Dim iWordNumber As Integer
 
         'returns false if file doesn't exist so that search is made
         If Not System.IO.File.Exists(sVocabFileName) Then Return False
@@ -96,11 +96,11 @@ Public Class frmWordFrequencyAnalysis
                 sFields = Split(sLine, vbTab)
 
                 If Not UBound(sFields) < 2 Then
-                    iDimensionBasedOnFileLength = iDimensionBasedOnFileLength + 1
+                    iWordNumber = iWordNumber + 1
                     ' Word numbers start at 1 and follow file line order. Lines with fewer than
                     ' three tab fields are skipped without using a number, and Val turns a
                     ' non-numeric count into 0.
-                    iVocabItemCount(iDimensionBasedOnFileLength) = Val(sFields(2))
+                    iVocabItemCount(iWordNumber) = Val(sFields(2))
                 End If
 
             End If
