@@ -267,7 +267,7 @@ Partial Friend Class frmWizard
         iPostDateFieldNum = 1
         iLabelFieldNum = 2
         iLikeCountFieldNum = 4
-        sTextFieldNum = CStr(5)
+        sTextFieldNum = "5"
 
         'get a list of subreddits, empty returns an empty group, i.e., all subreddits
         sContainsText = InputBox("Enter comma-separated list of subreddits that the comments must be from, or blank to get all subreddits", , "")
@@ -387,7 +387,7 @@ Partial Friend Class frmWizard
         Dim iPostDateFieldNum As Integer = 1
         Dim iLabelFieldNum As Integer = 2
         Dim iLikeCountFieldNum As Integer = 4
-        Dim sTextFieldNum As String = CStr(5)
+        Dim sTextFieldNum As String = "5"
 
         'get a list of subreddits, empty returns an empty group, i.e., all subreddits
         Dim sContainsText As String = InputBox("Enter comma-separated list of subreddits that the comments must be from, or blank to get all subreddits", , "").ToLower
