@@ -12,7 +12,7 @@ Partial Friend Class frmWizard
         Dim bPunctuationBoundariesForSentences As Boolean
         Dim bPunctuationBoundariesForPhrases As Boolean
         Dim sFileColumns As String
-        Dim igColCount As Integer
+        Dim iColCount As Integer
         Dim iLabelFieldNum As Integer
         Dim iUsernameInOwnColumnFieldNum As Integer
         Dim iPostDateFieldNum As Integer
@@ -66,7 +66,7 @@ Partial Friend Class frmWizard
         ' column count stays 0.
         For Each sFilepath As String In Directory.GetFiles(sSelectedFolder, "*.txt")
             If sFilepath = "" Then Continue For
-            sFileColumns = TextProcessing.s_ListColumnHeaders(sFilepath, igColCount, 20)
+            sFileColumns = TextProcessing.s_ListColumnHeaders(sFilepath, iColCount, 20)
             Exit For
         Next
 
@@ -74,7 +74,7 @@ Partial Friend Class frmWizard
         With frmOptions
             .Text &= " " & fbdFolderBrowser.SelectedPath
             .lblFileColumnsInfo.Text = sFileColumns
-            .igColCount = igColCount
+            .igColCount = iColCount
             .ShowDialog()
             GetInfoFromConversionOptions(frmOptions, iLabelFieldNum, iUsernameInOwnColumnFieldNum, iPostDateFieldNum,
                                     iPostTextFieldNum, iTweeterIDFieldNum, iFavesCountFieldNum, iRetweetCountFieldNum,
