@@ -256,7 +256,7 @@ Partial Friend Class frmWizard
         Dim iFirstYear, iLastYear, iExtraInfoCol1, iExtraInfoCol2 As Integer
         Dim bFilterTweetsWithDifferentLabel As Boolean
         Dim sFilterByThisLabel, sFilterByThisTweeter As String
-        Dim dgStartDate, dgEndDate As Date
+        Dim dStartDate, dEndDate As Date
 
         Try
             ' A failure presetting the starting folder is ignored, so the dialog still opens.
@@ -310,7 +310,7 @@ Partial Friend Class frmWizard
         twitterMonitor.ConvertTwitterOrTumblrOrYouTubeOrNetvizzFilesToMozdehFormatUTF8(sFolderWithCSVfiles, sFileChosen, sFilterByThisLabel, sFilterByThisTweeter, "", iAuthorIDorURLCol, iLabelColumn, iStatusTextCol, iTweetTextCol, iTweetDateCol, iTweetRetweetCol, iExtraInfoCol1, iExtraInfoCol2, -1, sgRSSDataFolder & sgActiveProject, _
         bFilterIdenticalTweetsFromSameTweeter, bRemovePostsWhenLongerVersionOfSamePostExists, bKeepOnlyOneTextFromEachAuthor, _
         bTruncateQueriesAtFirstAmpersand, 0, False, bRemoveHashtags, bRemoveAtNames, bRemoveHTTPLinks, bFilterTweetsWithDifferentLabel, _
-        iFirstYear, iLastYear, dgStartDate, dgEndDate, False, 100, False, False, False, twitterMonitor.i_TextSegmentationValue(False, False), -1, -1, Me)
+        iFirstYear, iLastYear, dStartDate, dEndDate, False, 100, False, False, False, twitterMonitor.i_TextSegmentationValue(False, False), -1, -1, Me)
 
         Dim writerAbout As New StreamWriter(sgRSSDataFolder & sgActiveProject & "\about.txt", True)
         writerAbout.WriteLine("Data from SteemIt")
