@@ -81,7 +81,7 @@ Public Class httpClass
     ''' This holds a MsgBoxResult value. It starts at 0, so the first failure always shows the
     ''' prompt.
     ''' </summary>
-    Private Shared gt As Integer
+    Private Shared igLastMsgBoxAnswer As Integer
 
     'A wrapper funciton, simplified to DO NOT report error to user
     Public Shared Sub GetURLHTTPWebResponse(ByVal sURL As String, Optional ByVal sMethod As String = "")
@@ -338,11 +338,11 @@ Public Class httpClass
 
             Return msStream.ToArray 'converts memorystream back to bytearray, returns array and exits sub
         Catch ex
-            ' gt holds the last MsgBox answer across calls. Answering No (7) silences every later
+            ' igLastMsgBoxAnswer holds the last MsgBox answer across calls. Answering No (7) silences every later
             ' failure prompt. Cancel (2) asks for confirmation and then ends the whole program.
-            If gt <> 7 Then
-                gt = MsgBox("[by_GetURLDataBin] Can't download file - Show this message next time?" + vbCrLf + sURL, MsgBoxStyle.YesNoCancel, ex.Message)
-                If gt = 2 Then
+            If igLastMsgBoxAnswer <> 7 Then
+                igLastMsgBoxAnswer = MsgBox("[by_GetURLDataBin] Can't download file - Show this message next time?" + vbCrLf + sURL, MsgBoxStyle.YesNoCancel, ex.Message)
+                If igLastMsgBoxAnswer = 2 Then
                     If MsgBox("Are you sure you want to stop and quit?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                         End
                     End If
