@@ -4,7 +4,7 @@ Partial Module twitterMonitor
     ''' Name of the daily file the time series writer currently has open; empty until the first one
     ''' is opened.
     ''' </summary>
-    Private gs As String
+    Private sgLastOutputFilename As String
 
     Private Sub WriteCommentAndDummyInfo(ByRef sText As String, ByRef sLabelURLAuthor As String, _
         ByVal dEntryDate As Date, ByRef sTextToMatch() As String, ByVal bFilterOutHTMLFromText As Integer, ByRef iEntryCount As Integer, _
@@ -59,21 +59,21 @@ Partial Module twitterMonitor
                     ' "<year>.3.7.xml".
                     sFilename = Format(Year(dEntryDate), "") & "." & _
                         Format(Month(dEntryDate), "") & "." & Format(dEntryDate.Day, "") & ".xml"
-                    ' gs outlives each call, so the daily writer stays open across calls and is
+                    ' sgLastOutputFilename outlives each call, so the daily writer stays open across calls and is
                     ' reopened only when an entry falls on a different day. Closing the last
                     ' writer is left to the caller, which receives it through the ByRef
                     ' swTimeSeries.
-                    If gs <> sFilename Then
-                        ' An empty gs means no writer has been opened yet, so there is nothing to
+                    If sgLastOutputFilename <> sFilename Then
+                        ' An empty sgLastOutputFilename means no writer has been opened yet, so there is nothing to
                         ' close.
-                        If gs <> "" Then
+                        If sgLastOutputFilename <> "" Then
                             swTimeSeries.Close()
                             Application.DoEvents()
                         End If
                         ' The file is opened in append mode, so a day revisited later, or a rerun,
                         ' adds to the existing file.
                         swTimeSeries = New System.IO.StreamWriter(sTimeSeriesFolder & "\" & sFilename, True, System.Text.Encoding.UTF8)
-                        gs = sFilename
+                        sgLastOutputFilename = sFilename
                     End If
 
                     ' A negative citation count makes the heading omit the Cites part.
