@@ -16,8 +16,8 @@ Module modClassification
         Dim sLine As String
         Dim iInStr As Integer
         Dim iInStr2 As Integer
-        Dim ihirvalid As Integer
-        Dim ijobvalid As Integer
+        Dim iObjectID As Integer
+        Dim iClassNumber As Integer
 
         iTotalObjects = modBasicFileOperations.i_CountLinesInFile(sClassificationFileName, False)
         ' Sized by line count, so there is room even if every line is valid. Index 0 is unused.
@@ -34,23 +34,23 @@ Module modClassification
             sLine = LineInput(1)
             iInStr = InStr(sLine, Chr(9))
             If iInStr > 0 Then
-                ihirvalid = Val(Left(sLine, iInStr - 1))
+                iObjectID = Val(Left(sLine, iInStr - 1))
                 iInStr2 = InStr(iInStr + 1, sLine, Chr(9))
-                If iInStr2 > 0 Then ijobvalid = Val(Mid(sLine, iInStr + 1, iInStr2 - iInStr - 1)) Else ijobvalid = Val(Mid(sLine, iInStr + 1))
+                If iInStr2 > 0 Then iClassNumber = Val(Mid(sLine, iInStr + 1, iInStr2 - iInStr - 1)) Else iClassNumber = Val(Mid(sLine, iInStr + 1))
                 ' Lines with a zero or non-numeric object or class are ignored.
-                If ihirvalid > 0 And ijobvalid > 0 Then
+                If iObjectID > 0 And iClassNumber > 0 Then
                     iTotalObjects = iTotalObjects + 1
-                    iObject(iTotalObjects) = ihirvalid
-                    iClassification(iTotalObjects) = ijobvalid
-                    If ijobvalid > iHighestClassNumber Then
-                        iHighestClassNumber = ijobvalid
+                    iObject(iTotalObjects) = iObjectID
+                    iClassification(iTotalObjects) = iClassNumber
+                    If iClassNumber > iHighestClassNumber Then
+                        iHighestClassNumber = iClassNumber
                         ' Grows the names to twice the new class number. For example, class 1500
                         ' grows the upper bound from 1000 to 3000. This is only checked on a new
                         ' highest class, which covers every smaller class.
-                        If ijobvalid > UBound(sClassName) Then ReDim Preserve sClassName(ijobvalid * 2)
+                        If iClassNumber > UBound(sClassName) Then ReDim Preserve sClassName(iClassNumber * 2)
                     End If
                     ' A later line with the same class replaces its name.
-                    If iInStr2 > 0 Then sClassName(ijobvalid) = Mid(sLine, iInStr2 + 1)
+                    If iInStr2 > 0 Then sClassName(iClassNumber) = Mid(sLine, iInStr2 + 1)
                 End If
             End If
         End While
@@ -77,8 +77,8 @@ DiaErr1:
 
         Dim sLine As String
         Dim iInStr As Integer
-        Dim ihirvalid As Integer
-        Dim ijobvalid As Integer
+        Dim iObjectID As Integer
+        Dim iClassNumber As Integer
         Dim iClassificationCount As Integer
 
         ReDim iClassification(iTotalObjects)
@@ -89,17 +89,17 @@ DiaErr1:
             sLine = LineInput(1)
             iInStr = InStr(sLine, Chr(9))
             If iInStr > 0 Then
-                ihirvalid = Val(Left(sLine, iInStr - 1))
-                ijobvalid = Val(Mid(sLine, iInStr + 1))
-                If ihirvalid > 0 Then
+                iObjectID = Val(Left(sLine, iInStr - 1))
+                iClassNumber = Val(Mid(sLine, iInStr + 1))
+                If iObjectID > 0 Then
                     ' Ids above the total are reported and skipped, and the load continues.
-                    If ihirvalid > iTotalObjects Then
-                        MsgBox("Error in " & sClassificationFileName & ". Classification given for object" & Str(ihirvalid) & " when there should be a maximum of" & Str(iTotalObjects) & " objects!")
+                    If iObjectID > iTotalObjects Then
+                        MsgBox("Error in " & sClassificationFileName & ". Classification given for object" & Str(iObjectID) & " when there should be a maximum of" & Str(iTotalObjects) & " objects!")
                     Else
                         ' Counts stored lines, so a repeated object is counted twice and its last
                         ' class wins.
                         iClassificationCount = iClassificationCount + 1
-                        iClassification(ihirvalid) = ijobvalid
+                        iClassification(iObjectID) = iClassNumber
                     End If
                 End If
             End If
