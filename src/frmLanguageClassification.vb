@@ -307,13 +307,13 @@ Friend Class frmLanguageClassification
         ' The header line decides the language columns. Language names run from field 3 up to the
         ' second-to-last field. For example, a header of 7 tab-separated fields (UBound 6) gives
         ' fields 3 to 5, which are languages 1 to 3.
-        iLastLanguageIndexField = 3
-        iFirstLanguageIndexField = i - 1
+        iFirstLanguageIndexField = 3
+        iLastLanguageIndexField = i - 1
 
-        For iFieldLanguageisIn = iLastLanguageIndexField To iFirstLanguageIndexField
+        For iFieldLanguageisIn = iFirstLanguageIndexField To iLastLanguageIndexField
             ' This maps a field index to a language number starting at 1. Field 3 is language 1
             ' and field 5 is language 3.
-            iLanguage = iFieldLanguageisIn - iLastLanguageIndexField + 1
+            iLanguage = iFieldLanguageisIn - iFirstLanguageIndexField + 1
 
             ExtractIDListFromFirstColumnOfFile(ofdOpenFile.FileName, 2, iLanguage, igFeedCount, igIDList, igIDLast)
             ' Each language's ID list is saved under the name taken from that header field.
@@ -324,7 +324,7 @@ Friend Class frmLanguageClassification
         Cursor = System.Windows.Forms.Cursors.Default
         ' The count equals the number of language fields in the header. It is zero or negative
         ' when the header has fewer than 5 fields, and then the loop never runs.
-        MsgBox(Format(iFirstLanguageIndexField - iLastLanguageIndexField + 1) & " classifications saved.")
+        MsgBox(Format(iLastLanguageIndexField - iFirstLanguageIndexField + 1) & " classifications saved.")
     End Sub
 
     Private Sub cmdLoadLanguageClasses_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdLoadLanguageClasses.Click
