@@ -275,8 +275,8 @@ Friend Class frmLanguageClassification
         Dim i As Integer
 
         Dim lngTotalExtractedFeedCount As Integer
-        Dim igIDList() As Integer
-        Dim igIDLast As Integer
+        Dim iIDList() As Integer
+        Dim iIDLast As Integer
 
         'send in filename of classified items
         ofdOpenFile.Title = "Select a file of classifications. Must be of the form Feed ID tab classification [then tab anything] and with a header line, exactly as produced by the language classification feature."
@@ -315,9 +315,9 @@ Friend Class frmLanguageClassification
             ' and field 5 is language 3.
             iLanguage = iFieldLanguageisIn - iFirstLanguageIndexField + 1
 
-            ExtractIDListFromFirstColumnOfFile(ofdOpenFile.FileName, 2, iLanguage, igFeedCount, igIDList, igIDLast)
+            ExtractIDListFromFirstColumnOfFile(ofdOpenFile.FileName, 2, iLanguage, igFeedCount, iIDList, iIDLast)
             ' Each language's ID list is saved under the name taken from that header field.
-            SaveSelectedSubprojectFeedIDsToFile(igIDList, igIDLast, x(iFieldLanguageisIn))
+            SaveSelectedSubprojectFeedIDsToFile(iIDList, iIDLast, x(iFieldLanguageisIn))
 
         Next iFieldLanguageisIn
         cmdConvertClassificationFileToFeedLists.Enabled = True
