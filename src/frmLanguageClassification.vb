@@ -231,10 +231,10 @@ Friend Class frmLanguageClassification
 		Dim dMinAgreement As Double
 		Dim iClass As Integer
 		Dim l As Integer
-		Dim iLanguageIndicator As Integer
+		Dim iBigramCount As Integer
 		
 		Dim dTextLanguageRating() As Double
-		Dim f As Double
+		Dim fTextBigramArrayLength As Double
 		Dim iTextBigram(,) As Integer
 		
 		dMinVectorLength = Val(txtMinimumBigramSize.Text)
@@ -243,7 +243,7 @@ Friend Class frmLanguageClassification
 		txtTextRating.Text = ""
 
 		If txtLanguageText.Text <> "" Then
-			iClass = i_ClassifyText(txtLanguageText.Text, igLanguageClassBigramArray, fgLanguageClassBigramArrayLength, igLanguageClassLast, dTextLanguageRating, iTextBigram, f, iLanguageIndicator, dMinVectorLength, dMinAgreement)
+			iClass = i_ClassifyText(txtLanguageText.Text, igLanguageClassBigramArray, fgLanguageClassBigramArrayLength, igLanguageClassLast, dTextLanguageRating, iTextBigram, fTextBigramArrayLength, iBigramCount, dMinVectorLength, dMinAgreement)
 			
 			' A negative class means the text could not be classified.
 			If iClass >= 0 Then
@@ -254,7 +254,7 @@ Friend Class frmLanguageClassification
 				For l = 1 To igLanguageClassLast
 					txtTextRating.Text = txtTextRating.Text & Format(dTextLanguageRating(l), "0.000") & " " & sgLanguageClassName(l) & vbCrLf
 				Next l
-                txtTextRating.Text = txtTextRating.Text & Format(Len(txtLanguageText.Text), "") & " chars, " & vbCrLf & Format(f, "0") & " bigram vector length"
+                txtTextRating.Text = txtTextRating.Text & Format(Len(txtLanguageText.Text), "") & " chars, " & vbCrLf & Format(fTextBigramArrayLength, "0") & " bigram vector length"
             Else
                 MsgBox("I'm sorry, your text could not be classified. Perhaps it was too short or not typical for its language.")
             End If
