@@ -12,7 +12,7 @@ Partial Public Class frmDataCollection
     ''' </summary>
     Private Sub cmdStartTikTok_Click(sender As Object, e As EventArgs) Handles cmdStartTikTok.Click
         Dim sOutputFile As String
-        Dim iCodeForWho, iCodeForComments, iCodeForGlobalFormat, iCodeForVideos, iCodeForVideoInfoWhateverThisIs, iCodeForPageDetails, iCodeForNewSubtitles As Integer
+        Dim iCodeForWho, iCodeForComments, iCodeForGlobalFormat, iCodeForVideos, iCodeForVideoInfo, iCodeForPageDetails, iCodeForNewSubtitles As Integer
         Dim sInputFile As String
         Dim dDateAndTimeNow As Date
 
@@ -45,7 +45,7 @@ Partial Public Class frmDataCollection
         iCodeForComments = 1
         iCodeForGlobalFormat = 2
         iCodeForVideos = 3
-        iCodeForVideoInfoWhateverThisIs = 4
+        iCodeForVideoInfo = 4
         iCodeForPageDetails = 6
         iCodeForNewSubtitles = 7
 
@@ -95,7 +95,7 @@ Partial Public Class frmDataCollection
 
         ' Wildcard pattern; only files in sgDataFolder ending "comments.txt" are converted.
         Dim sSubStringOfInputFolder = "*comments.txt"
-        TikTok.ConvertTikTokToMozdehFormatUTF8(sgDataFolder, sSubStringOfInputFolder, 0, iCodeForWho, iCodeForVideos, iCodeForGlobalFormat, iCodeForVideoInfoWhateverThisIs, iCodeForComments, iCodeForPageDetails, iCodeForNewSubtitles, sgRSSDataFolder & sgActiveProject, Me)
+        TikTok.ConvertTikTokToMozdehFormatUTF8(sgDataFolder, sSubStringOfInputFolder, 0, iCodeForWho, iCodeForVideos, iCodeForGlobalFormat, iCodeForVideoInfo, iCodeForComments, iCodeForPageDetails, iCodeForNewSubtitles, sgRSSDataFolder & sgActiveProject, Me)
 
         ' Records the raw query text as typed, including any @ or URLs.
         SaveTiktokAboutFile(txtTikTokQueries.Text, dDateAndTimeNow, sgRSSDataFolder & sgActiveProject & "about.txt")
