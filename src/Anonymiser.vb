@@ -74,7 +74,7 @@ Public Class Anonymiser
         Dim sMaleFile As String = sgGenderFolder & "Male Names.txt"
         Dim sFemaleFile As String = sgGenderFolder & "Female Names.txt"
 
-        Dim status As System.IO.StreamReader
+        Dim srInFile As System.IO.StreamReader
         Dim output As System.IO.StreamWriter
         Dim sLine As String
         Dim asFields() As String
@@ -82,15 +82,15 @@ Public Class Anonymiser
         Dim iMaxCol As Integer, iUsernameNumber As Integer
         ' Both columns must exist for a row to be processed.
         iMaxCol = Math.Max(iCol, iColDuplicate)
-        status = New System.IO.StreamReader(sInFile)
+        srInFile = New System.IO.StreamReader(sInFile)
         output = New System.IO.StreamWriter(sOutFile)
         Try
-            sLine = status.ReadLine()
+            sLine = srInFile.ReadLine()
             If sLine IsNot Nothing Then
                 ' The header line is copied unchanged and is not anonymised.
                 If bSkipFirstLine Then
                     output.WriteLine(sLine)
-                    sLine = status.ReadLine()
+                    sLine = srInFile.ReadLine()
                 End If
             End If
             Do While sLine IsNot Nothing
@@ -130,10 +130,10 @@ Public Class Anonymiser
                     asFields(iColDuplicate) = asFields(iCol)
                     SaveArrayToFile(asFields, output)
                 End If
-                sLine = status.ReadLine
+                sLine = srInFile.ReadLine
             Loop
         Finally
-            status.Close()
+            srInFile.Close()
             output.Close()
         End Try
     End Sub
@@ -160,18 +160,18 @@ Public Class Anonymiser
         Dim sMaleFile As String = sgGenderFolder & "Male Names.txt"
         Dim sFemaleFile As String = sgGenderFolder & "Female Names.txt"
 
-        Dim status As System.IO.StreamReader
+        Dim srInFile As System.IO.StreamReader
         Dim output As System.IO.StreamWriter
         Dim sLine As String
         Dim asFields() As String
         Dim iUserNumber As Integer
-        status = New System.IO.StreamReader(sInFile)
+        srInFile = New System.IO.StreamReader(sInFile)
         output = New System.IO.StreamWriter(sOutFile)
-        sLine = status.ReadLine()
+        sLine = srInFile.ReadLine()
         If sLine IsNot Nothing Then
             If bSkipFirstLine Then
                 output.WriteLine(sLine)
-                sLine = status.ReadLine()
+                sLine = srInFile.ReadLine()
             End If
         End If
         Do While sLine IsNot Nothing
@@ -196,9 +196,9 @@ Public Class Anonymiser
                 asFields(iCol) = "@" & s_GenderedUsername(igUsernameGender(iUserNumber)) & iUserNumber
                 SaveArrayToFile(asFields, output)
             End If
-            sLine = status.ReadLine
+            sLine = srInFile.ReadLine
         Loop
-        status.Close()
+        srInFile.Close()
         output.Close()
     End Sub
 
@@ -299,7 +299,7 @@ Public Class Anonymiser
     ''' Replaces a whole column with a pseudonym and can copy it into a second column.
     ''' </summary>
     Public Sub AnonymiseUsernamesInFileCol(ByRef sInFile As String, ByVal bSkipFirstLine As Boolean, ByVal iCol As Integer, ByVal iOptionalCol2 As Integer, ByRef sOutFile As String)
-        Dim status As System.IO.StreamReader
+        Dim srInFile As System.IO.StreamReader
         Dim output As System.IO.StreamWriter
         Dim sLine As String
         Dim asFields() As String
@@ -307,13 +307,13 @@ Public Class Anonymiser
         ' A negative iOptionalCol2 means there is no second column, and it drops out of the width
         ' check. For example, iCol 2 with iOptionalCol2 -1 needs three fields.
         iMaxCol = Math.Max(iCol, iOptionalCol2)
-        status = New System.IO.StreamReader(sInFile)
+        srInFile = New System.IO.StreamReader(sInFile)
         output = New System.IO.StreamWriter(sOutFile)
-        sLine = status.ReadLine()
+        sLine = srInFile.ReadLine()
         If sLine IsNot Nothing Then
             If bSkipFirstLine Then
                 output.WriteLine(sLine)
-                sLine = status.ReadLine()
+                sLine = srInFile.ReadLine()
             End If
         End If
         Do While sLine IsNot Nothing
@@ -328,9 +328,9 @@ Public Class Anonymiser
                 End If
                 SaveArrayToFile(asFields, output)
             End If
-            sLine = status.ReadLine
+            sLine = srInFile.ReadLine
         Loop
-        status.Close()
+        srInFile.Close()
         output.Close()
     End Sub
 
@@ -364,17 +364,17 @@ Public Class Anonymiser
     End Sub
 
     Public Sub AnonymiseUsernamesInFileColText(ByRef sInFile As String, ByVal bSkipFirstLine As Boolean, ByVal iCol As Integer, ByRef sOutFile As String)
-        Dim status As System.IO.StreamReader
+        Dim srInFile As System.IO.StreamReader
         Dim output As System.IO.StreamWriter
         Dim sLine As String
         Dim asFields() As String
-        status = New System.IO.StreamReader(sInFile)
+        srInFile = New System.IO.StreamReader(sInFile)
         output = New System.IO.StreamWriter(sOutFile)
-        sLine = status.ReadLine()
+        sLine = srInFile.ReadLine()
         If sLine IsNot Nothing Then
             If bSkipFirstLine Then
                 output.WriteLine(sLine)
-                sLine = status.ReadLine()
+                sLine = srInFile.ReadLine()
             End If
         End If
         Do While sLine IsNot Nothing
@@ -387,9 +387,9 @@ Public Class Anonymiser
                 AnonymiseUsernamesInText(asFields(iCol))
                 SaveArrayToFile(asFields, output)
             End If
-            sLine = status.ReadLine
+            sLine = srInFile.ReadLine
         Loop
-        status.Close()
+        srInFile.Close()
         output.Close()
     End Sub
 
@@ -423,16 +423,16 @@ Public Class Anonymiser
     End Sub
 
     Public Sub AnonymiseUsernamesInFile(ByRef sInFile As String, ByVal bSkipFirstLine As Boolean, ByRef sOutFile As String)
-        Dim status As System.IO.StreamReader
+        Dim srInFile As System.IO.StreamReader
         Dim output As System.IO.StreamWriter
         Dim sLine As String
-        status = New System.IO.StreamReader(sInFile)
+        srInFile = New System.IO.StreamReader(sInFile)
         output = New System.IO.StreamWriter(sOutFile)
-        sLine = status.ReadLine()
+        sLine = srInFile.ReadLine()
         If sLine IsNot Nothing Then
             If bSkipFirstLine Then
                 output.WriteLine(sLine)
-                sLine = status.ReadLine()
+                sLine = srInFile.ReadLine()
             End If
         End If
         Do While sLine IsNot Nothing
@@ -440,9 +440,9 @@ Public Class Anonymiser
             ' column versions, no line is dropped.
             AnonymiseUsernamesInText(sLine)
             output.WriteLine(sLine)
-            sLine = status.ReadLine
+            sLine = srInFile.ReadLine
         Loop
-        status.Close()
+        srInFile.Close()
         output.Close()
     End Sub
 
