@@ -471,7 +471,7 @@ Module Countries
     Public Function s_FindCountryInTwitterLocationField(ByRef sTwitterLocation As String) As String
         ' Is this a three or two letter country code?
 
-        Dim iIndex As String
+        Dim iIndex As Integer
         Dim sLocation As String
         Dim sTwoLetters As String
 
@@ -489,7 +489,7 @@ Module Countries
         If iIndex >= 0 Then
             ' A trailing separator leaves an empty segment, e.g. "Texas," gives "", which skips
             ' every list and falls through to the phrase checks.
-            sLocation = sTwitterLocation.Substring(CInt(iIndex + 1)).Trim
+            sLocation = sTwitterLocation.Substring(iIndex + 1).Trim
         Else
             sLocation = sTwitterLocation.Trim
         End If
@@ -522,7 +522,7 @@ Module Countries
             ' Substring keeps the space and Trim removes it, e.g. "Downtown Chicago" becomes
             ' "Chicago"; a multi-word name such as "New York" is only matched here if it is the
             ' whole segment.
-            sLocation = sLocation.Substring(CInt(iIndex)).Trim
+            sLocation = sLocation.Substring(iIndex).Trim
             If sLocation.Length = 2 Then
                 s_FindCountryInTwitterLocationField = s_MatchTwoLetterCodeToCountry(sLocation)
                 If s_FindCountryInTwitterLocationField <> "" Then Return s_FindCountryInTwitterLocationField
