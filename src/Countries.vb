@@ -473,7 +473,7 @@ Module Countries
 
         Dim iIndex As Integer
         Dim sLocation As String
-        Dim sTwoLetters As String
+        Dim sLowerCaseLocation As String
 
 
         If sTwitterLocation Is Nothing Then Return ""
@@ -542,22 +542,22 @@ Module Countries
 
         ' none of the above, then
         ' special phrases
-        sTwoLetters = sTwitterLocation.ToLower.Trim
+        sLowerCaseLocation = sTwitterLocation.ToLower.Trim
         ' This step tests the whole original location, not the separated segment; after trimming,
         ' text under four characters returns "".
-        If sTwoLetters.Length < 4 Then Return ""
+        If sLowerCaseLocation.Length < 4 Then Return ""
 
         ' These are substring tests, so a phrase matches anywhere, e.g. "Texas," gives "USA" here
         ' after the empty segment failed; "london" is checked before the US phrases and wins when
         ' both appear.
-        If sTwoLetters.IndexOf("london") >= 0 Then Return "UK"
-        If sTwoLetters.IndexOf("new york") >= 0 Then Return "USA"
-        If sTwoLetters.IndexOf("california") >= 0 Then Return "USA"
-        If sTwoLetters.IndexOf("san francisco") >= 0 Then Return "USA"
-        If sTwoLetters.IndexOf("texas") >= 0 Then Return "USA"
-        If sTwoLetters.IndexOf("florida") >= 0 Then Return "USA"
-        If sTwoLetters.IndexOf("illinois") >= 0 Then Return "USA"
-        If sTwoLetters.IndexOf("ohio") >= 0 Then Return "USA"
+        If sLowerCaseLocation.IndexOf("london") >= 0 Then Return "UK"
+        If sLowerCaseLocation.IndexOf("new york") >= 0 Then Return "USA"
+        If sLowerCaseLocation.IndexOf("california") >= 0 Then Return "USA"
+        If sLowerCaseLocation.IndexOf("san francisco") >= 0 Then Return "USA"
+        If sLowerCaseLocation.IndexOf("texas") >= 0 Then Return "USA"
+        If sLowerCaseLocation.IndexOf("florida") >= 0 Then Return "USA"
+        If sLowerCaseLocation.IndexOf("illinois") >= 0 Then Return "USA"
+        If sLowerCaseLocation.IndexOf("ohio") >= 0 Then Return "USA"
 
         Return ""
     End Function
