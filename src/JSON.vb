@@ -30,7 +30,7 @@ Module JSON
                                               Optional ByRef sGetType As String = "")
         ' Entries are stored from index 1 and index 0 is never written. iNodeCount is read as well
         ' as written, so a second call appends after the entries of the first.
-        Dim it As Integer = sText.Length
+        Dim iTextLength As Integer = sText.Length
         Dim iStart As Integer = sText.IndexOf(sStartText)
         Dim iTemp As Integer
         Dim iTemp2 As Integer
@@ -47,7 +47,7 @@ Module JSON
         ' Each pass reads one object: its first quoted string is the name, and the first quoted
         ' value after the next "types" is its type. Objects are taken to end at "},". The last
         ' object, followed by ] rather than a comma, gives -1 and ends the loop.
-        Do While iStart > 0 And iStart < it
+        Do While iStart > 0 And iStart < iTextLength
             'Get the name
             iTemp = sText.IndexOf("""", iStart + 1)
             If iTemp < 0 Then
@@ -131,7 +131,7 @@ Module JSON
         ' A value is either quoted, and taken up to the next quote, or bare, and taken up to the
         ' next comma or, when none remains, the next closing brace. Counting and array growth
         ' follow the same rules as ExtractAllNodeTypesMainStrings.
-        Dim it As Integer = sText.Length
+        Dim iTextLength As Integer = sText.Length
         Dim iStart As Integer
         Dim iTemp As Integer
         Dim iTemp2 As Integer
@@ -140,7 +140,7 @@ Module JSON
         If iStart < 0 Then
             Return
         End If
-        Do While iStart >= 0 And iStart < it
+        Do While iStart >= 0 And iStart < iTextLength
             'Get the name of the name value pair
             iTemp = sText.IndexOf("""", iStart + 1)
             If iTemp < 0 Then
@@ -166,7 +166,7 @@ Module JSON
             ' The next character is read below, so at least one must follow the colon. Only a
             ' quote directly after the colon counts as quoted. With a space in between, the value
             ' is read as bare and keeps its quotes.
-            If iStart > it - 2 Then
+            If iStart > iTextLength - 2 Then
                 Return
             End If
             'If the next character is a ", then pick up to the next "
