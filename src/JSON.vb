@@ -542,8 +542,8 @@ Module JSON
 
         Dim sFileName As String
         Dim asFiles() As String
-        Dim [iF] As Integer
-        Dim iSubfolder As Integer
+        Dim iSubfolderNumber As Integer
+        Dim iSubfolderCount As Integer
         Dim sSubfolder As String
         Dim asSubfolders() As String
 
@@ -558,10 +558,10 @@ Module JSON
         asSubfolders = System.IO.Directory.GetDirectories(sFolder)
         ' This counts only the subfolders at this level, so the progress count restarts in each
         ' nested call.
-        iSubfolder = UBound(asSubfolders) + 1
+        iSubfolderCount = UBound(asSubfolders) + 1
         For Each sSubfolder In asSubfolders
-            [iF] = [iF] + 1
-            frmSearch.Text = [iF] & "/" & iSubfolder & ": " & sSubfolder & " Please wait..."
+            iSubfolderNumber = iSubfolderNumber + 1
+            frmSearch.Text = iSubfolderNumber & "/" & iSubfolderCount & ": " & sSubfolder & " Please wait..."
             System.Windows.Forms.Application.DoEvents()
             ExtractAltmetricUnzippedJsonStream(sSubfolder, swAltmetricsOut, frmSearch)
             System.Windows.Forms.Application.DoEvents()
