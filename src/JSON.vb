@@ -568,10 +568,8 @@ Module JSON
         Next
 
     End Sub
-    Dim dt As Integer
     Private Sub ExtractAltmetricUnzippedJsonStreamFromFile(ByRef sJsonFileName As String, _
                                         ByRef swAltmetricsOut As StreamWriter)
-        dt = dt + 1
         Dim sJson As String
         Dim rstrReader As StreamReader
         'Open the file and process the json in it
