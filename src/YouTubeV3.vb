@@ -862,7 +862,7 @@ Partial Module YouTubeV3
         Static dtQuotaPauseStart As Date = Now
         Static iWebPageTriesTotal As Integer
         Dim sPause As String
-        Dim k As String
+        Dim sResponseText As String
 
         iWebPageTriesTotal = iWebPageTriesTotal + 1
 
@@ -877,11 +877,11 @@ Partial Module YouTubeV3
                 Dim objWebResponse As WebResponse = objWebRequest.GetResponse()
                 Dim objReader As New StreamReader(objWebResponse.GetResponseStream())
 
-                k = objReader.ReadToEnd()
+                sResponseText = objReader.ReadToEnd()
                 objReader.Close()
                 dtLastSuccessfulDownload = Now
                 bSuccessfulDownloadYet = True
-                Return k
+                Return sResponseText
             Catch objException As System.Net.WebException  'As Exception 
                 If bSuccessfulDownloadYet Then
                     sPause = " " & Format(dtLastSuccessfulDownload, "General Date")
@@ -892,18 +892,18 @@ Partial Module YouTubeV3
                 ' The error body holds the API's reason, so it is read and put after the exception
                 ' message. The message supplies the status code and the body supplies words like
                 ' "exceeded" that the tests below look for. A failure with no response is caught
-                ' and k stays as it was.
+                ' and sResponseText stays as it was.
                 Try 'this is a fix for Web Exceptions which throw an exception perhaps if a 403 etc error is ignored first
                     Dim objWebResponseThisTime = objException.Response
                     Dim objReader As New StreamReader(objWebResponseThisTime.GetResponseStream())
-                    k = objReader.ReadToEnd()
+                    sResponseText = objReader.ReadToEnd()
                     objReader.Close()
-                    k = objException.Message & k
+                    sResponseText = objException.Message & sResponseText
                 Catch objException2 As System.Exception
                     'do nothing
                 End Try
 
-                If k = "" Then k = objException.Message
+                If sResponseText = "" Then sResponseText = objException.Message
 
                 ' iQuotaTries counts every attempt since the program started, so the key prompt
                 ' appears only on the first four attempts of the session. An empty answer ends the
@@ -923,8 +923,8 @@ Partial Module YouTubeV3
 
                 ' This is checked first. A quota-exceeded 403 waits out a day instead of
                 ' returning, so collection resumes where it stopped.
-                If k.IndexOf("403") >= 0 AndAlso k.ToLower.IndexOf("exceeded") >= 0 Then
-                    If frmDataCollect IsNot Nothing Then frmDataCollect.Text = iQuotaTries & " requests, " & iCount & " for URL. Quota exceeded! <24h pause started " & Format(Now, "General Date") & ". " & k.Replace(vbCrLf, "").Replace(vbCr, "").Replace(vbLf, "").Replace(vbTab, "").Replace("""error"":", "").Replace("""code"": 403,", "").Replace("""message"":", "").Replace("The request cannot be completed because ", "").Replace("{", "").Replace("    ", " ").Replace("  ", " ").Replace("  ", " ")
+                If sResponseText.IndexOf("403") >= 0 AndAlso sResponseText.ToLower.IndexOf("exceeded") >= 0 Then
+                    If frmDataCollect IsNot Nothing Then frmDataCollect.Text = iQuotaTries & " requests, " & iCount & " for URL. Quota exceeded! <24h pause started " & Format(Now, "General Date") & ". " & sResponseText.Replace(vbCrLf, "").Replace(vbCr, "").Replace(vbLf, "").Replace(vbTab, "").Replace("""error"":", "").Replace("""code"": 403,", "").Replace("""message"":", "").Replace("The request cannot be completed because ", "").Replace("{", "").Replace("    ", " ").Replace("  ", " ").Replace("  ", " ")
                     ' iCount above 1 means this URL already got past a day's pause and still hit
                     ' the quota, so a new key is asked for. Entering the same key repeats the
                     ' pause.
@@ -948,17 +948,17 @@ Partial Module YouTubeV3
                         dtQuotaPauseStart = Now
                     End If
 
-                ElseIf k.IndexOf("403") >= 0 AndAlso k.ToLower.IndexOf("disabled") >= 0 Then
+                ElseIf sResponseText.IndexOf("403") >= 0 AndAlso sResponseText.ToLower.IndexOf("disabled") >= 0 Then
                     ' A 403 that is not a quota overrun, such as a disabled API, gives up on this
                     ' URL at once.
                     Return ""
-                ElseIf k.IndexOf("403") >= 0 Then
+                ElseIf sResponseText.IndexOf("403") >= 0 Then
                     Return ""
-                ElseIf k.IndexOf("403") >= 0 AndAlso bPause24IfFail Then
+                ElseIf sResponseText.IndexOf("403") >= 0 AndAlso bPause24IfFail Then
                     'the new API 403 response
                     If frmDataCollect IsNot Nothing Then frmDataCollect.Text = iQuotaTries & " requests for " & iWebPageTriesTotal & " URLs, " & iCount & " for this URL. YouTube V3 API 403 (quota issue?) - pausing 1h from " & Format(Now, "General Date") & sPause & " " & objException.Message
                     ResponsiveSleep(3600000)
-                ElseIf k.IndexOf("404") >= 0 OrElse k.IndexOf("414") >= 0 OrElse k.IndexOf("400") >= 0 OrElse k.IndexOf("403") >= 0 Then
+                ElseIf sResponseText.IndexOf("404") >= 0 OrElse sResponseText.IndexOf("414") >= 0 OrElse sResponseText.IndexOf("400") >= 0 OrElse sResponseText.IndexOf("403") >= 0 Then
                     ' 404, 414 and 400 are not retried, and the caller sees an empty page.
                     Return ""
                 Else
@@ -970,7 +970,7 @@ Partial Module YouTubeV3
                 Application.DoEvents()
             End Try
         Next
-        Return k
+        Return sResponseText
     End Function
 
     Private Function s_GetPageWaitAndTryAgainIfCantGet_old(sURL As String, Optional ByRef sFormTitle As String = Nothing) As String
