@@ -1288,11 +1288,9 @@ Partial Module YouTubeV3
     ''' </summary>
     Public Function s_MakeReplyNetworksFromComments(ByRef sYT3CommentFile As String, ByRef iNetworkExistCount As Integer) As String
         'returns first file name by multiple comments per video is used
-        Dim iMaxCount As Integer = 20000
-
         Dim iCommentMaxCount As Integer = 20000
 
-        Dim sCommentID((iMaxCount)) As String
+        Dim sCommentID((iCommentMaxCount)) As String
         Dim dCommentDate((iCommentMaxCount)) As Date
 
         Dim sCommentVideoID((iCommentMaxCount)) As String
