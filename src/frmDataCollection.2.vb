@@ -109,15 +109,15 @@ Partial Public Class frmDataCollection
         twitterMonitor.ConvertTwitterOrTumblrOrYouTubeOrNetvizzFilesToMozdehFormatUTF8(sSourcePath, "*.txt", "", "", "", iSkipTweetsPastThisNumber, iMaximumFailedConnections, iNumberOfTimesToRetryConnection, iDelayBetweenSuccessfulConnections, iDelayBetweenFailedConnections, iDelayOnReceiptOfDataFalseGetPerhapsDying, -1, -1, -1, sgRSSDataFolder & sgActiveProject, bRemoveOriginalFiles, bOmitBOM, bConvertToUTF8, bOverWriteOnRetry, iAllowOnlyOneCommentPerUserPer, False, bAppendResults, bUseSupportedLanguageList, bExcludeRetweets, False, 0, 0, Date.MinValue, Date.MinValue, False, 1, False, False, False, twitterMonitor.i_TextSegmentationValue(False, False), -1, -1, Me)
 
         '' Update the about file for this project
-        Dim f As New IO.StreamWriter(sgRSSDataFolder & sgActiveProject & "\about.txt", True)
-        f.WriteLine("Data from Reddit monitoring")
-        f.WriteLine("Source file: " & sSourcePath)
-        f.WriteLine("Subreddits:")
+        Dim swAbout As New IO.StreamWriter(sgRSSDataFolder & sgActiveProject & "\about.txt", True)
+        swAbout.WriteLine("Data from Reddit monitoring")
+        swAbout.WriteLine("Source file: " & sSourcePath)
+        swAbout.WriteLine("Subreddits:")
         Dim iSubreddit As Integer
         For iSubreddit = 0 To UBound(sSubreddits)
-            f.WriteLine(sSubreddits(iSubreddit))
+            swAbout.WriteLine(sSubreddits(iSubreddit))
         Next
-        f.Close()
+        swAbout.Close()
         ' The form closes straight after conversion, so the "Working..." title and wait cursor are
         ' not reset here.
         Me.Close()
