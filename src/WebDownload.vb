@@ -92,14 +92,9 @@ Public Class WebDownload
     ''' </summary>
     Public Shared Function s_META(ByRef sName As String, ByRef sHTML As String) As String
         Dim iTag As Integer
-        Dim iStart As Integer
-        Dim iLastCharFound As Integer
         Dim sArgName As String
 
-        iStart = 1
-        iLastCharFound = 1
-
-        iTag = zPARSEURL.i_FindTagArgumentNameEnd(sHTML, iLastCharFound, "META", "NAME")
+        iTag = zPARSEURL.i_FindTagArgumentNameEnd(sHTML, 1, "META", "NAME")
         While iTag > 0
             sArgName = zPARSEURL.s_GetTagArgument(iTag, sHTML)
             If sArgName = sName Or sArgName = "DC." + sName Then
@@ -108,7 +103,6 @@ Public Class WebDownload
                 Return zPARSEURL.s_FindTagArgument(sHTML, InStrRev(sHTML, "<", iTag), "META", "CONTENT")
             End If
 
-            iStart = iTag + 1
             iTag = zPARSEURL.i_FindTagArgumentNameEnd(sHTML, iTag + 1, "META", "NAME")
         End While
 
