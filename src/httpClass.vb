@@ -120,12 +120,11 @@ Public Class httpClass
         Dim hrqRequest As HttpWebRequest
         Dim hwcClient As WebHeaderCollection
         Dim srReader As StreamReader
-        Dim ex As Exception
 
         'turn sURL into an object that is of the type HttpWebRequest
         Try
             hrqRequest = WebRequest.Create(sURL)
-        Catch ex
+        Catch ex As Exception
             sgHTML = ""
             igHttpResponseType = HttpPermanentDownloadError
             Exit Sub
@@ -182,7 +181,7 @@ Public Class httpClass
                     srReader.Close()
                     hrqRequest.Abort()
                     hrsResponse.Close()
-                Catch ex
+                Catch ex As Exception
                     sgHTML = ""
                     Debug.WriteLine("Error getting URL:" + sURL + vbCrLf + ex.Message)
                     igHttpResponseType = HttpTempDownloadError
@@ -310,7 +309,6 @@ Public Class httpClass
     Public Shared Function by_GetURLDataBin(ByVal sURL As String, Optional ByRef sUserName As String = "", Optional ByRef sPassword As String = "") As Byte()
         Dim srDataGrabber As HttpWebRequest
         Dim stDataStream As Stream = Nothing
-        Dim ex As Exception
         Dim intBytesRead As Integer 'variable that stores the # of imgbytes read from webstream, if = zero then loop is exited
         Dim hrsResponse As HttpWebResponse = Nothing
         Try 'enters error handling
@@ -337,7 +335,7 @@ Public Class httpClass
             Loop Until intBytesRead = 0 'exits loop when all data is read from webstream
 
             Return msStream.ToArray 'converts memorystream back to bytearray, returns array and exits sub
-        Catch ex
+        Catch ex As Exception
             ' igLastMsgBoxAnswer holds the last MsgBox answer across calls. Answering No (7) silences every later
             ' failure prompt. Cancel (2) asks for confirmation and then ends the whole program.
             If igLastMsgBoxAnswer <> 7 Then
