@@ -338,9 +338,9 @@ Public Class httpClass
         Catch ex As Exception
             ' igLastMsgBoxAnswer holds the last MsgBox answer across calls. Answering No (7) silences every later
             ' failure prompt. Cancel (2) asks for confirmation and then ends the whole program.
-            If igLastMsgBoxAnswer <> 7 Then
+            If igLastMsgBoxAnswer <> MsgBoxResult.No Then
                 igLastMsgBoxAnswer = MsgBox("[by_GetURLDataBin] Can't download file - Show this message next time?" + vbCrLf + sURL, MsgBoxStyle.YesNoCancel, ex.Message)
-                If igLastMsgBoxAnswer = 2 Then
+                If igLastMsgBoxAnswer = MsgBoxResult.Cancel Then
                     If MsgBox("Are you sure you want to stop and quit?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                         End
                     End If
