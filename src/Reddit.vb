@@ -150,7 +150,6 @@ Module Reddit
             sOAuthToken = s_GetJsonValue(sResponseString, "access_token", 1, sResponseString.Length)
             sRefreshToken = s_GetJsonValue(sResponseString, "refresh_token", 1, sResponseString.Length)
             Dim sExpiry As String = s_GetJsonValue(sResponseString, "expires_in", 1, sResponseString.Length)
-            Dim sScope As String = s_GetJsonValue(sResponseString, "scope", 1, sResponseString.Length)
 
             Dim iExpiry As Integer = Val(sExpiry)
 
@@ -743,7 +742,6 @@ Module Reddit
             sgRedditOAuthToken = s_GetJsonValue(sResponseString, "access_token", 1, sResponseString.Length)
             sgRedditRefreshToken = s_GetJsonValue(sResponseString, "refresh_token", 1, sResponseString.Length)
             Dim sExpiry As String = s_GetJsonValue(sResponseString, "expires_in", 1, sResponseString.Length)
-            Dim sScope As String = s_GetJsonValue(sResponseString, "scope", 1, sResponseString.Length)
 
             Dim iExpiry As Integer = Val(sExpiry)
 
