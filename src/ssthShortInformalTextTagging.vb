@@ -1370,8 +1370,6 @@ Module ssthShortInformalTextTagging
       ByVal bIncludeNonstandardPunctuation As Boolean, ByVal bIncludeCorrectedSpellings As Boolean)
         Dim iEndPos As Integer
         Dim iLoopCount As Integer
-        Dim iWordStartPos(1000) As Integer
-        Dim iWordEndPos(1000) As Integer
         Dim iWordList() As Integer
         Dim iWordsInTextTotal As Integer
         Dim iTrigramPos As Integer
@@ -1443,8 +1441,6 @@ Module ssthShortInformalTextTagging
      ByVal bIncludeNonstandardPunctuation As Boolean, ByVal bIncludeCorrectedSpellings As Boolean)
         Dim iEndPos As Integer
         Dim iLoopCount As Integer
-        Dim iWordStartPos(1000) As Integer
-        Dim iWordEndPos(1000) As Integer
         Dim iWordList() As Integer
         Dim iWordsInTextTotal As Integer
         Dim iBigramPos As Integer
@@ -1506,8 +1502,6 @@ Module ssthShortInformalTextTagging
      ByVal bIncludeNonstandardPunctuation As Boolean, ByVal bIncludeCorrectedSpellings As Boolean)
         Dim iEndPos As Integer
         Dim iLoopCount As Integer
-        Dim iWordStartPos(1000) As Integer
-        Dim iWordEndPos(1000) As Integer
         Dim iWordList() As Integer
         Dim iWordsInTextTotal As Integer
         Dim iStartOfTextPos As Integer
