@@ -264,12 +264,9 @@ Partial Module twitterMonitor
         'Twitter IDs are a string like "12345678" and are basically a string of digits. We need to add 1 each time to ensure there is a unique ID which is one bigger than the must recent, and this routine does that.
 
         Dim i As Integer
-        Dim iCurrentIndex As Integer
         Dim nextCounter As String
 
         nextCounter = Convert.ToString(iuUnsigned)
-        Dim bCarry As Boolean = False
-        iCurrentIndex = nextCounter.Length
         For i = nextCounter.Length - 1 To 0 Step -1 'convert each digit on by one, starting from least significant end
             Select Case nextCounter.Substring(i, 1)
                 Case "9"
