@@ -242,12 +242,6 @@ Partial Module twitterMonitor
     End Function
 
     Private Sub ReportToRenvevik(ByRef sURLListFile As String, ByVal iDelayMiliseconds As Integer, ByVal iCount As Integer, ByRef frmForm As Form)
-        Dim sQuery As String
-        Dim webClient As System.Net.WebClient
-        Dim sReportText As String
-        Dim resStream As System.IO.Stream
-        Dim sr As System.IO.StreamReader
-        Dim sResults As String
     End Sub
 
     Public Sub ResponsiveSleep3(ByRef iMilliSeconds As Integer)
