@@ -191,7 +191,6 @@ Partial Module twitterMonitor
 
         'Items with no timestamps are older than 2008 and not useful for most analysis
 
-        Dim sDay As String
         Dim sItemText(iItemIDCount + 2) As String
         Dim iDayCount(iItemIDCount + 2) As Integer
         Dim iFirstTimeSeries(iItemIDCount + 2) As Integer
@@ -451,7 +450,6 @@ Partial Module twitterMonitor
     ''' </summary>
     Private Sub ExcludeTweetersFromWrongCountry(ByRef sCountry As String, ByRef iMatchingItemID() As Integer, ByRef iMatchingItemIDCount As Integer)
         Dim iItemPtr As Integer
-        Dim iTweeterID As Integer
         Dim iTweeterItems(igFeedCount + 1) As Integer
         Dim bChangeFlag As Boolean = False
 
@@ -473,7 +471,6 @@ Partial Module twitterMonitor
     ''' </summary>
     Private Sub ExcludeTweetersWithTooFewTweets(iMinTweetsToInclude As Integer, ByRef iMatchingItemID() As Integer, ByRef iMatchingItemIDCount As Integer)
         Dim iItemPtr As Integer
-        Dim iTweeterID As Integer
         Dim iTweeterItems(igFeedCount + 1) As Integer
         Dim bChangeFlag As Boolean = False
 
@@ -502,7 +499,6 @@ Partial Module twitterMonitor
     ''' </summary>
     Private Sub ExcludeTweetersWithTooManyTweets(iMinTweetsToExclude As Integer, ByRef iMatchingItemID() As Integer, ByRef iMatchingItemIDCount As Integer)
         Dim iItemPtr As Integer
-        Dim iTweeterID As Integer
         Dim iTweeterItems(igFeedCount + 1) As Integer
         Dim bChangeFlag As Boolean = False
 
