@@ -858,7 +858,7 @@ Partial Module twitterMonitor
         'works out first matching end bracket for a given start bracket
         Dim iPosEnd As Integer
         Dim iNumberOfOpenBrackets As Integer
-        Dim i, iLength As Integer
+        Dim i As Integer
         Dim iPosStart As Integer
         Dim sChar As String
 

@@ -59,11 +59,8 @@ Partial Module twitterMonitor
         Dim sr As System.IO.StreamReader
         Dim iMaxURLs As Integer
         Dim s As String
-        Dim i As Integer
         Dim sSearch As String
         Dim sIDs() As String
-        Dim iCurrentPossibleUsers As Integer
-        Dim bUseUsernames As Boolean
 
         ' Stored before reading so that SaveMonitoringURLs writes back to this file.
         sgTwitterURLListFile = sUsernamesFile 'So that we can resave it back later
@@ -317,7 +314,7 @@ Partial Module twitterMonitor
 
     Public Sub CollectTweetsByStatusID(ByVal sStatusIDListFile As String, ByVal sSaveResultsFile As String, ByRef frmForm As Form)
         Dim sr As System.IO.StreamReader, sw As System.IO.StreamWriter
-        Dim s As String, sa() As String
+        Dim s As String
 
         Dim iLines As Integer = i_CountLinesInFile(sStatusIDListFile, False)
         Dim iThisLine As Integer, iRateLimiting As Integer, iSecondsToWait As Integer
