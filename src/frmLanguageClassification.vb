@@ -274,7 +274,6 @@ Friend Class frmLanguageClassification
 
         Dim i As Integer
 
-        Dim lngTotalExtractedFeedCount As Integer
         Dim iIDList() As Integer
         Dim iIDLast As Integer
 
