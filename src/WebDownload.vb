@@ -118,7 +118,6 @@ Public Class WebDownload
         Dim sImage As String
         Dim iImg As Integer
         Dim iFound As Integer
-        Dim iCharPos As Integer
         Dim bLinkExists As Boolean
         Dim sURLPath As String
 
@@ -186,7 +185,6 @@ Public Class WebDownload
         Dim sFrame As String
         Dim iFrm As Integer
         Dim iFound As Integer
-        Dim iCharPos As Integer
         Dim bLinkExists As Boolean
         Dim sURLPath As String
 
@@ -371,7 +369,6 @@ Public Class WebDownload
         Dim iTagArgInstance As Integer
         Dim sChar As String
         Dim sEndChar As String
-        Dim iCharPos As Integer
         Dim bTerminated As Boolean
         Dim sRet As String
 
@@ -464,7 +461,6 @@ Public Class WebDownload
     ''' the "&gt;" of "&lt;br&gt;".
     ''' </summary>
     Public Shared Function s_TagName(ByRef sHTML As String) As String
-        Dim lTagStart As Integer
         Dim iLastCharPos As Integer
         Dim sChar As String
 
