@@ -136,7 +136,6 @@ Partial Module YouTubeV3
     Public Sub AllowOnlyOnePostFromEachUser(ByRef sSourceFolder As String, ByRef sFileNameEndingPattern As String, iAuthorCol As Integer)
         'NB iAuthorCol is 0 based here, not 1 based - so if you want the first column in a spreadsheet input 0
         Dim bOverWriteAllExistingFiles As Boolean = False
-        Dim sFullFilename As String
         Dim sFilenameImported As String
         Dim iFileCount As Integer
 
@@ -328,26 +327,18 @@ Partial Module YouTubeV3
 
         If sResultsOrder = "" Then sResultsOrder = "date"
 
-        Dim New_Record As String
         Dim sURL As String
         Dim sURL1 As String
         Dim sURL2 As String
-        Dim sURL3 As String
-        Dim sURL4 As String
         Dim sNextPageToken As String
         Dim sPrevPageToken As String
         Dim sEarliestVideoDate As String
         Dim iResultsGot As Integer
         Dim iTotalResults As Integer
 
-        Dim iCloseParen As Integer
-        Dim iCloseQuote As Integer
-        Dim iColonPos As Integer
         Dim iCount As Integer
         Dim iApiHits As Integer
         Dim dtStarted As Date = Now
-        Dim dEarliestVideoDate As Date
-        Dim dDateCheck As Date
         Dim sFirstPartOfURL As String
         Dim sLastPartOfURL As String
         Dim sThisQuery As String
@@ -515,7 +506,6 @@ Partial Module YouTubeV3
         Dim swOut As StreamWriter
         Dim swLog As StreamWriter
         Dim iLineCount As Integer
-        Dim iCount As Integer
 
         Dim iLineTotal As Integer = i_CountLinesInFile(sInputYouTubeVideoIDFile, False)
 
@@ -577,8 +567,6 @@ Partial Module YouTubeV3
         Dim swOut As StreamWriter
         Dim swLog As StreamWriter
         Dim iLineCount As Integer
-        Dim iCount As Integer
-        Dim sJson As String
 
         Dim iLineTotal As Integer = i_CountLinesInFile(sInputYouTubeChannelIdFile, False)
 
@@ -666,11 +654,6 @@ Partial Module YouTubeV3
 
         Dim sChannelJson As String
         Dim sURL As String
-        Dim sURL1 As String
-        Dim sURL2 As String
-        Dim sURL3 As String
-        Dim sURL4 As String
-        Dim swJsonLogFile As StreamWriter
 
         If bChannelIDsAreUsernames Then
             sURL = twitter.s_WebRoot("https://www.googleapis.com/youtube/v3/") & "channels?part=" & sChannelInfoToGetPartList & "&forUsername=" & s_URLEncode(sChannelID) & "&key=" & sgYouTubeV3BrowserKey
@@ -693,11 +676,6 @@ Partial Module YouTubeV3
 
         Dim sVideoJson As String
         Dim sURL As String
-        Dim sURL1 As String
-        Dim sURL2 As String
-        Dim sURL3 As String
-        Dim sURL4 As String
-        Dim swJsonLogFile As StreamWriter
 
         sURL = twitter.s_WebRoot("https://www.googleapis.com/youtube/v3/") & "videos?part=" & sVideoInfoToGetPartList & "&id=" & s_URLEncode(sVideoID) & "&key=" & sgYouTubeV3BrowserKey
 
@@ -1025,7 +1003,6 @@ Partial Module YouTubeV3
 
         Dim swOutComments As StreamWriter
         Dim swOutJson As StreamWriter
-        Dim sNextPageToken As String
         Dim srIn As StreamReader
 
         Dim sYouTubeID As String
@@ -1215,7 +1192,6 @@ Partial Module YouTubeV3
     End Sub
     Private Sub ExtractCommentsFromYouTubeJson(ByRef sJson As String, ByRef sNextPageToken As String)
 
-        Dim iCommentPrevCount As Integer
         Dim sOneCommentsJson As String
         Dim iNext As Integer
         Dim iCurr As Integer
@@ -1813,7 +1789,6 @@ Partial Module YouTubeV3
         ' Recounted from zero on every call and sized to igYouTubeV3IdListMax so it lines up with
         ' the list positions.
         ReDim igYouTubeV3IdMatchingComments(igYouTubeV3IdListMax)
-        Dim iCount As Integer
         Dim iPos As Integer
         'counts number of comments per video thats are in matches. Doesn't save output to file yet
         Dim sTitle As String
