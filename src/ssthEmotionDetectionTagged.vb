@@ -56,7 +56,7 @@ Module ssthEmotionDetectionTagged
     Public bgDebugLogResults As Boolean = False
 
     Public Function s_ListCurrentOptions() As String
-        Dim sSO, sMethod, sSummary, strSessionRow As String
+        Dim sSO As String
 
         sSO = "SentiStrengthFolder=" & sgSentiStrengthFolder & vbCrLf _
             & "EmotionLookupTable=" & sgEmotionLookupTable & vbCrLf
@@ -95,7 +95,6 @@ Module ssthEmotionDetectionTagged
         'format is word <tab> integer score
         If bgEmotionDictionaryLoaded And bOverrideAllLoadedData = False Then Exit Sub
         Dim strLine, strArray() As String, sFN As String
-        Dim iFileRecreated As Integer
 
         If sEmotion = "" Then
             ' A backslash after the first character makes both table names count as full paths
@@ -178,7 +177,6 @@ Module ssthEmotionDetectionTagged
         'format is word <tab> integer score
         If bgEmotionWordSecondaryDictionaryLoaded And bOverrideAllLoadedData = False Then Exit Sub
         Dim strLine, strArray() As String, sFN As String
-        Dim iFileRecreated As Integer
 
         If sgEmotionLookupTable IsNot Nothing AndAlso sgEmotionLookupTable.IndexOf("\") > 0 Then
             sFN = sgEmotionLookupTableSecondary
@@ -263,7 +261,6 @@ Module ssthEmotionDetectionTagged
         End If
 
         Dim strLine, strArray() As String
-        Dim iFileRecreated As Integer
         ReadFileSortFileSaveFile(sgSentiStrengthFolder & sgBoosterWordList, sgSentiStrengthFolder & sgBoosterWordList, bgOpenFilesInUTF8)
         igBoosterWordMax = 5000 'initial value
         igBoosterWordCount = 0
@@ -318,7 +315,6 @@ Module ssthEmotionDetectionTagged
             sgQuestionWord(igQuestionWordCount) = "what "
         Else
             Dim strLine As String
-            Dim iFileRecreated As Integer
             ReadFileSortFileSaveFile(sgSentiStrengthFolder & sgQuestionWordList, sgSentiStrengthFolder & sgQuestionWordList, bgOpenFilesInUTF8)
 
             Dim oSR As New IO.StreamReader(sgSentiStrengthFolder & sgQuestionWordList)
@@ -361,7 +357,6 @@ Module ssthEmotionDetectionTagged
         End If
 
         Dim strLine, strArray() As String
-        Dim iFileRecreated As Integer
         ReadFileSortFileSaveFile(sgSentiStrengthFolder & sgNegatingWordList, sgSentiStrengthFolder & sgNegatingWordList, bgOpenFilesInUTF8)
         igNegatingWordMax = 5000 'initial value
         igNegatingWordCount = 0
@@ -404,7 +399,6 @@ Module ssthEmotionDetectionTagged
         End If
 
         Dim strLine, strArray() As String
-        Dim iFileRecreated As Integer
         ReadFileSortFileSaveFile(sgSentiStrengthFolder & sgEmoticonLookupTable, sgSentiStrengthFolder & sgEmoticonLookupTable, bgOpenFilesInUTF8)
         igEmoticonMax = 5000 'initial value
         igEmoticonCount = 0
@@ -681,7 +675,6 @@ Module ssthEmotionDetectionTagged
         Dim sTaggedEmoticon As String = "", sUntaggedEmoticon As String = "", sPunctuationEmphasis As String = "" 'Initialise empty string
         Dim t As Integer = iStart
         Dim iLookupWordID As Integer 'the ID of the word in the lookup dictionary
-        Dim sPossibleEmotionExtract As String
         Dim iLastBooster As Integer
         Dim bNegated As Boolean = False
         Dim iMinusWordsSinceNegative As Integer
@@ -1034,7 +1027,7 @@ Module ssthEmotionDetectionTagged
         Dim strSentiStrengthDataURL As String = sgSentiStrengthUrl & "SentStrength_Data/"
         Dim sDirectory As String = sgRSSDataFolder & "SentiStrength_Data"
 
-        Dim sLanguage(15), sCurrentContent As String
+        Dim sLanguage(15) As String
         ' Cancel or non-numeric input gives 0, which leaves the Select without downloading.
         Dim iLanguage As Integer = CInt(Val(InputBox("Which language would you like to classify sentiment in?" & vbCrLf _
                                                & "1 English" & vbCrLf _
@@ -1096,7 +1089,7 @@ Module ssthEmotionDetectionTagged
     Private Sub DownloadSentimentFiles(ByRef sLanguageURL As String)
         Dim sDirectory As String = sgRSSDataFolder & "SentiStrength_Data"
 
-        Dim bSuccess, bDownloadFile As Boolean
+        Dim bDownloadFile As Boolean
         Dim sCurrentContent As String
         ' Derives the language name written to about.txt. E.g. ".../SentStrength_Data/dutch/"
         ' gives "/dutch", keeping the slash. A URL ending at "_Data/" has nothing after it and
@@ -1295,10 +1288,10 @@ Module ssthEmotionDetectionTagged
     End Sub
 
     Public Sub DetectCitationsInMozdehPlainTextFile(ByVal sMozdehPlainTextFile As String, ByVal swSaveCitations As IO.StreamWriter)
-        Dim t, sContent, sName As String
+        Dim t, sName As String
         Dim oSR As IO.StreamReader
         'open file for reading
-        Dim strBuffer As String = "", iItemID, iPos, iNeg, iCitations As Integer, dDate As Date
+        Dim strBuffer As String = "", iItemID, iPos, iCitations As Integer, dDate As Date
 
         Try
             oSR = New IO.StreamReader(sMozdehPlainTextFile)
