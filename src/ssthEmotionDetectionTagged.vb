@@ -1288,7 +1288,7 @@ Module ssthEmotionDetectionTagged
     End Sub
 
     Public Sub DetectCitationsInMozdehPlainTextFile(ByVal sMozdehPlainTextFile As String, ByVal swSaveCitations As IO.StreamWriter)
-        Dim t, sName As String
+        Dim sLine, sName As String
         Dim oSR As IO.StreamReader
         'open file for reading
         Dim strBuffer As String = "", iItemID, iPos, iCitations As Integer, dDate As Date
@@ -1300,20 +1300,20 @@ Module ssthEmotionDetectionTagged
             Exit Sub
         End Try
 
-        t = oSR.ReadLine
-        Do Until t Is Nothing
+        sLine = oSR.ReadLine
+        Do Until sLine Is Nothing
             ' A line counts as an item header only if it is longer than 25 characters and contains
             ' "<!--itemstart ". All other lines join the current item's text.
-            If t.Length > 25 AndAlso t.IndexOf("<!--itemstart ") >= 0 Then
+            If sLine.Length > 25 AndAlso sLine.IndexOf("<!--itemstart ") >= 0 Then
                 If strBuffer <> "" Then
                     swSaveCitations.WriteLine(iItemID & Chr(9) & iCitations)
                     strBuffer = ""
                 End If
-                ExtractDataFromFeedItemHeading(t, dDate, iItemID, iPos, iCitations, False, sName, "")
+                ExtractDataFromFeedItemHeading(sLine, dDate, iItemID, iPos, iCitations, False, sName, "")
             Else
-                strBuffer &= t & vbCrLf
+                strBuffer &= sLine & vbCrLf
             End If
-            t = oSR.ReadLine
+            sLine = oSR.ReadLine
         Loop
 
         ' Flushes the last item, which no following header would close.
