@@ -454,7 +454,7 @@ Module ssthEmotionDetectionTagged
         'split passage into Sentences
         Dim iSentenceTotal, iLastSentenceEndIndex, iSentenceStart As Integer
         ' Indexes 1 to 1000 hold sentence scores; 0 is unused.
-        Dim iSentencePos(1000), iSentenceNeg(1000) As Integer, iP, [iN], iPMax, iNMin As Integer
+        Dim iSentencePos(1000), iSentenceNeg(1000) As Integer, iPosMax, iNegMin, iPosSum, iNegSum As Integer
         Dim sSentenceEmotionRationale As String = "", sSentenceTranslation As String = ""
 
         ' Neutral is 1 and -1, never 0. Empty text returns these values with no rationale.
@@ -503,13 +503,13 @@ Module ssthEmotionDetectionTagged
         iNegative = 0
         For iSentence = 1 To iSentenceTotal
 
-            ' In this loop iNMin and iPMax collect sums of sentence scores, while [iN] and iP keep
+            ' In this loop iNegSum and iPosSum collect sums of sentence scores, while iNegMin and iPosMax keep
             ' the single lowest and highest. The branch below picks which pair is used.
-            iNMin += iSentenceNeg(iSentence)
-            If [iN] > iSentenceNeg(iSentence) Then [iN] = iSentenceNeg(iSentence)
+            iNegSum += iSentenceNeg(iSentence)
+            If iNegMin > iSentenceNeg(iSentence) Then iNegMin = iSentenceNeg(iSentence)
 
-            iPMax += iSentencePos(iSentence)
-            If iP < iSentencePos(iSentence) Then iP = iSentencePos(iSentence)
+            iPosSum += iSentencePos(iSentence)
+            If iPosMax < iSentencePos(iSentence) Then iPosMax = iSentencePos(iSentence)
 
         Next
 
@@ -517,12 +517,12 @@ Module ssthEmotionDetectionTagged
             ' Int floors toward minus infinity after 0.5 is added to the sum, not to the mean.
             ' E.g. sum 7 over 3 sentences gives Int(2.5) = 2; sum -7 over 3 gives Int(-2.17) = -3.
             ' iSentenceTotal is at least 1 for any non-empty text.
-            iPositive = Int((iPMax + 0.5) / iSentenceTotal)
-            iNegative = Int((iNMin + 0.5) / iSentenceTotal)
+            iPositive = Int((iPosSum + 0.5) / iSentenceTotal)
+            iNegative = Int((iNegSum + 0.5) / iSentenceTotal)
             sEmotionRationale &= "[[[" & iPositive & "," & iNegative & " av of " & iSentenceTotal & " sentences]]]"
         ElseIf igEmotionParagraphCombineMethod = EmotionParagraphCombineMax Then
-            iPositive = iP
-            iNegative = [iN]
+            iPositive = iPosMax
+            iNegative = iNegMin
             sEmotionRationale &= "[[[" & iPositive & "," & iNegative & " max of sentences]]]"
         End If
         ' Averages or sentences without scores can give 0; the scale floor is +1 and -1.
