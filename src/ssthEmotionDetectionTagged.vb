@@ -570,37 +570,37 @@ Module ssthEmotionDetectionTagged
             'Put result in order
             'Combine different sentence orders (average or max)
             Dim sSentenceTranslationLC As String
-            Dim iP, iPMax, [iN], iNMin As Integer
+            Dim iPosSum, iPosMax, iNegSum, iNegMin As Integer
             For i = 1 To iSentenceWordTotal
                 If fSentenceWordEmotion(i) < 0 Then
-                    [iN] += fSentenceWordEmotion(i)
+                    iNegSum += fSentenceWordEmotion(i)
                     ' Math.Round to one decimal, then CInt rounds half to even. E.g. -2.6 becomes
                     ' -3 and 1.6 becomes 2.
-                    If iNMin > fSentenceWordEmotion(i) Then iNMin = CInt(Math.Round(fSentenceWordEmotion(i), 1))
+                    If iNegMin > fSentenceWordEmotion(i) Then iNegMin = CInt(Math.Round(fSentenceWordEmotion(i), 1))
                 ElseIf fSentenceWordEmotion(i) > 0 Then
-                    iP += fSentenceWordEmotion(i)
-                    If iPMax < fSentenceWordEmotion(i) Then iPMax = CInt(Math.Round(fSentenceWordEmotion(i), 1))
+                    iPosSum += fSentenceWordEmotion(i)
+                    If iPosMax < fSentenceWordEmotion(i) Then iPosMax = CInt(Math.Round(fSentenceWordEmotion(i), 1))
                 End If
             Next
             ' Moves the strongest base-0 word back onto the 1-5 scale, e.g. a strongest word of 2
             ' gives a sentence score of 3. A sentence with no negative words ends at -1, never 0.
-            iNMin -= 1 'Uncomment if NegEmo is changed to start at 1 in weighting terms
-            iPMax += 1
+            iNegMin -= 1 'Uncomment if NegEmo is changed to start at 1 in weighting terms
+            iPosMax += 1
             ' Shifts each word's base-0 value by one so the average lands on the 1-5 scale. E.g. 4
-            ' words with positive values summing 2 give iP = 6, and Int((6 + 0.5) / 4) = 1.
-            [iN] = [iN] - iSentenceWordTotal
-            iP = iP + iSentenceWordTotal
+            ' words with positive values summing 2 give iPosSum = 6, and Int((6 + 0.5) / 4) = 1.
+            iNegSum = iNegSum - iSentenceWordTotal
+            iPosSum = iPosSum + iSentenceWordTotal
             'value decrease due to a negation is multiplied greater when there are lots of words
 
             If igEmotionSentenceCombineMethod = EmotionSentenceCombineAverage Then
                 'For Minimum (negative emotion score) and Maximum (positive emotion score) over sentence term from the mean positive and negative weighted score			
-                iPositive = Int((iP + 0.5) / iSentenceWordTotal) 'round (up) from 0.5
-                iNegative = Int(([iN] + 0.5) / iSentenceWordTotal)
+                iPositive = Int((iPosSum + 0.5) / iSentenceWordTotal) 'round (up) from 0.5
+                iNegative = Int((iNegSum + 0.5) / iSentenceWordTotal)
                 If bgReportClassificationRationale Then sSentenceEmotionRationale &= " [[Sentence=" & iNegative & "," & iPositive & "=word average, 1-5]]"
 
             ElseIf igEmotionSentenceCombineMethod = EmotionSentenceCombineMax Then
-                iPositive = iPMax
-                iNegative = iNMin
+                iPositive = iPosMax
+                iNegative = iNegMin
                 If bgReportClassificationRationale Then sSentenceEmotionRationale &= " [[Sentence=" & iNegative & "," & iPositive & "=word max, 1-5]]"
             End If
 
