@@ -929,7 +929,7 @@ Module ssthShortInformalTextTagging
         End If
 
         Dim srReader As New IO.StreamReader(sSourceFile)
-        Dim srWriter As New IO.StreamWriter(sTaggedTargetFile)
+        Dim swWriter As New IO.StreamWriter(sTaggedTargetFile)
         InitialiseDictionary(ssthEmotionDetectionTagged.bgOpenFilesInUTF8, False)
         InitialiseSlangLookupTable(False)
         Call ssthEmotionDetectionTagged.InitialiseEmoticonLookupTable(False)
@@ -949,7 +949,7 @@ Module ssthShortInformalTextTagging
                     If iTextColumn <= UBound(sData) Then
                         sComment = sData(iTextColumn)
                         sTaggedComment = s_ParseAndTagComment(sComment)
-                        srWriter.WriteLine(sLine & vbTab & sTaggedComment)
+                        swWriter.WriteLine(sLine & vbTab & sTaggedComment)
                         ' Example: a row with columns pos, neg and text has UBound 2, so the tag
                         ' goes in column 4.
                         iTagCol = UBound(sData) + 2
@@ -963,12 +963,12 @@ Module ssthShortInformalTextTagging
                             igLoadedTextFilesNeg(igLoadedTextFilesCount) = CInt(Val(sData(1)))
                         End If
                     Else
-                        srWriter.WriteLine(sLine)
+                        swWriter.WriteLine(sLine)
                     End If
                 Else
                     sComment = sLine
                     sTaggedComment = s_ParseAndTagComment(sComment)
-                    srWriter.WriteLine(sLine & vbTab & sTaggedComment)
+                    swWriter.WriteLine(sLine & vbTab & sTaggedComment)
                     ' A row without a tab is just the comment, so its tag goes in column 2 and its
                     ' scores stay 0.
                     iTagCol = 2
@@ -984,7 +984,7 @@ Module ssthShortInformalTextTagging
             sLine = srReader.ReadLine
         End While
         srReader.Close()
-        srWriter.Close()
+        swWriter.Close()
         iTagCol = iMaxTagCol
     End Sub
 
