@@ -186,7 +186,7 @@ Partial Module twitterMonitor
 
         ' Set once per process and never updated here, so without a date column every post goes
         ' into the file for the day of the first call.
-        Static sgLastTimeSeriesDateTimeInfo As Date = Now
+        Static dFirstCallTime As Date = Now
         ' Persists across calls and conversions. The writer stays open while consecutive posts
         ' fall on the same day, and a post from another day closes it and opens that day's file.
         Static sgLastTimeSeriesFilename As String
@@ -231,7 +231,7 @@ Partial Module twitterMonitor
                 dCurrentTweetAt = d_GetTwitterYouTubeOrScopusOrUnixDate(sData(iDateCol))
             Else
 
-                dCurrentTweetAt = sgLastTimeSeriesDateTimeInfo
+                dCurrentTweetAt = dFirstCallTime
             End If
 
             If bWithinDateRange AndAlso b_TextPassesAtAndHashCountTest(sData(iTextCol), iMaxAts, iMaxHashes) Then
