@@ -144,7 +144,7 @@ Partial Module twitterMonitor
 
         Dim iFiles(UBound(sOriginalDataFiles)) As Integer
         Dim i, iCount, iNewCount As Integer
-        Dim sFNNE As String
+        Dim sFilteredFileName As String
         Dim sNewFiles() As String
 
         For i = 0 To UBound(sOriginalDataFiles)
@@ -158,12 +158,12 @@ Partial Module twitterMonitor
             ' Builds the name this file's filtered twin would have, so the unfiltered file is
             ' blanked when the twin sits next to it in sorted order. Only the immediate neighbours
             ' are checked.
-            sFNNE = s_ChopFileNameExtension(sOriginalDataFiles(iFiles(i))) & "_AllFiltered.txt"
-            If i > 0 AndAlso sFNNE = sOriginalDataFiles(iFiles(i - 1)) Then
+            sFilteredFileName = s_ChopFileNameExtension(sOriginalDataFiles(iFiles(i))) & "_AllFiltered.txt"
+            If i > 0 AndAlso sFilteredFileName = sOriginalDataFiles(iFiles(i - 1)) Then
                 sOriginalDataFiles(iFiles(i)) = ""
                 iCount = iCount + 1
             End If
-            If i < UBound(sOriginalDataFiles) AndAlso sFNNE = sOriginalDataFiles(iFiles(i + 1)) Then
+            If i < UBound(sOriginalDataFiles) AndAlso sFilteredFileName = sOriginalDataFiles(iFiles(i + 1)) Then
                 sOriginalDataFiles(iFiles(i)) = ""
                 iCount = iCount + 1
             End If
