@@ -392,7 +392,7 @@ Next_Post:
         Dim sAuthorArray() As String
         Dim sTextToMatch() As String = Nothing
         Dim iLines() As Integer
-        Dim sNumberOfFiles As Integer
+        Dim iErrors As Integer
         Dim iTotalLinesCount As Integer
         Dim sLine As String
         Dim sinputFileNoExt As String
@@ -453,7 +453,7 @@ Next_Post:
                     WriteCommentAndDummyInfo(sLine, sinputFileNoExt, dateNow, sTextToMatch, bFilterOutHTMLFromText, _
                                              iEntry, sSubredditArray, sAuthorArray, sMappedColumnInfo, _
                                              iarrCommentPosition, iLines, idArray, iArraySize, sTimeSeriesFolder, _
-                                                sinputFileNoExt, swSortedFile, sNumberOfFiles, sBadLine)
+                                                sinputFileNoExt, swSortedFile, iErrors, sBadLine)
                 End If
                 sLine = reader.ReadLine() ' read line
             Loop
@@ -467,7 +467,7 @@ Next_Post:
         End If
         MakeRssIndex(sSubredditArray, sAuthorArray, sMappedColumnInfo, idArray, False, sTargetFolder)
         ' Only the count and the first bad line are shown.
-        If sNumberOfFiles > 0 Then MsgBox(CStr(sNumberOfFiles) & " errors processing file - the first error was" & vbCrLf & sBadLine, , "ConvertTextFilesToMozdehFormatUTF8")
+        If iErrors > 0 Then MsgBox(CStr(iErrors) & " errors processing file - the first error was" & vbCrLf & sBadLine, , "ConvertTextFilesToMozdehFormatUTF8")
 
     End Sub
 
