@@ -385,13 +385,13 @@ Next_Post:
 
         Dim iCount As Integer
         Dim iEntry As Integer
-        Dim iarrCommentPosition() As Integer
+        Dim iSourceURLLessPtr() As Integer
         Dim iArraySize As Integer
-        Dim sSubredditArray() As String
-        Dim sMappedColumnInfo() As String
-        Dim sAuthorArray() As String
+        Dim sSourceURL() As String
+        Dim sAuthorName() As String
+        Dim sSourceURLLabel() As String
         Dim sTextToMatch() As String = Nothing
-        Dim iLines() As Integer
+        Dim iSourceURLMorePtr() As Integer
         Dim iErrors As Integer
         Dim iTotalLinesCount As Integer
         Dim sLine As String
@@ -403,7 +403,7 @@ Next_Post:
         Dim swSortedFile As StreamWriter = Nothing
         Dim iLineCount As Integer
         Dim iDateCol As Integer = -1
-        Dim idArray As Integer = 0
+        Dim iURLCount As Integer = 0
 
         If sTextsToMatch <> "" Then sTextToMatch = sTextsToMatch.Trim("|"c).Split("|"c)
 
@@ -425,11 +425,11 @@ Next_Post:
             If iArraySize = 0 Then ' alloc some space for the index
                 If iTotalLinesCount < 1 Then iTotalLinesCount = modBasicFileOperations.i_CountLinesInFile(surveyFiles(iCount), False)
                 iArraySize = iTotalLinesCount
-                ReDim sSubredditArray(iArraySize)
-                ReDim sMappedColumnInfo(iArraySize)
-                ReDim sAuthorArray(iArraySize)
-                ReDim iarrCommentPosition(iArraySize)
-                ReDim iLines(iArraySize)
+                ReDim sSourceURL(iArraySize)
+                ReDim sAuthorName(iArraySize)
+                ReDim sSourceURLLabel(iArraySize)
+                ReDim iSourceURLLessPtr(iArraySize)
+                ReDim iSourceURLMorePtr(iArraySize)
             End If
 
             ' Open reader stream of the current original file
@@ -451,8 +451,8 @@ Next_Post:
                         Application.DoEvents()
                     End If
                     WriteCommentAndDummyInfo(sLine, sinputFileNoExt, dateNow, sTextToMatch, bFilterOutHTMLFromText, _
-                                             iEntry, sSubredditArray, sAuthorArray, sMappedColumnInfo, _
-                                             iarrCommentPosition, iLines, idArray, iArraySize, sTimeSeriesFolder, _
+                                             iEntry, sSourceURL, sSourceURLLabel, sAuthorName, _
+                                             iSourceURLLessPtr, iSourceURLMorePtr, iURLCount, iArraySize, sTimeSeriesFolder, _
                                                 sinputFileNoExt, swSortedFile, iErrors, sBadLine)
                 End If
                 sLine = reader.ReadLine() ' read line
@@ -465,7 +465,7 @@ Next_Post:
             swSortedFile.Close()
             Application.DoEvents()
         End If
-        MakeRssIndex(sSubredditArray, sAuthorArray, sMappedColumnInfo, idArray, False, sTargetFolder)
+        MakeRssIndex(sSourceURL, sSourceURLLabel, sAuthorName, iURLCount, False, sTargetFolder)
         ' Only the count and the first bad line are shown.
         If iErrors > 0 Then MsgBox(CStr(iErrors) & " errors processing file - the first error was" & vbCrLf & sBadLine, , "ConvertTextFilesToMozdehFormatUTF8")
 
