@@ -409,9 +409,8 @@ Next_Post:
 
         If Not Directory.Exists(sTimeSeriesFolder) Then Directory.CreateDirectory(sTimeSeriesFolder)
         If Not Directory.Exists(sRawDataFolder) Then Directory.CreateDirectory(sRawDataFolder)
-        ' check all csv files in sourcedirectory and add comments with the specified subreddit to a text file in raw data sub directory
-        Dim sourceDirectory As String = sOriginalDataFolder
-        Dim surveyFiles() As String = Directory.GetFiles(sourceDirectory, sFileNameEndingPattern)
+        ' check all csv files in sOriginalDataFolder and add comments with the specified subreddit to a text file in raw data sub directory
+        Dim surveyFiles() As String = Directory.GetFiles(sOriginalDataFolder, sFileNameEndingPattern)
 
         ' Sorting fixes the order in which files, and so their entries, reach the index.
         Sort.QuickSortStrings(surveyFiles, 0, UBound(surveyFiles), 0)
