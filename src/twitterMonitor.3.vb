@@ -410,19 +410,19 @@ Next_Post:
         If Not Directory.Exists(sTimeSeriesFolder) Then Directory.CreateDirectory(sTimeSeriesFolder)
         If Not Directory.Exists(sRawDataFolder) Then Directory.CreateDirectory(sRawDataFolder)
         ' check all csv files in sOriginalDataFolder and add comments with the specified subreddit to a text file in raw data sub directory
-        Dim surveyFiles() As String = Directory.GetFiles(sOriginalDataFolder, sFileNameEndingPattern)
+        Dim sSourceFiles() As String = Directory.GetFiles(sOriginalDataFolder, sFileNameEndingPattern)
 
         ' Sorting fixes the order in which files, and so their entries, reach the index.
-        Sort.QuickSortStrings(surveyFiles, 0, UBound(surveyFiles), 0)
-        For iCount = 0 To UBound(surveyFiles) ' for each file
-            sinputFileNoExt = modBasicFileOperations.s_GetFileNameOfFileWithoutExtension(surveyFiles(iCount))
+        Sort.QuickSortStrings(sSourceFiles, 0, UBound(sSourceFiles), 0)
+        For iCount = 0 To UBound(sSourceFiles) ' for each file
+            sinputFileNoExt = modBasicFileOperations.s_GetFileNameOfFileWithoutExtension(sSourceFiles(iCount))
 
             iLineCount = 0
             ' The arrays are sized once, from the first file's line count, and later files reuse
             ' them. If that file has no lines the size stays zero and the next file is counted
             ' instead.
             If iArraySize = 0 Then ' alloc some space for the index
-                If iTotalLinesCount < 1 Then iTotalLinesCount = modBasicFileOperations.i_CountLinesInFile(surveyFiles(iCount), False)
+                If iTotalLinesCount < 1 Then iTotalLinesCount = modBasicFileOperations.i_CountLinesInFile(sSourceFiles(iCount), False)
                 iArraySize = iTotalLinesCount
                 ReDim sSourceURL(iArraySize)
                 ReDim sAuthorName(iArraySize)
@@ -432,9 +432,9 @@ Next_Post:
             End If
 
             ' Open reader stream of the current original file
-            Dim reader As StreamReader = New StreamReader(surveyFiles(iCount))
+            Dim reader As StreamReader = New StreamReader(sSourceFiles(iCount))
             If Not frmform Is Nothing Then
-                frmform.Text = "Adding to index: " & surveyFiles(iCount)
+                frmform.Text = "Adding to index: " & sSourceFiles(iCount)
                 Application.DoEvents()
             End If
 
