@@ -99,7 +99,7 @@ Partial Module twitterMonitor
         ' return false if we should terminate monitoring due to reaching the limit of queries for this connection
 
         Static iTwitterCallCount As Integer ' number of requests made so far
-        Dim dDateWindowMilliSecs As Integer
+        Dim iDateWindowMilliSecs As Integer
         Dim iNext As Integer = 1 ' next URL to get
         Dim dEarliestMonitorTime As System.DateTime = dNextMonitorTime(1)
         Dim iIndex As Integer
@@ -115,14 +115,14 @@ Partial Module twitterMonitor
 
         If dEarliestMonitorTime > Now() Then ' we wait together so as to show regular progress to user
             ' An Integer count of milliseconds fits waits up to about 24.8 days.
-            dDateWindowMilliSecs = dEarliestMonitorTime.Subtract(Now()).TotalMilliseconds ' we can afford to wait this long
+            iDateWindowMilliSecs = dEarliestMonitorTime.Subtract(Now()).TotalMilliseconds ' we can afford to wait this long
             Application.DoEvents()
             frmForm.Text = CStr(iTwitterCallCount) & " requests. Next=" & sgTwitterURLLabel(iNext) & ". Last got:" & igTwitterEntries & " " & sgTwitterWarning
             Application.DoEvents()
             ' CInt rounds half to even, so a wait of 1,400 ms gives one sleep, 2,500 ms gives two
             ' and 3,500 ms gives four. A fetch can therefore start up to half a second before it
             ' is due.
-            For iIndex = 1 To CInt(dDateWindowMilliSecs / 1000) ' we wait in short sleeps so that we can terminate monitoring if the user changes his/her mind
+            For iIndex = 1 To CInt(iDateWindowMilliSecs / 1000) ' we wait in short sleeps so that we can terminate monitoring if the user changes his/her mind
                 ResponsiveSleep(1000)
                 ' Returning False here ends the caller's loop.
                 If bgTwitterKeepMonitoring = False Then Return False
@@ -179,7 +179,7 @@ Partial Module twitterMonitor
             Application.DoEvents()
             swResultsSummary = New StreamWriter(sSaveResultsFile, True, System.Text.Encoding.UTF8)
             ' have we reached the maximum number of URLs we get sent each 15 minutes?
-            If bReportToRenvevik = True Then ReportToRenvevik(sURLListFile, dDateWindowMilliSecs, iTwitterCallCount, frmForm)
+            If bReportToRenvevik = True Then ReportToRenvevik(sURLListFile, iDateWindowMilliSecs, iTwitterCallCount, frmForm)
 
         End If
 
