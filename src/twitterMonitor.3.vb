@@ -487,8 +487,8 @@ Next_Post:
         Dim srInFile As StreamReader
         Dim swOutFile() As StreamWriter ' we start with 1,000 elements in this array
         Dim sFields() As String
-        Dim iLineCount As Integer
-        Dim sPrevIndex As Integer
+        Dim iFileCount As Integer
+        Dim iPrevFileCount As Integer
         Dim iArraySize As Integer
         Dim iFile As Integer
         Dim iPosition As Integer
@@ -560,7 +560,7 @@ Next_Post:
                     ' Nothing at the start, so the first row always triggers a lookup.
                     If sFilenames(iPosition) <> sFilename Then ' we have a Next time period
                         ' get the Next stream writer from the trie based on date to print the posts to
-                        If iLineCount = iArraySize Then ' make more space
+                        If iFileCount = iArraySize Then ' make more space
                             iArraySize *= 2
                             ReDim Preserve swOutFile(iArraySize)
                             ReDim Preserve sFilenames(iArraySize)
@@ -568,12 +568,12 @@ Next_Post:
                             ReDim Preserve iLines(iArraySize)
                         End If
 
-                        sPrevIndex = iLineCount
-                        iPosition = Trie.i_GetTriePositionForString(sFilename, sFilenames, iSortIndex, iLines, iLineCount, False)
+                        iPrevFileCount = iFileCount
+                        iPosition = Trie.i_GetTriePositionForString(sFilename, sFilenames, iSortIndex, iLines, iFileCount, False)
                         ' A writer is opened only when the trie added a new name. A period met
                         ' again, even from a later input file, keeps appending to the same writer,
                         ' so its header comes from the first input file that reached it.
-                        If sPrevIndex <> iLineCount Then
+                        If iPrevFileCount <> iFileCount Then
                             swOutFile(iPosition) = New StreamWriter(sNewFolder & "\" & sFilename)
                             swOutFile(iPosition).WriteLine(sPrevLine)
                         End If
@@ -587,8 +587,8 @@ Next_Post:
             Loop
             srInFile.Close()
         Next
-        ' Writers sit at positions 1 to iLineCount, matching the trie.
-        For iFile = 1 To iLineCount
+        ' Writers sit at positions 1 to iFileCount, matching the trie.
+        For iFile = 1 To iFileCount
             swOutFile(iFile).Close()
             Application.DoEvents()
         Next
@@ -596,13 +596,13 @@ Next_Post:
         ' Now, all comments are in a file by period of the first tweet for the period
         ' all comments in each file are still in order of appearance
 
-        For iFile = 1 To iLineCount
+        For iFile = 1 To iFileCount
             ' The same .bak pattern as in filtering: the message only pauses, and File.Move throws
             ' if the .bak remains.
             If File.Exists(sNewFolder & "\" & sFilenames(iFile) & ".bak") Then MsgBox("Please move or delete file: " & sNewFolder & "\" & sFilenames(iFile) & ".bak")
             File.Move(sNewFolder & "\" & sFilenames(iFile), sNewFolder & "\" & sFilenames(iFile) & ".bak")
             If Not frmform Is Nothing Then
-                frmform.Text = CStr(iFile) & "/" & CStr(iLineCount) & ": selecting one post per user in period"
+                frmform.Text = CStr(iFile) & "/" & CStr(iFileCount) & ": selecting one post per user in period"
                 Application.DoEvents()
             End If
 
