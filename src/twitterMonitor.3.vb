@@ -498,8 +498,8 @@ Next_Post:
         Dim dDate As Date
         Dim sFilename As String
         Dim iMaxCol As Integer
-        Dim iLines() As Integer
-        Dim iSortIndex() As Integer
+        Dim iFilenameMorePtr() As Integer
+        Dim iFilenameLessPtr() As Integer
 
 
         iMaxCol = Math.Max(Math.Max(iUserCol, iDateCol), iTextCol) ' max column in original file we need for selecting text posts
@@ -537,8 +537,8 @@ Next_Post:
         iArraySize = 1000
         ReDim swOutFile(iArraySize)
         ReDim sFilenames(iArraySize)
-        ReDim iSortIndex(iArraySize)
-        ReDim iLines(iArraySize)
+        ReDim iFilenameLessPtr(iArraySize)
+        ReDim iFilenameMorePtr(iArraySize)
         For iFile = 0 To UBound(sFiles)
             srInFile = New StreamReader(sFiles(iFile))
             If Not frmform Is Nothing Then
@@ -564,12 +564,12 @@ Next_Post:
                             iArraySize *= 2
                             ReDim Preserve swOutFile(iArraySize)
                             ReDim Preserve sFilenames(iArraySize)
-                            ReDim Preserve iSortIndex(iArraySize)
-                            ReDim Preserve iLines(iArraySize)
+                            ReDim Preserve iFilenameLessPtr(iArraySize)
+                            ReDim Preserve iFilenameMorePtr(iArraySize)
                         End If
 
                         iPrevFileCount = iFileCount
-                        iPosition = Trie.i_GetTriePositionForString(sFilename, sFilenames, iSortIndex, iLines, iFileCount, False)
+                        iPosition = Trie.i_GetTriePositionForString(sFilename, sFilenames, iFilenameLessPtr, iFilenameMorePtr, iFileCount, False)
                         ' A writer is opened only when the trie added a new name. A period met
                         ' again, even from a later input file, keeps appending to the same writer,
                         ' so its header comes from the first input file that reached it.
