@@ -512,8 +512,7 @@ Next_Post:
             End If
         End If
 
-        Dim source As String = sOriginalFolder
-        Dim sFiles() As String = Directory.GetFiles(source, sFileNameEndingPattern)
+        Dim sFiles() As String = Directory.GetFiles(sOriginalFolder, sFileNameEndingPattern)
 
         ' UBound 0 means exactly one input file. With several files, period 5 falls through and
         ' every row is split into the single "All" file.
