@@ -1082,7 +1082,7 @@ Module zPARSEURL
 
     Public Sub GetQueryParameters(ByRef sURL As String, ByRef sKeys() As String, ByRef sValues() As String, ByRef iLastPair As Integer)
         'fills sKeys() and sValues() with the pairs after the ? in sURL; Returns iLastPair = number of pairs
-        Dim sQuery As String, sPairs() As String, sEquals As Integer, iCount As Integer
+        Dim sQuery As String, sPairs() As String, iEquals As Integer, iCount As Integer
         Dim iQuestion As Integer = sURL.IndexOf("?")
         ' No "?", or a "?" at position 0, gives iLastPair = -1 and leaves the arrays untouched.
         If iQuestion <= 0 OrElse iQuestion = sURL.Length Then
@@ -1096,13 +1096,13 @@ Module zPARSEURL
         ReDim sKeys(iLastPair)
         ReDim sValues(iLastPair)
         For iCount = 0 To iLastPair
-            sEquals = sPairs(iCount).IndexOf("=")
+            iEquals = sPairs(iCount).IndexOf("=")
             ' A pair without "=" keeps the whole pair as its key and leaves the value Nothing.
-            If sEquals < 0 Then sKeys(iCount) = sPairs(iCount) : Continue For
-            sKeys(iCount) = sPairs(iCount).Substring(0, sEquals)
+            If iEquals < 0 Then sKeys(iCount) = sPairs(iCount) : Continue For
+            sKeys(iCount) = sPairs(iCount).Substring(0, iEquals)
             ' Only the first "=" splits a pair, so "a=b=c" gives the value "b=c". Values are not
             ' decoded.
-            sValues(iCount) = sPairs(iCount).Substring(sEquals + 1)
+            sValues(iCount) = sPairs(iCount).Substring(iEquals + 1)
         Next iCount
     End Sub
 
