@@ -1325,7 +1325,7 @@ Module ssthEmotionDetectionTagged
 
     Public Sub DetectSentimentInMozdehPlainTextFile(ByVal sMozdehPlainTextFile As String, ByVal swSaveSentiment As IO.StreamWriter, ByVal swSaveCitations As IO.StreamWriter)
         Dim strEmotionTranslation As String = "", strRationale As String = "", strFeedEmotion As String = ""
-        Dim t, sContent, sName As String
+        Dim sLine, sContent, sName As String
         Dim oSR As IO.StreamReader
         'open file for reading
         Dim strBuffer As String = ""
@@ -1338,9 +1338,9 @@ Module ssthEmotionDetectionTagged
             Exit Sub
         End Try
 
-        t = oSR.ReadLine
-        Do Until t Is Nothing
-            If t.Length > 25 AndAlso t.IndexOf("<!--itemstart ") >= 0 Then
+        sLine = oSR.ReadLine
+        Do Until sLine Is Nothing
+            If sLine.Length > 25 AndAlso sLine.IndexOf("<!--itemstart ") >= 0 Then
                 If strBuffer <> "" Then
                     ' Each header closes the previous item. Its buffered text is scored and
                     ' written with the ID from the earlier header before this header's values are
@@ -1353,13 +1353,13 @@ Module ssthEmotionDetectionTagged
                     If swSaveCitations IsNot Nothing Then swSaveCitations.WriteLine(iItemID & Chr(9) & iCitations)
                     strBuffer = ""
                 End If
-                ExtractDataFromFeedItemHeading(t, dDate, iItemID, iFeed, iCitations, False, sName, "")
+                ExtractDataFromFeedItemHeading(sLine, dDate, iItemID, iFeed, iCitations, False, sName, "")
             Else
                 ' Lines are joined with a space: the tagger ends words and emoticons only at a
                 ' space, so a line break would stick to the last word of the line.
-                strBuffer &= t & " "
+                strBuffer &= sLine & " "
             End If
-            t = oSR.ReadLine
+            sLine = oSR.ReadLine
         Loop
 
         ' Text after the last header is flushed here. An ID of 0 means no header was read, so
