@@ -1,11 +1,11 @@
 Module modRandomize
-    Dim hh As Integer
-    Dim hi() As Integer
+    Dim igDrawSize As Integer
+    Dim igSlotDrawn() As Integer
 
     ''' <summary>
     ''' A positive size resets the draw to the range 1..size and returns 0. Each later call returns
-    ''' a number from that range not yet drawn. A reset must come before the first draw, because hi
-    ''' stays unallocated until then.
+    ''' a number from that range not yet drawn. A reset must come before the first draw, because
+    ''' igSlotDrawn stays unallocated until then.
     ''' </summary>
     Public Function i_NextRandomSelection(Optional ByRef iNewArraySize As Integer = 0) As Integer
         'myRandomize[]: In this module-level code, ensure that the random number generator 
@@ -18,55 +18,55 @@ Module modRandomize
         'x. Firstly, determine if reinitialising (restarting) function
         If iNewArraySize > 0 Then
             Randomize()
-            If hh = iNewArraySize Then
-                For i = 1 To hh
-                    hi(i) = 0
+            If igDrawSize = iNewArraySize Then
+                For i = 1 To igDrawSize
+                    igSlotDrawn(i) = 0
                 Next i
             Else
-                ' Index 0 is never used. Slots 1..hh hold 0 when free and -1 when drawn.
-                ReDim hi(iNewArraySize)
-                hh = iNewArraySize
+                ' Index 0 is never used. Slots 1..igDrawSize hold 0 when free and -1 when drawn.
+                ReDim igSlotDrawn(iNewArraySize)
+                igDrawSize = iNewArraySize
             End If
             Return 0
         End If
 
 
-        iRndResult = Int(Rnd() * hh + 1)
-        If hi(iRndResult) <> 0 Then
+        iRndResult = Int(Rnd() * igDrawSize + 1)
+        If igSlotDrawn(iRndResult) <> 0 Then
             ' On a collision the scan goes up and wraps, or down and wraps, chosen 50/50, and
             ' takes the first free slot.
             If Rnd() > 0.5 Then
-                For i = iRndResult + 1 To hh
-                    If hi(i) <> -1 Then
-                        hi(i) = -1
+                For i = iRndResult + 1 To igDrawSize
+                    If igSlotDrawn(i) <> -1 Then
+                        igSlotDrawn(i) = -1
                         Return i
                     End If
                 Next i
                 For i = 1 To iRndResult - 1
-                    If hi(i) <> -1 Then
-                        hi(i) = -1
+                    If igSlotDrawn(i) <> -1 Then
+                        igSlotDrawn(i) = -1
                         Return i
                     End If
                 Next i
             Else
                 For i = iRndResult - 1 To 1 Step -1
-                    If hi(i) <> -1 Then
-                        hi(i) = -1
+                    If igSlotDrawn(i) <> -1 Then
+                        igSlotDrawn(i) = -1
                         Return i
                     End If
                 Next i
-                For i = hh To iRndResult + 1 Step -1
-                    If hi(i) <> -1 Then
-                        hi(i) = -1
+                For i = igDrawSize To iRndResult + 1 Step -1
+                    If igSlotDrawn(i) <> -1 Then
+                        igSlotDrawn(i) = -1
                         Return i
                     End If
                 Next i
             End If
-            ' This is reached only after all hh numbers are drawn, and the function then returns
+            ' This is reached only after all igDrawSize numbers are drawn, and the function then returns
             ' 0.
             MsgBox("Error! Can't find random number!")
         Else
-            hi(iRndResult) = -1
+            igSlotDrawn(iRndResult) = -1
             Return iRndResult
         End If
         Exit Function
