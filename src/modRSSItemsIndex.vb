@@ -1902,7 +1902,7 @@ CleanupAndExit:
     Public Sub CorrectFeedNumbers(ByRef bUsePlainTextFolder As Boolean, Optional ByRef bAutomaticallyRenumberWholeProject As Boolean = Nothing, Optional ByRef iLastCorrectDay As Integer = Nothing)
         On Error GoTo ErrorHandler
 
-        Dim iLastSlashLoc As Integer
+        Dim iSpaceAfterOldIDLoc As Integer
         Dim iDay As Integer
         Dim sLine As String
         Dim sFilePath As String
@@ -1956,16 +1956,16 @@ CleanupAndExit:
                     ' The marker "<!--itemstart " is 14 characters long, so the search starts at
                     ' character 15 and finds the space after the old number. This assumes the
                     ' marker starts the line.
-                    iLastSlashLoc = InStr(15, sLine, " ")
-                    If iLastSlashLoc < 1 Then
+                    iSpaceAfterOldIDLoc = InStr(15, sLine, " ")
+                    If iSpaceAfterOldIDLoc < 1 Then
                         MsgBox("Error parsing stats in file" & sFilePath & sgOrderedTimeSeriesFileName(iDay) & ".xml at line " & vbCrLf & sLine & vbCrLf & "Continuing anyway")
-                        iLastSlashLoc = Len(sLine) + 1
+                        iSpaceAfterOldIDLoc = Len(sLine) + 1
                     End If
                     igLastFeedItemIDUsed += 1
                     ' Str adds a leading space to a positive number, which puts back the separator
                     ' after "itemstart". For example, "<!--itemstart 57 rest" renumbered to 12
                     ' becomes "<!--itemstart 12 rest".
-                    swOutput.WriteLine("<!--itemstart" & Str(igLastFeedItemIDUsed) & Mid(sLine, iLastSlashLoc))
+                    swOutput.WriteLine("<!--itemstart" & Str(igLastFeedItemIDUsed) & Mid(sLine, iSpaceAfterOldIDLoc))
                 Else
                     swOutput.WriteLine(sLine)
                 End If
