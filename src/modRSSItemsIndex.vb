@@ -1723,7 +1723,7 @@ CleanupAndExit:
         Dim sInputLine As String
         Dim iTabLocation As Integer
         Dim sSetting As String
-        Dim swInput As StreamReader
+        Dim srInput As StreamReader
 
         sFileName = sgRSSDataFolder & sgActiveProject & "indexing options.txt"
 
@@ -1734,7 +1734,7 @@ CleanupAndExit:
 
             Do
                 Try
-                    swInput = New StreamReader(sFileName)
+                    srInput = New StreamReader(sFileName)
                     Exit Do
                 Catch ex As Exception
 
@@ -1749,7 +1749,7 @@ CleanupAndExit:
                 End Try
             Loop
 
-            sInputLine = swInput.ReadLine
+            sInputLine = srInput.ReadLine
             Do While Not sInputLine Is Nothing
                 iTabLocation = InStr(sInputLine, vbTab)   ' Find the TAB character.
                 If iTabLocation > 0 Then 'If it has not went past the end of the string without finding vbtab it returns 0. If it was one eg instr("abcde",""b)=2, the instr("abcde",vbtab)=0.
@@ -1790,7 +1790,7 @@ CleanupAndExit:
                             ' file are not applied.
                             If INDEX_LOG_MULTIPLIER < 1 Then
                                 MsgBox("Illegal log multiplier! Must be an integer >0")
-                                swInput.Close()
+                                srInput.Close()
                                 Exit Sub
                             End If
 
@@ -1804,11 +1804,11 @@ CleanupAndExit:
                             MsgBox("Error! Unknown indexing option " & sSettingName & " in " & sgRSSDataFolder & sgActiveProject & "indexing options.txt")
                     End Select
                 End If
-                sInputLine = swInput.ReadLine()
+                sInputLine = srInput.ReadLine()
             Loop
 
 
-            swInput.Close() ' Close the file.
+            srInput.Close() ' Close the file.
             Application.DoEvents()
 
             ' Deleting the file makes the next load fall back to the defaults below and write a
@@ -1907,7 +1907,7 @@ CleanupAndExit:
         Dim sLine As String
         Dim sFilePath As String
         Dim swOutput As StreamWriter
-        Dim swInput As StreamReader
+        Dim srInput As StreamReader
 
         If bUsePlainTextFolder Then sFilePath = sgRSSDataFolder & sgActiveProject & "time series plain text\" Else sFilePath = sgRSSDataFolder & sgActiveProject & "time series\"
 
@@ -1945,10 +1945,10 @@ CleanupAndExit:
             ' The day file is renamed to "temp" in the same folder before it is rewritten. A
             ' "temp" file left by an earlier failed run makes that Rename fail and sends control
             ' to ErrorHandler.
-            swInput = New StreamReader(sFilePath & "temp")
+            srInput = New StreamReader(sFilePath & "temp")
             ' No byte order mark, as in MakeTagFreeFeedSeriesAndRemoveNonAscii.
             swOutput = New StreamWriter(sFilePath & sgOrderedTimeSeriesFileName(iDay) & ".xml", False, New System.Text.UTF8Encoding(False))
-            sLine = swInput.ReadLine()
+            sLine = srInput.ReadLine()
 
             Do Until sLine Is Nothing
                 If InStr(sLine, "<!--itemstart ") > 0 Then
@@ -1969,11 +1969,11 @@ CleanupAndExit:
                 Else
                     swOutput.WriteLine(sLine)
                 End If
-                sLine = swInput.ReadLine()
+                sLine = srInput.ReadLine()
             Loop
 
             swOutput.Close()
-            swInput.Close()
+            srInput.Close()
             Kill(sFilePath & "temp")
             Application.DoEvents()
         Next
@@ -1984,7 +1984,7 @@ CleanupAndExit:
         Exit Sub
 ErrorHandler:
         CloseQuietly(swOutput)
-        CloseQuietly(swInput)
+        CloseQuietly(srInput)
         MsgBox("CorrectFeedNumbers file error! Probably a temp file found in " & sgTimeSeriesDirectory & vbCrLf & Err.Description)
         Exit Sub
     End Sub
