@@ -15,8 +15,8 @@ Module modFullBooleanRSSItemSearch
 
         Dim sCurrentSearch As String
 
-        Dim i_QuotesCount As Integer
-        'Number of sets of quote marks
+        Dim i_ClosingPos As Integer
+        'Position of the closing quote or bracket
 
         Dim i_SubResultsArray() As Integer
         Dim i_SubResultsCount As Integer
@@ -43,21 +43,21 @@ Module modFullBooleanRSSItemSearch
 
         If Left(sCurrentSearch, 1) = Chr(34) Then
             'If double quote then must be a phrase to search on etc.
-            i_QuotesCount = InStr(2, sCurrentSearch, Chr(34))
-            If i_QuotesCount < 1 Then
+            i_ClosingPos = InStr(2, sCurrentSearch, Chr(34))
+            If i_ClosingPos < 1 Then
                 MsgBox("Error! Unmatched quotes in " & sCurrentSearch & "segment")
                 Exit Sub
             End If
             ' For "big data" and x the closing quote is at 10, so Mid(sCurrentSearch, 2, 8) gives
             ' big data.
-            sSingleSearch = Mid(sCurrentSearch, 2, i_QuotesCount - 2)
+            sSingleSearch = Mid(sCurrentSearch, 2, i_ClosingPos - 2)
             ProcessQuotedPhrase(sSingleSearch, iResultsArray, iResultsCount, iMaxArraySize)
-            If i_QuotesCount = Len(sCurrentSearch) Then
+            If i_ClosingPos = Len(sCurrentSearch) Then
                 Exit Sub
             End If
             ' Skips the closing quote and one separator character, so in the example the remainder
             ' starts at 12 with "and x".
-            sCurrentSearch = Mid(sCurrentSearch, i_QuotesCount + 2)
+            sCurrentSearch = Mid(sCurrentSearch, i_ClosingPos + 2)
             ' A leading "and " intersects the phrase results with the rest of the search.
             ' Anything else is merged in as an alternative.
             If InStr(sCurrentSearch, "and ") = 1 Then
@@ -73,15 +73,15 @@ Module modFullBooleanRSSItemSearch
 
         If Left(sCurrentSearch, 1) = "(" Then
             'Look for matching )
-            i_QuotesCount = i_FindMatchingBracket(sCurrentSearch)
-            If i_QuotesCount < 1 Then
+            i_ClosingPos = i_FindMatchingBracket(sCurrentSearch)
+            If i_ClosingPos < 1 Then
                 MsgBox("Error! Missing right bracket ) in " & sCurrentSearch & "segment")
                 Exit Sub
             End If
-            sSingleSearch = Mid(sCurrentSearch, 2, i_QuotesCount - 2)
+            sSingleSearch = Mid(sCurrentSearch, 2, i_ClosingPos - 2)
             ProcessBooleanSearch(sSingleSearch, iResultsArray, iResultsCount, iMaxArraySize)
-            If i_QuotesCount = Len(sCurrentSearch) Then Exit Sub
-            sCurrentSearch = Mid(sCurrentSearch, i_QuotesCount + 2)
+            If i_ClosingPos = Len(sCurrentSearch) Then Exit Sub
+            sCurrentSearch = Mid(sCurrentSearch, i_ClosingPos + 2)
             If InStr(sCurrentSearch, "and ") = 1 Then
                 sSingleSearch = Mid(sCurrentSearch, 5)
                 ProcessBooleanSearch(sSingleSearch, i_SubResultsArray, i_SubResultsCount, iMaxArraySize)
