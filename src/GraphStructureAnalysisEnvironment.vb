@@ -713,7 +713,6 @@ Friend Class GraphStructureAnalysisEnvironment
     ''' <para>Loading of file is done in chunks of data, whereas the key list is loaded in standard mode</para></summary>
     Public Sub LoadSourceTargetFile(ByRef sSourceFileName As String, ByRef sNumAndKeyFileName As String, ByRef iLinkListI() As Integer, ByRef iLinkListJ() As Integer, ByRef iLinkListValue() As Integer, ByRef iLinkListCount As Integer, ByRef sNodeLabels() As String, ByRef iNodeCount As Integer, ByRef sNetworkName As String)
         Dim i_Source As Integer, i_Target As Integer, s_FileLine As String
-        Dim i_MaxNumbers As Integer = igGsaeDefaultMaxNodes
         Dim i_MaxLinks As Integer = igGsaeDefaultLinkListSize 'start size of link storage
         ' Reads pairs of 4-byte Integers in the layout written by SaveLinkListAsBinary. A final
         ' unpaired number is ignored, and pairs with an ID of zero or less are dropped. Every link
@@ -769,7 +768,7 @@ Friend Class GraphStructureAnalysisEnvironment
     ''' </summary>
     Public Sub LoadPajekFile(ByRef sFileName As String, ByRef iMatrix(,) As Integer, ByRef iLinkListI() As Integer, ByRef iLinkListJ() As Integer, ByRef iLinkListValue() As Integer, ByRef iLinkListCount As Integer, ByRef sNodeLabels() As String, ByRef iNodeCount As Integer, ByRef sNetworkName As String)
         On Error GoTo ErrOut
-        Dim i_PajekRow As Integer, i_PajekCol As Integer, i_PajekLineLength As Integer, i_Value As Integer, i_MaxLinks As Integer
+        Dim i_PajekRow As Integer, i_PajekCol As Integer, i_Value As Integer, i_MaxLinks As Integer
         Dim s_PajekLine As String, s_PajekTempArray() As String, s_PajekFileName As String
         Dim i_FirstQuotePosition As Integer, i_LastQuotePosition As Integer
         s_PajekFileName = sFileName
@@ -1312,7 +1311,6 @@ ErrOut:
     ''' characters, so "links.dat" gives "links".
     ''' </summary>
     Public Sub LoadBinaryFileNotNeeded(ByRef sBinaryInputFileName As String, ByRef sNumAndKeyFileName As String, ByRef iLinkListI() As Integer, ByRef iLinkListJ() As Integer, ByRef iLinkListValue() As Integer, ByRef iLinkListCount As Integer, ByRef sNodeLabels() As String, ByRef iNodeCount As Integer, ByRef sNetworkName As String)
-        Dim iMaxBinaryLinks As Integer = 100000 '(actually double it)
         Dim sNumAndKey As New System.IO.StreamReader(sNumAndKeyFileName)
         Dim s_Data As String, i_Source As Integer, i_Target As Integer, i_Offset As Integer
         s_Data = sNumAndKey.ReadLine : iNodeCount = 0
