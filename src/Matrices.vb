@@ -630,16 +630,17 @@ Module Matrices
 
     Private Sub IdentifySearchType(ByVal sQuery As String, ByRef iSearchType As Integer, ByRef sFrom As String, ByRef sTo As String)
         ' Classifies a query by counting its operators. -site values go to sOther, site to
-        ' sOutlink, link and linkdomain to sInlink, and linkfromdomain to sType. For example,
-        ' "linkdomain:A linkdomain:B -site:A -site:B" is a co-inlink search with sTo A and sFrom
-        ' B. A query that matches no pattern leaves iSearchType, sFrom and sTo as they were.
-        Dim iInlinkCount As Integer
+        ' sOutlink, link and linkdomain to sInlink, and linkfromdomain to sLinkFromDomain. For
+        ' example, "linkdomain:A linkdomain:B -site:A -site:B" is a co-inlink search with sTo A
+        ' and sFrom B. A query that matches no pattern leaves iSearchType, sFrom and sTo as they
+        ' were.
+        Dim iLinkFromDomainCount As Integer
         Dim iOtherCount As Integer
-        Dim iLinkCount As Integer
-        Dim iOutlinkCount As Integer
+        Dim iSiteCount As Integer
+        Dim iLinkOrLinkDomainCount As Integer
         Dim iParam As Integer
         Dim s() As String
-        Dim sType(10) As String
+        Dim sLinkFromDomain(10) As String
         Dim sOutlink(10) As String
         Dim sInlink(10) As String
         Dim sOther(10) As String
@@ -663,21 +664,21 @@ Module Matrices
                                 iOtherCount += 1
                                 sOther(iOtherCount) = sSplitParam(1)
                             Case "site"
-                                iLinkCount += 1
-                                sOutlink(iLinkCount) = sSplitParam(1)
+                                iSiteCount += 1
+                                sOutlink(iSiteCount) = sSplitParam(1)
                             Case "linkdomain"
-                                iOutlinkCount += 1
-                                sInlink(iOutlinkCount) = sSplitParam(1)
+                                iLinkOrLinkDomainCount += 1
+                                sInlink(iLinkOrLinkDomainCount) = sSplitParam(1)
                             Case "link"
-                                iOutlinkCount += 1
+                                iLinkOrLinkDomainCount += 1
                                 If sSplitParam(1) = "http" Then ' This is a short link and should be disregarded.
-                                    sInlink(iOutlinkCount) = sSplitParam(2).Substring(2)
+                                    sInlink(iLinkOrLinkDomainCount) = sSplitParam(2).Substring(2)
                                 Else
-                                    sInlink(iOutlinkCount) = sSplitParam(1)
+                                    sInlink(iLinkOrLinkDomainCount) = sSplitParam(1)
                                 End If
                             Case "linkfromdomain"
-                                iInlinkCount += 1
-                                sType(iInlinkCount) = sSplitParam(1)
+                                iLinkFromDomainCount += 1
+                                sLinkFromDomain(iLinkFromDomainCount) = sSplitParam(1)
                         End Select
                     End If
                 End If
@@ -686,25 +687,25 @@ Module Matrices
 
         ' The patterns are tried in this order and the first match wins. Only the inlink pattern
         ' allows more than two -site terms.
-        If iOtherCount >= 1 And iLinkCount = 0 And iOutlinkCount = 1 And iInlinkCount = 0 Then
+        If iOtherCount >= 1 And iSiteCount = 0 And iLinkOrLinkDomainCount = 1 And iLinkFromDomainCount = 0 Then
             iSearchType = SEARCH_INLINKS
             sTo = sInlink(1)
         Else
-            If iOtherCount = 2 And iLinkCount = 0 And iOutlinkCount = 2 And iInlinkCount = 0 Then
+            If iOtherCount = 2 And iSiteCount = 0 And iLinkOrLinkDomainCount = 2 And iLinkFromDomainCount = 0 Then
                 iSearchType = SEARCH_COINLINKS
                 sTo = sInlink(1)
                 sFrom = sInlink(2)
             Else
-                If iOtherCount = 2 And iLinkCount = 0 And iOutlinkCount = 0 And iInlinkCount = 2 Then
+                If iOtherCount = 2 And iSiteCount = 0 And iLinkOrLinkDomainCount = 0 And iLinkFromDomainCount = 2 Then
                     iSearchType = SEARCH_COUTLINKS
-                    sTo = sType(1)
-                    sFrom = sType(2)
+                    sTo = sLinkFromDomain(1)
+                    sFrom = sLinkFromDomain(2)
                 Else
-                    If iOtherCount = 0 And iLinkCount = 1 And iOutlinkCount = 0 And iInlinkCount = 0 Then
+                    If iOtherCount = 0 And iSiteCount = 1 And iLinkOrLinkDomainCount = 0 And iLinkFromDomainCount = 0 Then
                         iSearchType = SEARCH_SITESIZE
                         sFrom = sOutlink(1)
                     Else
-                        If iOtherCount = 0 And iLinkCount = 1 And iOutlinkCount = 1 And iInlinkCount = 0 Then
+                        If iOtherCount = 0 And iSiteCount = 1 And iLinkOrLinkDomainCount = 1 And iLinkFromDomainCount = 0 Then
                             iSearchType = SEARCH_LINK
                             sFrom = sOutlink(1)
                             sTo = sInlink(1)
