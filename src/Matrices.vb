@@ -447,7 +447,6 @@ Module Matrices
     ''' and the sites it names, and the count is stored against those sites.
     ''' </summary>
     Public Sub LoadMatrixFromLongResultsFile(ByRef sLongResultsFile As String, ByRef sMatrixType As String, ByRef sSiteLabels() As String, ByRef iSiteLabelsLessPtr() As Integer, ByRef iSiteLabelsMorePtr() As Integer, ByRef iSiteSize() As Integer, ByRef iSiteInlinks() As Integer, ByRef iSiteOutlinks() As Integer, ByRef iLinkCount(,) As Integer, ByRef iSites As Integer, ByRef iMaxSites As Integer)
-        Dim iLine As Integer
         Dim s() As String
         Dim iFile As Integer
         Dim sTextLine As String
@@ -512,7 +511,6 @@ Module Matrices
 
     ' Load from the short results file.
     Public Sub LoadMatrixFromShortResultsFile(ByRef sShortResultsFile As String, ByRef bUseHitCountEstimate As Boolean, ByRef sMatrixType As String, ByRef sSiteLabels() As String, ByRef iSiteLabelsLessPtr() As Integer, ByRef iSiteLabelsMorePtr() As Integer, ByRef iSiteSize() As Integer, ByRef iSiteInlinks() As Integer, ByRef iSiteOutlinks() As Integer, ByRef iLinkCount(,) As Integer, ByRef iSites As Integer, ByRef iMaxSites As Integer)
-        Dim iLine As Integer
         Dim s() As String
         Dim iFile As Integer
         Dim sTextLine As String
@@ -638,7 +636,6 @@ Module Matrices
         Dim iOtherCount As Integer
         Dim iSiteCount As Integer
         Dim iLinkOrLinkDomainCount As Integer
-        Dim iParam As Integer
         Dim s() As String
         Dim sLinkFromDomain(10) As String
         Dim sOutlink(10) As String
@@ -766,8 +763,6 @@ Module Matrices
     Public Sub ConvertColumnsToPajek(ByRef sSourceTextFileName As String, ByVal iCol As Integer, ByRef sTargetFileName As String)
         Dim sMatrixType As String
         Dim iSiteSize() As Integer
-        Dim iSiteInlinks() As Integer
-        Dim iSiteOutlinks() As Integer
         Dim iLinkCount(,) As Integer
         Dim sSiteLabels() As String
         Dim iSites As Integer
@@ -792,8 +787,6 @@ Module Matrices
         Dim sResults As String
         Dim iFile As Integer
         Dim s() As String
-        Dim iLine As Integer
-        Dim iLinkInt As Integer
         Dim iSiteInlinks() As Integer
         Dim iSiteOutlinks() As Integer
 
@@ -1298,9 +1291,6 @@ Module Matrices
         Dim objReader As System.IO.StreamReader
         Dim iLinesInFile As Integer
         Dim sIn As String
-        Dim s() As String
-        Dim iRow As Integer
-        Dim iCol As Integer
 
         Try
             ' The line count includes any header line, so the indirect arrays have one spare slot
@@ -1611,7 +1601,6 @@ Module Matrices
         Dim k As Integer
         Dim j As Integer
         Dim x As Double
-        Dim iFile As Integer
         Dim fMaxLink As Double
         Dim objWriter As System.IO.StreamWriter
 
@@ -1672,7 +1661,6 @@ Module Matrices
         Dim k As Integer
         Dim j As Integer
         Dim x As Double
-        Dim iFile As Integer
         Dim fMaxLink As Double
         Dim sNodeColourInt As String
         Dim objWriter As System.IO.StreamWriter
