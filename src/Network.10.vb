@@ -117,7 +117,6 @@ Partial Public Class Network
         Dim i As Integer
         Dim iNodeArrangementCount As Integer '*the number of other nodes connected to the parent node.
         iNodeArrangementCount = iConnectedNodeListEnd - iConnectedNodeListStart + 1
-        Dim iConnectedNodeIsChild(igNodeCount + 1) As Integer
         Dim iChildCount, iParentCount, j As Integer '*mark the node itself as a child because you don't change its angle
         Dim fAngleOfNode(iNodeArrangementCount + 1) As Single
         Dim fAngleStart As Single

@@ -47,7 +47,6 @@ Partial Public Class Network
         End If
 
         Dim stsStringSize As New System.Drawing.SizeF
-        Dim sText2 As String
         Dim sParts() As String
         Dim rectf As RectangleF
         Dim rect As Rectangle

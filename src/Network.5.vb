@@ -13,7 +13,6 @@ Partial Public Class Network
 
         Dim i As Integer
         Dim j As Integer
-        Dim k As Integer
         Dim s As Integer
         Dim t As Integer
         Dim WasInList() As Boolean

@@ -253,7 +253,6 @@ Partial Public Class Network
     End Sub
     Private Sub DeletePopularSearchEnginesStats()
         Dim iNode As Integer
-        Dim bOkay As Boolean = False
         ' Any earlier selection is cleared first, since everything still selected at the end is
         ' removed.
         UnselectAllNodes()
@@ -286,7 +285,6 @@ Partial Public Class Network
     End Sub
     Private Sub DeletePopularBlogsSocialNetworks()
         Dim iNode As Integer
-        Dim bOkay As Boolean = False
         UnselectAllNodes()
         For iNode = 1 To igNodeCount
             If sgNodeName(iNode).IndexOf("blogger.co") = 0 Then bgNodeSelected(iNode) = True
@@ -312,7 +310,6 @@ Partial Public Class Network
     End Sub
     Private Sub DeleteNewsSites()
         Dim iNode As Integer
-        Dim bOkay As Boolean = False
         UnselectAllNodes()
         For iNode = 1 To igNodeCount
             ' Only this test lowercases the entry first.

@@ -495,7 +495,6 @@ Partial Public Class Network
     Private Sub mnuColourURLsByTLD_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuColourURLsByTLD.Click
         Dim n, s As Int32
         Dim iColour() As Int32
-        Dim iColourIndex As Int32
         Dim sDomains() As String
         Dim iDomainLessPointers() As Int32
         Dim iDomainMorePointers() As Int32

@@ -466,7 +466,6 @@ Partial Public Class Network
     Private Sub ShrinkLinesConnectingOtherwiseIsolatedNodes(ByVal fShrinkAmount As Single, ByVal bMultiplierIsLength As Boolean, ByVal bVerbose As Boolean)
         'isolated nodes are always offset from big nodes by more than 2 nodes
         Dim bSelectedNodes(igNodeCount + 1) As Boolean
-        Dim bSelectedArrows(igArrowCount + 1) As Boolean
 
         'first select all nodes joined to only one other
         SelectNodesWithExactlyOneNodeAttached(bSelectedNodes, igNodeCount)
@@ -729,7 +728,6 @@ Partial Public Class Network
         Dim iNodeCounter As Integer 'conting through the nodes
         Dim iFirstKeyNode As Integer 'first node after the title
         Dim iColour() As Integer 'the colour to assign in terms of the list number in the ADMs
-        Dim iFirstColour As Integer
         Dim sNodeURLOnly As String 'gets a node URL - but ONLY if it has one, else ""
         Dim sColourName() As String 'the colour to use for this node name
         Dim iLoadedNodesStart() As Integer 'when the nodes start to be loaded
