@@ -25,7 +25,6 @@ Module TextProcessing
     ''' three lines copies all three.
     ''' </summary>
     Public Sub CopyFileWhenColFreqHighEnough(ByRef sInFile As String, iCol As Integer, iMinFreq As Integer, bAlwaysCopyFirstLine As Boolean, ByRef sMatchOutFile As String, Optional bReport As Boolean = True)
-        Dim iPtr As Integer
         Dim sLine As String
         Dim sLineParts() As String
         Dim iNonDuplicateCount As Integer
@@ -713,8 +712,6 @@ Module TextProcessing
         Dim iColPtr As Integer
         Dim iMatchcolPtr As Integer
         Dim iLinePtr As Integer
-        Dim iTextRow As Integer
-        Dim iSaveFileColPtr As Integer
         Dim iSaveFileLineptr As Integer
         Dim iLineCount As Integer
         Dim iMaxLines As Integer
@@ -843,7 +840,6 @@ Module TextProcessing
     Public Sub ReadTabSepFileIntoZeroIndexedTextArray(ByRef sSourceFile As String, ByRef sArray(,) As String, ByRef iRows As Integer, ByRef iCols As Integer)
         Dim sLine As String
         Dim sLineParts() As String
-        Dim iRow As Integer
         Dim iCol As Integer
         Dim SR As System.IO.StreamReader
 
@@ -895,7 +891,6 @@ Module TextProcessing
     Public Sub CountFrequencyOfTextsInColumnNNoDuplicates(ByRef sSourceFile As String, iSourceCol As Integer, bIgnoreHeader As Boolean, ByRef iLineCount As Integer, ByRef iNonDuplicateCount As Integer)
         Dim iInitialTriePosArraysDimension As Integer = 10000
         Dim iNonDuplicateCountLocal As Integer
-        Dim iTriePosition As Integer
         Dim sLine As String
         Dim sLineParts() As String
         Dim sTrieWord(iInitialTriePosArraysDimension) As String
@@ -940,8 +935,6 @@ Module TextProcessing
     ''' </summary>
     Public Sub CountFrequencyOfTextsInColumnN(ByRef sSourceFile As String, iSourceCol As Integer, sTruncateSourceColAtText As String, sTargetFile As String)
         Dim iInitialTriePosArraysDimension As Integer = 10000
-        Dim iTriePosition As Integer
-        Dim iTextPtr As Integer
         Dim sLine As String
         Dim sLineParts() As String
         Dim sTrieWord(iInitialTriePosArraysDimension) As String
@@ -1002,8 +995,6 @@ Module TextProcessing
 
     Public Sub CountFrequencyOfTextsInColumnN(ByRef sSourceFile As String, iSourceCol As Integer, sTargetFile As String)
         Dim iInitialTriePosArraysDimension As Integer = 10000
-        Dim iTriePosition As Integer
-        Dim iTextPtr As Integer
         Dim sLine As String
         Dim sLineParts() As String
         Dim sTrieWord(iInitialTriePosArraysDimension) As String
@@ -1054,8 +1045,6 @@ Module TextProcessing
     ''' </summary>
     Public Sub CountFrequencyOfTextsInColumnNVariableSeparator(ByRef sSourceFile As String, iSourceCol As Integer, sTargetFile As String, sSeparator As String, bEliminateDuplicatesWithinCells As Boolean)
         Dim iInitialTriePosArraysDimension As Integer = 10000
-        Dim iTriePosition As Integer
-        Dim iTextPtr As Integer
         Dim sLine As String
         Dim sLineParts() As String
         Dim sLineCellParts() As String
@@ -1157,8 +1146,6 @@ Module TextProcessing
     ''' </summary>
     Public Sub CountFrequencyOfTextsInColumnNVariableSeparatorAndFreq(ByRef sSourceFile As String, iSourceCol As Integer, iFreqCol As Integer, bToLower As Boolean, sTargetFile As String, sSeparator As String)
         Dim iInitialTriePosArraysDimension As Integer = 10000
-        Dim iTriePosition As Integer
-        Dim iTextPtr As Integer
         Dim sLine As String
         Dim sLineParts() As String
         Dim sLineCellParts() As String
@@ -1590,7 +1577,6 @@ Module TextProcessing
         Dim iPhrasePtr As Integer
         Dim iTextPtr As Integer
         Dim fLogTextmean(UBound(sFilenames)) As Double
-        Dim fSumLogs As Double
         Dim iArticles(UBound(sFilenames)) As Integer
         Dim fErrorbar As Double
 
@@ -1599,9 +1585,6 @@ Module TextProcessing
         Dim fNormalisedCitationImpactLogMean(UBound(sFilenames) + 1, UBound(sPhrases) + 1) As Double
         Dim fNormalisedCitationImpactLogSD(UBound(sFilenames) + 1, UBound(sPhrases) + 1) As Double
         'sFilenames always corresponds to iCiationList and iArticles, so the same index is used for these
-
-        Dim sTexts() As String
-        Dim iSeparator As Integer
 
         CalculateAverageCitationImpactOfPhrasesInFiles(sFilenames, sPhrases, iTextColList, sDelimterList, iCitationCol, fNormalisedCitationImpactLogMean, fNormalisedCitationImpactLogSD, iPhraseArticleCount, fLogTextmean, iArticles)
 
@@ -1653,13 +1636,11 @@ Module TextProcessing
     ''' count of distinct terms at that frequency, and one example term.
     ''' </summary>
     Public Sub CalculateAverageCitationImpactOfTerms(ByRef sFilenames() As String, ByRef iTextColList() As Integer, ByRef sDelimterList() As String, iCitationCol As Integer, ByRef sSaveFile As String)
-        Dim iFilePtr As Integer
         Dim sWord() As String
         Dim iWordLessPtr() As Integer
         Dim iWordMorePtr() As Integer
         Dim iTextPtr As Integer
         Dim fLogTextmean(UBound(sFilenames)) As Double
-        Dim fSumLogs As Double
         Dim iArticles(UBound(sFilenames)) As Integer
         Dim fErrorbar As Double
 
@@ -2123,9 +2104,6 @@ Module TextProcessing
         'these functions are made public for background text processing
         'only returns false if word should not be indexed
         Dim bWordContainsNonAphabeticChars As Boolean 'set true if word contains anything other than characters a..z, 0..9, _, characters with accents in UTF8chars, UKASCII
-        Dim sFirstWord As String
-        Dim sLastWord As String
-        Dim iPtr As Integer
         ' The test uses And rather than AndAlso, so the character scan always runs. It sets
         ' bWordContainsNonAphabeticChars even when bgOnlyIndexWordsContainingASCIICharacters is
         ' False, and the cleanup block below depends on that flag.
@@ -2230,7 +2208,6 @@ Module TextProcessing
         Dim iCharPtr As Integer
         Dim sChar As String
         Dim iWordLen As Integer
-        Dim bReturnvalue As Boolean
 
         iWordLen = Len(sWord)
         For iCharPtr = 1 To iWordLen
@@ -2543,7 +2520,6 @@ Module TextProcessing
     Public Function s_ColumnHeaders(ByRef sFilename As String) As String()
         Dim sLine As String
         Dim sLineParts() As String
-        Dim iPtr As Integer
 
 
         Dim SR As New System.IO.StreamReader(sFilename)
