@@ -9,7 +9,7 @@ Partial Module modBasicFileOperations
 
         Dim sDaysOfWeek() As String = {"Monday", "Tuesday", "Wednesday", "Thursday", "Friday", "Saturday", "Sunday"}
         Dim sMonth() As String = {"January", "February", "March", "April", "May", "June", "July", "August", "September", "October", "November", "December"}
-        Dim i, j, k As Integer
+        Dim i, j As Integer
         Dim sSearch As String
         Dim sTemp() As String
         Dim bShortened As Boolean
@@ -591,7 +591,6 @@ Partial Module modBasicFileOperations
         Dim iParaStart As Integer
         Dim iParaStart2 As Integer
         Dim iLastStart As Integer
-        Dim iNextStart As Integer
 
 
         If iPos < 0 OrElse iPos > sText.Length Then Return ""
@@ -807,7 +806,6 @@ Partial Module modBasicFileOperations
         Dim iFichierB As Integer
         Dim iFichierC As Integer
         Dim sLineA As String
-        Dim sLineB As String
         Dim sLineC As String
         Dim sArrayA() As String
         Dim sArrayB() As String

@@ -1,7 +1,6 @@
 Imports System.IO
 Imports System.Text
 Partial Module modBasicFileOperations
-    Private t As Boolean
 
     ''' <summary>
     ''' For each file 2, write "&lt;name&gt;_merged.txt" next to it in append mode, so rerunning
