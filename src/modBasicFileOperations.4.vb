@@ -619,11 +619,11 @@ Partial Module modBasicFileOperations
             Return ""
         End If
 
-        Dim sPos As String = sText.IndexOf(sChar)
-        If sPos < 0 OrElse sPos + sChar.Length >= sText.Length Then
+        Dim iPos As Integer = sText.IndexOf(sChar)
+        If iPos < 0 OrElse iPos + sChar.Length >= sText.Length Then
             Return ""
         End If
-        Return sText.Substring(sPos + sChar.Length)
+        Return sText.Substring(iPos + sChar.Length)
     End Function
 
     Public Function s_TextInMiddleStartingWithEndText(ByRef sMainText As String, ByRef sStart As String, ByRef sEnd As String) As String
