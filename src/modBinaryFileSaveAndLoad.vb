@@ -26,7 +26,6 @@ Module modBinaryFileSaveAndLoad
         'This procedure loads all Y values for a particular X.
 
         Dim iPageToGet As Integer
-        Dim j As Integer
         Dim iMultipliers As Integer
         Dim iCurrentMultiplier As Integer
         Dim iY_Value As Integer
@@ -133,10 +132,8 @@ ProcError:
         Static sCurrentBaseFileNameAndPath As String
 
         Dim iPageToGet As Integer
-        Dim j As Integer
         Dim iMultipliers As Integer
         Dim iCurrentMultiplier As Integer
-        Dim iY_Value As Integer
         Dim iNextX As Integer
 
         On Error GoTo ProcError
@@ -238,10 +235,8 @@ ProcError:
         'This procedure loads all X and Y values for a particular X.
 
         Dim iPageToGet As Integer
-        Dim j As Integer
         Dim iMultipliers As Integer
         Dim iCurrentMultiplier As Integer
-        Dim iY_Value As Integer
         Dim iLookupX As Integer, iLookupY As Integer
 
         If iPageSize = 0 Then iPageSize = DEFAULT_SAVE_PAGE_SIZE
@@ -315,11 +310,8 @@ ProcError:
         'This procedure loads all X and Y values for a particular page.
 
         Dim i As Integer
-        Dim j As Integer
         Dim iMultipliers As Integer
-        Dim iCurrentMultiplier As Integer
-        Dim iY_Value As Integer
-        Dim iLookupX As Integer, iLookupY As Integer
+        Dim iLookupX As Integer
 
 
         If iArrayMaxSize = 0 Then
@@ -580,7 +572,6 @@ ProcError:
         ' procedure for that).
 
         Dim i As Integer, j As Integer, k As Integer
-        Dim iPreviousX As Integer
         Dim iArrayEndFlag As Integer
         Dim iNewLoadFlag As Integer
 
@@ -681,8 +672,6 @@ ProcError:
         Dim iX1 As Integer, iX2 As Integer
         Dim iY1 As Integer, iY2 As Integer
         Dim z As Integer
-
-        Dim lY1 As Long, lY2 As Long
 
         On Error GoTo ErrorHandlerExit
 
@@ -846,8 +835,6 @@ ErrorHandlerExit:
         Dim iX1 As Long, iX2 As Long
         Dim iY1 As Long, iY2 As Long
         Dim z As Integer
-
-        Dim lY1 As Long, lY2 As Long
 
         On Error GoTo ErrorHandlerExit
 
@@ -1129,7 +1116,7 @@ ErrorHandlerExit:
         'iSecondArray is ordered; total the two writing to iMainArray so that say Twords iMainArray as you go along
         Dim iSecondCounter As Integer
         Dim iMainCounter As Integer
-        Dim j As Integer, k As Integer, iX As Integer
+        Dim j As Integer, k As Integer
 
 
         'ReDim last member, maybe more than what's needed due to double member overlay
@@ -1637,7 +1624,6 @@ LocalErrorHandler:
         ReDim sFileNameOnly(iMax)
         Dim iFileNamePosTried() As Integer
         Dim iFileNameNextPos() As Integer
-        Dim iPosNext As Integer
         ReDim iFileNamePosTried(iMax)
         ReDim iFileNameNextPos(iMax)
         ' Only files inside the subfolders are listed, not files directly in sSourceFolder.
@@ -1674,18 +1660,13 @@ LocalErrorHandler:
 
     Public Function b_MergeAndSaveLoadedPageFiles(ByRef pagedFile() As PagedFile, iLastPagedFile As Integer, ByRef sSaveFile As String) As Boolean
         'Merge together the already-loaded input paged files and save them in the target file name specified
-        Dim iCurrentXValuePositionInPageYValue As Integer
         Dim iCurrentYMember As Integer
-        Dim iArrayMaxSize As Integer
-        Dim iXPageMembers() As Integer
         Dim iYValue() As Integer
         Dim iPagedFileID() As Integer
         Dim iYPageInFile() As Integer
         Dim iYMember As Integer
-        Dim iLastYPageMemberProcessed As Integer
         Dim iXCurrentPageMemberCount As Integer
         Dim iPageYMembersCount As Integer
-        Dim i As Integer
 
         ' The buffer survives between calls. Its size grows through the ByRef argument below and
         ' is kept for later calls.
