@@ -332,10 +332,6 @@ LoadFeedIDsOfAllItemsFromFile_Error:
         '   the list of Items that are in this feed can be obtained very quickly
         '   from Index(igFeedIndexEndPosOfFeedIDs(FeedID-1)+1 TO igFeedIndexEndPosOfFeedIDs(FeedID))
         Dim iItemID As Integer
-        Dim iNewFeedID As Integer
-        Dim iOldFeedID As Integer
-        Dim iFeed As Integer
-        Dim iFileNum As Integer
         Dim sParentFile As String
         Dim sFile As String
         Dim iPriorFeedID As Integer
@@ -565,7 +561,6 @@ CheckSavedIndex_Error:
     Public Sub GetFeedStats(ByRef fMeanPostLength() As Double, ByRef fStdDevPostLength() As Double)
         'get the number of published items in an feed, and the mean length of items.
         Dim iItemCount() As Integer
-        Dim iFeedCount As Integer
         Dim iItemID As Integer
         Dim iFeedID As Integer
         Dim iItemLength As Integer
@@ -1003,8 +998,6 @@ GetFeedStats_Error:
         Dim xm As System.IO.StreamReader
         Dim sLine As String
         Dim sParts() As String
-        Dim iPos As Integer
-        Dim iNeg As Integer
         Dim iID As Integer
 
         If igLastFeedItemIDUsed < 1 Then

@@ -1373,7 +1373,6 @@ ErrorHandler:
         ' This allows one slot per word plus a margin. "a b c" has 2 spaces, so the arrays get 12
         ' elements.
         Dim iSearcharraylength As Integer = iVocabBuffer + i_CountCharsInString(sSearchString, " ")
-        Dim iSearchOrderList(iSearcharraylength) As Integer 'searchOrderList instead of Lcase Search array, as I have no longer sorted it to process easiest options first
         ReDim iWordID(iSearcharraylength)
         iMatchingItemIDCount = 0
         iWordIDCount = 0

@@ -182,7 +182,6 @@ Module modSiteNameExtractionAndSiteADMs
     ''' </summary>
     Public Function s_GetTLDFromDomainName(ByRef sDomainName As String) As String
         Dim j_Renamed, iLen As Integer
-        Dim iDot(2) As Integer
         Dim sLastCharacter As String
         If Len(sDomainName) > 0 Then
             sLastCharacter = Right(sDomainName, 1)
@@ -1277,7 +1276,6 @@ PROBLEM:
         Dim i_Renamed As Integer
         Dim sPagesAndLinks() As String
         Dim sPage As String
-        Dim bPrintedLast As Boolean
         Dim swTargetLinkStructureFile As System.IO.StreamWriter
         For i_Renamed = 1 To iLinkCount
             sSorted(i_Renamed) = i_Renamed
