@@ -94,7 +94,7 @@ Public Class PagedFile
         FileOpen(1, sFileName, OpenMode.Binary, OpenAccess.Read)
 
         'Read all the x values with online notation of pages: Y - count - x1,x2,...xn
-        Dim iresponse As Integer
+        Dim iLastXIndex As Integer
 
         Dim j As Integer = 0
         While Not EOF(1)
@@ -106,7 +106,7 @@ Public Class PagedFile
 
         ' This is the index of the last value read, not the count, so an empty file gives -1 and
         ' no pages.
-        iresponse = j - 1
+        iLastXIndex = j - 1
         FileClose(1)
         '---------------------------------------------------
         'Determine total number of page records (Y values)
@@ -118,7 +118,7 @@ Public Class PagedFile
         ' Each page takes n+2 values (Y, n, x1..xn), so the next page header starts n+2 further
         ' on. For example, values 7,2,10,11,9,0 give page 1 at 0 and page 2 at 4, after which ikk
         ' = 6 passes the last index 5.
-        While ikk < iresponse
+        While ikk < iLastXIndex
             igYPagesCount += 1
             ikk += igXValues(ikk + 1) + 2
         End While
@@ -137,7 +137,7 @@ Public Class PagedFile
         ' sized above would not fit.
         igYPagesCount = 0 'reset to zero and use for counting
         ikk = 0
-        While ikk < iresponse
+        While ikk < iLastXIndex
             igYPagesCount += 1
             igYValues(igYPagesCount) = igXValues(ikk)
             iStartIndex = ikk + 2
@@ -152,16 +152,16 @@ Public Class PagedFile
         If bVerbose = True Then
 
             Dim iReply As Integer
-            iReply = MsgBox("File size /" & igBytesPerInteger & " is " & iXvalueCount & ". X values loaded: " & iresponse + 1 & " number of pages: " & igYPagesCount & vbCrLf & _
+            iReply = MsgBox("File size /" & igBytesPerInteger & " is " & iXvalueCount & ". X values loaded: " & iLastXIndex + 1 & " number of pages: " & igYPagesCount & vbCrLf & _
                             "Show all data?", MsgBoxStyle.YesNoCancel)
             If iReply = MsgBoxResult.Yes Then
                 Dim iStr As New System.Text.StringBuilder
                 iStr.Append("[")
-                For iXIndex = 0 To iresponse - 1
+                For iXIndex = 0 To iLastXIndex - 1
                     iStr.Append(igXValues(iXIndex) & ",")
                 Next iXIndex
                 ' The last value goes on its own so the list ends without a trailing comma.
-                iStr.Append(igXValues(iresponse) & "]")
+                iStr.Append(igXValues(iLastXIndex) & "]")
                 MsgBox(iStr.ToString)
             End If
 
