@@ -155,14 +155,14 @@ Public Class PagedFile
             iReply = MsgBox("File size /" & igBytesPerInteger & " is " & iXvalueCount & ". X values loaded: " & iLastXIndex + 1 & " number of pages: " & igYPagesCount & vbCrLf & _
                             "Show all data?", MsgBoxStyle.YesNoCancel)
             If iReply = MsgBoxResult.Yes Then
-                Dim iStr As New System.Text.StringBuilder
-                iStr.Append("[")
+                Dim sbValues As New System.Text.StringBuilder
+                sbValues.Append("[")
                 For iXIndex = 0 To iLastXIndex - 1
-                    iStr.Append(igXValues(iXIndex) & ",")
+                    sbValues.Append(igXValues(iXIndex) & ",")
                 Next iXIndex
                 ' The last value goes on its own so the list ends without a trailing comma.
-                iStr.Append(igXValues(iLastXIndex) & "]")
-                MsgBox(iStr.ToString)
+                sbValues.Append(igXValues(iLastXIndex) & "]")
+                MsgBox(sbValues.ToString)
             End If
 
         End If
