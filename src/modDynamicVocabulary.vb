@@ -80,8 +80,8 @@ Module modDynamicVocabulary
             Catch ex As Exception
                 MsgBox("Sorry, there are too many words in your dataset for this program to store, more than " & igVocalMaxTotalWords & ". The last word added was " & sWordLast & vbNewLine & "You might try again on a computer with more RAM, take a random sample of the texts for processing, or use more stringent filtering options." & vbNewLine & vbNewLine & ex.Message, MsgBoxStyle.OkOnly, "InitialiseVocabulary")
             End Try
-            Dim sWord As StreamReader = New StreamReader(sFileNameAndPath & ".txt")
-            sWordLast = sWord.ReadLine
+            Dim srVocab As StreamReader = New StreamReader(sFileNameAndPath & ".txt")
+            sWordLast = srVocab.ReadLine
             While Not sWordLast Is Nothing
                 iPosition = InStr(sWordLast, vbTab)
                 If iPosition > 0 Then
@@ -90,9 +90,9 @@ Module modDynamicVocabulary
                     ' Val reads the leading number after the tab. A non-numeric count becomes 0.
                     igVocabCount(igVocabTotalWords) = Val(Mid(sWordLast, iPosition + 1))
                 End If
-                sWordLast = sWord.ReadLine
+                sWordLast = srVocab.ReadLine
             End While
-            sWord.Close()
+            srVocab.Close()
             ' The binary files hold one Integer per word in the same order as the .txt lines, so
             ' word i's link is the i-th Integer. SaveVocabulary writes a tab on every line, which
             ' keeps the text and binary counts in step.
