@@ -148,24 +148,24 @@ UtilError:
         If File.Exists(sgVocabSaveFileName & ".left.dat") Then Rename(sgVocabSaveFileName & ".left.dat", sgVocabSaveFileName & ".left.dat.bak")
         If File.Exists(sgVocabSaveFileName & ".right.dat") Then Rename(sgVocabSaveFileName & ".right.dat", sgVocabSaveFileName & ".right.dat.bak")
         'Save the new vocabulary pointers
-        Dim sWord As StreamWriter = New StreamWriter(sgVocabSaveFileName & ".txt", False, System.Text.Encoding.UTF8)
+        Dim swVocab As StreamWriter = New StreamWriter(sgVocabSaveFileName & ".txt", False, System.Text.Encoding.UTF8)
         FileSystem.FileOpen(2, sgVocabSaveFileName & ".left.dat", OpenMode.Binary)
         FileSystem.FileOpen(3, sgVocabSaveFileName & ".right.dat", OpenMode.Binary)
         For i = 1 To igVocabTotalWords
             ' The tab separator and plain number are what InitialiseVocabulary splits on with
             ' InStr and Val.
-            sWord.WriteLine(sgVocab(i) & vbTab & Format$(igVocabCount(i), ""))
+            swVocab.WriteLine(sgVocab(i) & vbTab & Format$(igVocabCount(i), ""))
             FileSystem.FilePut(2, igVocabArrayLessPtr(i))
             FileSystem.FilePut(3, igVocabArrayMorePtr(i))
         Next
-        sWord.Close()
+        swVocab.Close()
         FileSystem.FileClose(2)
         FileSystem.FileClose(3)
         Exit Sub
 UtilError:
         MsgBox("Error saving vocabulary!" & vbNewLine & Err.Description)
         ' A failed step shows one message, closes the open files and abandons the save.
-        If sWord IsNot Nothing Then sWord.Close()
+        If swVocab IsNot Nothing Then swVocab.Close()
         FileSystem.FileClose(2)
         FileSystem.FileClose(3)
         Exit Sub
