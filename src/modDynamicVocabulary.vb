@@ -218,7 +218,7 @@ UtilError:
         'iArrayWordID() - array of word indexes for 2d array allowing all words to be looked up in
         'Build Index.
         'All index related activities are now copied to the modRSSItemsIndex module, but code remains here to allow fast invocation of simplified code when called from this code.
-        Static bgMayIncreaseArraySize As Boolean = True
+        Static bMayIncreaseArraySize As Boolean = True
 
         Dim iPositionWordStart As Integer
         Dim iPositionWordEndSpace As Integer
@@ -226,9 +226,9 @@ UtilError:
         Dim iWordID As Integer
         Dim sNewWord As String
 
-        ' bgMayIncreaseArraySize is Static and is only ever set to False. Once the user declines
+        ' bMayIncreaseArraySize is Static and is only ever set to False. Once the user declines
         ' growth, no later call in this run indexes anything.
-        If Not bgMayIncreaseArraySize Then Exit Sub 'The user chose to ignore all new words
+        If Not bMayIncreaseArraySize Then Exit Sub 'The user chose to ignore all new words
         If sPlainTextWordList Is Nothing OrElse Len(sPlainTextWordList) = 0 Then Exit Sub 'Could just be first entry, which may well be a space
         ' A leading space is skipped, and a text that is only a space has nothing to index.
         If InStr(sPlainTextWordList, " ") = 1 Then
@@ -293,7 +293,7 @@ UtilError:
                             If MsgBox("Sorry, Mozdeh is unable to store " & iArrayMaxItems & " words. The technical maximum is " & iTryLimit & vbNewLine & "Please try a smaller data set (can use Webometric Analyst to take a random sample of the imported text file)." & vbNewLine & "Would you like to continue but ignore all new words (likely to be rare words)?" & vbNewLine & vbNewLine & ex.Message, MsgBoxStyle.YesNo, "AddPlainTextWordListToVocabularyAndBuildIndex: Continuing is experimental") = MsgBoxResult.Yes Then
                                 ' Yes sets the Static flag that makes every later call return at
                                 ' once. No ends the application.
-                                bgMayIncreaseArraySize = False
+                                bMayIncreaseArraySize = False
                                 iArrayItemCount = iArrayItemCount - 1
                                 iArrayMaxItems = iOldMax
                                 Exit Sub
