@@ -320,7 +320,7 @@ Partial Module modPorter
     Private Function b_WordEndsInDoubleConsonant(ByRef sWord As String) As Boolean
         On Error Resume Next
         Dim sTemp As String
-        Dim sTemp2 As String
+        Dim sLetterBeforeYY As String
         If Len(sWord) >= 2 Then
             sTemp = Right(sWord, 2)
             If sTemp.Substring(0, 1) = sTemp.Substring(1, 1) Then
@@ -329,9 +329,8 @@ Partial Module modPorter
                     Return False
                 ElseIf sTemp = "yy" Then
                     If Len(sWord) > 2 Then
-                        sTemp2 = Right(sWord, 3)
-                        sTemp2 = Left(sTemp2, 1)
-                        If sTemp2 = "a" Or sTemp2 = "e" Or sTemp2 = "i" Or sTemp2 = "o" Or sTemp2 = "u" Then
+                        sLetterBeforeYY = Left(Right(sWord, 3), 1)
+                        If sLetterBeforeYY = "a" Or sLetterBeforeYY = "e" Or sLetterBeforeYY = "i" Or sLetterBeforeYY = "o" Or sLetterBeforeYY = "u" Then
                             Return True
                         Else
                             Return False
