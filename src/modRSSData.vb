@@ -700,7 +700,7 @@ FallBack:
         Dim Reader As StreamReader
         Dim Writer As StreamWriter
         Dim sLine As String, sCols() As String
-        Dim sName As String, iSpace As Integer
+        Dim sName As String, iComma As Integer, iSpace As Integer
         Dim bMaybePersonOrBusinessName As Boolean
         Dim sMaleNames() As String, iMaleNameCount As Integer
         Dim sFemaleNames() As String, iFemaleNameCount As Integer
@@ -719,13 +719,13 @@ FallBack:
         While Not sLine Is Nothing
             sCols = sLine.Split(vbTab)
             If UBound(sCols) >= iNameCol Then
-                iSpace = sCols(iNameCol).IndexOf(",")
+                iComma = sCols(iNameCol).IndexOf(",")
                 bMaybePersonOrBusinessName = False
                 ' The comma must follow at least one character and leave more than three after it.
                 ' Example: "Lee, Ann" has the comma at 3 in 8 characters, and 3 < 5, so "ann" is
                 ' looked up. "Lee, A" gives 3 < 3, which is false, so it gets U.
-                If iSpace > 0 AndAlso iSpace < sCols(iNameCol).Length - 3 Then
-                    sName = sCols(iNameCol).Substring(iSpace + 1).Trim.ToLower
+                If iComma > 0 AndAlso iComma < sCols(iNameCol).Length - 3 Then
+                    sName = sCols(iNameCol).Substring(iComma + 1).Trim.ToLower
                     iSpace = sName.IndexOf(" ")
                     ' Middle names are dropped by keeping text up to the first space.
                     If iSpace > 0 Then sName = sName.Substring(0, iSpace)
