@@ -231,9 +231,9 @@ Module modSiteNameExtractionAndSiteADMs
         Dim k_Renamed, iPreviousSiteCount, iTotalPages, iSiteCount As Integer
         Dim l_Renamed, iSlot, iSlot2_Renamed As Integer
         Dim cnMaxPages As Integer
-        Dim sPostPagePointer() As Integer
+        Dim iPageSiteSlot() As Integer
         Dim sPostPage() As String
-        Dim sPagePointer() As Integer
+        Dim iNextPageOfSameSite() As Integer
         Dim iLessPagePtr() As Integer
         Dim iMorePagePtr() As Integer
         Dim iLinkStartSub() As Integer
@@ -244,11 +244,11 @@ Module modSiteNameExtractionAndSiteADMs
 
         'Make first pass through to get page positions in file
         cnMaxPages = 10000
-        ReDim sPostPagePointer(cnMaxPages)
+        ReDim iPageSiteSlot(cnMaxPages)
         ReDim sPostPage(cnMaxPages)
         ReDim iLessPagePtr(cnMaxPages)
         ReDim iMorePagePtr(cnMaxPages)
-        ReDim sPagePointer(cnMaxPages)
+        ReDim iNextPageOfSameSite(cnMaxPages)
         ReDim iPageFirstLinkPtr(cnMaxPages)
 
         FileOpen(1, (sSourceFileNameAndPath), OpenMode.Input)
@@ -263,11 +263,11 @@ Module modSiteNameExtractionAndSiteADMs
                         iTotalPages = iTotalPages + 1
                         If iTotalPages > cnMaxPages Then
                             cnMaxPages = cnMaxPages * 2
-                            ReDim Preserve sPostPagePointer(cnMaxPages)
+                            ReDim Preserve iPageSiteSlot(cnMaxPages)
                             ReDim Preserve sPostPage(cnMaxPages)
                             ReDim Preserve iLessPagePtr(cnMaxPages)
                             ReDim Preserve iMorePagePtr(cnMaxPages)
-                            ReDim Preserve sPagePointer(cnMaxPages)
+                            ReDim Preserve iNextPageOfSameSite(cnMaxPages)
                             ReDim Preserve iPageFirstLinkPtr(cnMaxPages)
                         End If
                         s_Renamed = Left(s_Renamed, l_Renamed - 1)
@@ -279,12 +279,12 @@ Module modSiteNameExtractionAndSiteADMs
                         If iPreviousSiteCount <> iSiteCount Then
                             iPageFirstLinkPtr(iSiteCount) = iTotalPages
                         Else
-                            sPagePointer(iTotalPages) = sPagePointer(iPageFirstLinkPtr(iSlot))
-                            sPagePointer(iPageFirstLinkPtr(iSlot)) = iTotalPages
+                            iNextPageOfSameSite(iTotalPages) = iNextPageOfSameSite(iPageFirstLinkPtr(iSlot))
+                            iNextPageOfSameSite(iPageFirstLinkPtr(iSlot)) = iTotalPages
                         End If
                         ' Maps the page number to its site slot, so the second pass can find the
                         ' owning site of each link block.
-                        sPostPagePointer(iTotalPages) = iSlot
+                        iPageSiteSlot(iTotalPages) = iSlot
                     End If
                 End If
             End If
@@ -322,7 +322,7 @@ Module modSiteNameExtractionAndSiteADMs
                         ' Because links come before their page line, cnPages already points at the
                         ' owning page. Links whose site equals that page's site are skipped as
                         ' self links.
-                        If sSite <> "" And sSite <> sPostPage(sPostPagePointer(cnPages)) Then
+                        If sSite <> "" And sSite <> sPostPage(iPageSiteSlot(cnPages)) Then
                             iPageNumber = iPageNumber + 1
                             If iPageNumber > cnMaxLinks Then
                                 cnMaxLinks = cnMaxLinks * 2
@@ -343,11 +343,11 @@ Module modSiteNameExtractionAndSiteADMs
         For k_Renamed = 1 To iSiteCount
             iSlot2_Renamed = iPageFirstLinkPtr(k_Renamed)
             Do
-                ' The walk follows sPagePointer until it reaches 0.
+                ' The walk follows iNextPageOfSameSite until it reaches 0.
                 For j_Renamed = iLinkStartSub(iSlot2_Renamed) To iLinkEndSub(iSlot2_Renamed)
                     PrintLine(2, vbTab & sPage(j_Renamed))
                 Next j_Renamed
-                iSlot2_Renamed = sPagePointer(iSlot2_Renamed)
+                iSlot2_Renamed = iNextPageOfSameSite(iSlot2_Renamed)
             Loop Until iSlot2_Renamed = 0
             PrintLine(2, sPostPage(k_Renamed) & vbTab & "1")
         Next k_Renamed
@@ -1129,9 +1129,9 @@ PROBLEM:
         Dim cnPages, iPrevious, iTotalPages, iSiteCount As Integer
         Dim m_Renamed, iSlot As Integer
         Dim i_Renamed, cnMaxPages, iPageNumber As Integer
-        Dim sPostPagePointer() As Integer
+        Dim iPageSiteSlot() As Integer
         Dim sPostPage() As String
-        Dim sPagePointer() As Integer
+        Dim iNextPageOfSameSite() As Integer
         Dim iLessPagePtr() As Integer
         Dim iMorePagePtr() As Integer
         Dim iLinkStartSub() As Integer
@@ -1142,11 +1142,11 @@ PROBLEM:
 
         'Make first pass through to get page positions in file
         cnMaxPages = 10000
-        ReDim sPostPagePointer(cnMaxPages)
+        ReDim iPageSiteSlot(cnMaxPages)
         ReDim sPostPage(cnMaxPages)
         ReDim iLessPagePtr(cnMaxPages)
         ReDim iMorePagePtr(cnMaxPages)
-        ReDim sPagePointer(cnMaxPages)
+        ReDim iNextPageOfSameSite(cnMaxPages)
         ReDim iPageFirstLinkPtr(cnMaxPages)
 
         FileOpen(1, (sSourceFileNameAndPath), OpenMode.Input)
@@ -1159,9 +1159,9 @@ PROBLEM:
                         iTotalPages = iTotalPages + 1
                         If iTotalPages > cnMaxPages Then
                             cnMaxPages = cnMaxPages * 2
-                            ReDim Preserve sPostPagePointer(cnMaxPages)
+                            ReDim Preserve iPageSiteSlot(cnMaxPages)
                             ReDim Preserve sPostPage(cnMaxPages)
-                            ReDim Preserve sPagePointer(cnMaxPages)
+                            ReDim Preserve iNextPageOfSameSite(cnMaxPages)
                             ReDim Preserve iLessPagePtr(cnMaxPages)
                             ReDim Preserve iMorePagePtr(cnMaxPages)
                             ReDim Preserve iPageFirstLinkPtr(cnMaxPages)
@@ -1173,10 +1173,10 @@ PROBLEM:
                         If iPrevious <> iSiteCount Then
                             iPageFirstLinkPtr(iSiteCount) = iTotalPages
                         Else
-                            sPagePointer(iTotalPages) = sPagePointer(iPageFirstLinkPtr(iSlot))
-                            sPagePointer(iPageFirstLinkPtr(iSlot)) = iTotalPages
+                            iNextPageOfSameSite(iTotalPages) = iNextPageOfSameSite(iPageFirstLinkPtr(iSlot))
+                            iNextPageOfSameSite(iPageFirstLinkPtr(iSlot)) = iTotalPages
                         End If
-                        sPostPagePointer(iTotalPages) = iSlot
+                        iPageSiteSlot(iTotalPages) = iSlot
                     End If
                 End If
             End If
@@ -1234,7 +1234,7 @@ PROBLEM:
                     End If
                     PrintLine(3, vbTab & LCase(sPage(j_Renamed)))
                 Next j_Renamed
-                i_Renamed = sPagePointer(i_Renamed)
+                i_Renamed = iNextPageOfSameSite(i_Renamed)
             Loop Until i_Renamed = 0
             PrintLine(2, sPostPage(m_Renamed) & vbTab & "1")
             PrintLine(3, sPostPage(m_Renamed) & vbTab & "1")
