@@ -624,11 +624,11 @@ Friend Class GraphStructureAnalysisEnvironment
     ''' <summary>
     ''' With bCondense, only nodes with a nonzero entry in their row or column are kept, renumbered
     ''' 1..k in order. Example: with links only between nodes 2 and 4 of 5, node 2 becomes 1, node 4
-    ''' becomes 2, and "*Vertices 2" is written. Without bCondense every node keeps its ID. i_Arrows
-    ''' holds the vertex count for the header.
+    ''' becomes 2, and "*Vertices 2" is written. Without bCondense every node keeps its ID.
+    ''' i_VertexCount holds the vertex count for the header.
     ''' </summary>
     Public Sub SaveMatrixAsPajekFile(ByRef sFileName As String, ByRef iMatrix(,) As Integer, ByRef sNodeLabels() As String, ByVal iNodeCount As Integer, ByRef bCondense As Boolean)
-        Dim i_Arrows As Integer, i_PreviousArrows As Integer, i_Row As Integer, i_Col As Integer
+        Dim i_VertexCount As Integer, i_NewNodeID As Integer, i_RowStarted As Integer, i_Row As Integer, i_Col As Integer
         Dim swSave As IO.StreamWriter
         Dim iNodeTranslation(iNodeCount) As Integer
         If bCondense Then 'condense the list - remove empty rows and columns
@@ -640,17 +640,17 @@ Friend Class GraphStructureAnalysisEnvironment
                     End If
                 Next
             Next
-            i_PreviousArrows = 0
+            i_NewNodeID = 0
             For i_Row = 1 To iNodeCount
                 If iNodeTranslation(i_Row) <> 0 Then
-                    i_PreviousArrows += 1
-                    iNodeTranslation(i_Row) = i_PreviousArrows
-                    i_Arrows += 1
+                    i_NewNodeID += 1
+                    iNodeTranslation(i_Row) = i_NewNodeID
+                    i_VertexCount += 1
                 End If
             Next
         Else
             For i_Row = 1 To iNodeCount : iNodeTranslation(i_Row) = i_Row : Next
-            i_Arrows = iNodeCount
+            i_VertexCount = iNodeCount
         End If
         If bCondense Then
             If Right(sFileName, 4) = ".mat" Then
@@ -664,7 +664,7 @@ Friend Class GraphStructureAnalysisEnvironment
             swSave = New IO.StreamWriter(sFileName, False)
         End If
         ' Str supplies the space before the number, as in "*Vertices 5".
-        swSave.WriteLine("*Vertices" & Str(i_Arrows))
+        swSave.WriteLine("*Vertices" & Str(i_VertexCount))
         For i_Col = 1 To iNodeCount
             If iNodeTranslation(i_Col) > 0 Then
                 swSave.WriteLine(Str(iNodeTranslation(i_Col)) & " " & Chr(34) & sNodeLabels(i_Col) & Chr(34))
@@ -689,16 +689,16 @@ Friend Class GraphStructureAnalysisEnvironment
             swSave.WriteLine("*Matrix")
             For i_Row = 1 To iNodeCount
                 If iNodeTranslation(i_Row) > 0 Then
-                    ' i_Arrows is reused here as a first-column flag, so no tab precedes the first
-                    ' value of a row.
-                    i_Arrows = 0
+                    ' i_RowStarted stays 0 until the first value of a row is written, so no tab
+                    ' precedes it.
+                    i_RowStarted = 0
                     For i_Col = 1 To iNodeCount
                         If iNodeTranslation(i_Col) > 0 Then
-                            If i_Arrows <> 0 Then
+                            If i_RowStarted <> 0 Then
                                 swSave.Write(vbTab & Format(iMatrix(i_Row, i_Col), ""))
                             Else
                                 swSave.Write(Format(iMatrix(i_Row, i_Col), ""))
-                                i_Arrows = -1
+                                i_RowStarted = -1
                             End If
                         End If
                     Next
