@@ -187,7 +187,6 @@ Partial Public Class Network
                     Exit Do
             End Select
         Loop
-        Exit Sub
     End Sub
     Private Sub mnuSaveHTMLImageMap_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSaveHTMLImageMap.Click
         sfdSave.Title = "Enter HTML file name for ImageMap page"

@@ -684,7 +684,6 @@ Module Sort
             PrintLine(2, sRows(i))
         Next i
         FileClose(2)
-        Exit Sub
     End Sub
     Public Sub ReadFileSortFileSaveFile(ByRef sInputFile As String, ByRef sOutputFileIfSorted As String, ByVal bOpenFilesInUTF8 As Boolean)
         Dim sRowString As String
@@ -744,7 +743,6 @@ Module Sort
             OutFile.WriteLine(sRows(i))
         Next i
         OutFile.Close()
-        Exit Sub
     End Sub
     ''' <summary>
     ''' Returns -1 (the Integer value of True) when l..r is non-decreasing and 0 otherwise. An

@@ -69,7 +69,5 @@ Module modRandomize
             igSlotDrawn(iRndResult) = -1
             Return iRndResult
         End If
-        Exit Function
-
     End Function
 End Module
