@@ -2,8 +2,6 @@ Imports System.IO
 
 Partial Module modBasicFileOperations
 
-    Private bFlag As Boolean
-
     ' just applies various rules to make the form of a name to put in as a data entry more uniform
     Public Sub RationaliseJournalName(ByRef sJournalName As String, Optional ByVal bTruncateAtInitialInThe As Boolean = True)
 
