@@ -5,29 +5,29 @@ Partial Class Network
     Dim cgDefaultArrowColour As Color = Color.Silver
     Dim cgDefaultNodeNameColour As Color = Color.Black
     Dim cgDefaultNodeURLColour As Color = Color.Black
-    Dim igNodeX(10000) As Integer
-    Dim igNodeY(10000) As Integer
-    Dim bgNodeSelected(10000) As Boolean
-    Dim bgShowNodeName(10000) As Boolean
-    Dim bgShowNodeInfo(10000) As Boolean
-    Dim fgNodeSize(10000) As Single
-    Dim igNodeBorderWidth(10000) As Integer
-    Dim cgNodeFill(10000) As Color
-    Dim cgNodeBoundary(10000) As Color
-    Dim sgNodeName(10000) As String
-    Dim sgNodeInfo(10000) As String
-    Dim sgNodeShape(10000) As String
-    Dim fngNodeFont(10000) As Font
-    Dim bgPinNode(10000) As Boolean
+    Dim igNodeX(MAX_NODES) As Integer
+    Dim igNodeY(MAX_NODES) As Integer
+    Dim bgNodeSelected(MAX_NODES) As Boolean
+    Dim bgShowNodeName(MAX_NODES) As Boolean
+    Dim bgShowNodeInfo(MAX_NODES) As Boolean
+    Dim fgNodeSize(MAX_NODES) As Single
+    Dim igNodeBorderWidth(MAX_NODES) As Integer
+    Dim cgNodeFill(MAX_NODES) As Color
+    Dim cgNodeBoundary(MAX_NODES) As Color
+    Dim sgNodeName(MAX_NODES) As String
+    Dim sgNodeInfo(MAX_NODES) As String
+    Dim sgNodeShape(MAX_NODES) As String
+    Dim fngNodeFont(MAX_NODES) As Font
+    Dim bgPinNode(MAX_NODES) As Boolean
     Dim igKeyCols As Integer = 1
     Dim bgArrowTwinsCalculated As Boolean = False
-    Dim igArrowSource(200000) As Integer
-    Dim igArrowTarget(200000) As Integer
-    Dim igArrowTwin(200000) As Integer
-    Dim igArrowDisplaceX(200000) As Integer
-    Dim igArrowDisplaceY(200000) As Integer
-    Dim fgArrowWidth(200000) As Single
-    Dim cgArrowColor(200000) As Color
+    Dim igArrowSource(MAX_ARROWS) As Integer
+    Dim igArrowTarget(MAX_ARROWS) As Integer
+    Dim igArrowTwin(MAX_ARROWS) As Integer
+    Dim igArrowDisplaceX(MAX_ARROWS) As Integer
+    Dim igArrowDisplaceY(MAX_ARROWS) As Integer
+    Dim fgArrowWidth(MAX_ARROWS) As Single
+    Dim cgArrowColor(MAX_ARROWS) As Color
     Dim igPrinterOffsetX As Integer = 0
     Dim igPrinterOffsetY As Integer = 0
     Dim igPxIn As Integer = 96
