@@ -547,38 +547,39 @@ Partial Public Class Network
     End Sub
 
     Private Sub CalculateCentralitiesForSavedPajekNetwork(ByRef sPajekFile As String, ByRef sCentralityResultsFile As String)
-        ' These locals shadow the form's node and arrow fields, so loading a file here leaves the
-        ' drawn diagram untouched; indices run 0 to 10000 for nodes and 0 to 200000 for arrows.
-        Dim sgName(10000) As String
-        Dim fgSize(10000) As Single
-        Dim igNodes As Int32
-        Dim igArrowSource(200000) As Int32
-        Dim igArrowTarget(200000) As Int32
-        Dim fgArrowWeight(200000) As Single
-        Dim igArrows As Int32
-        LoadPajekNetworkNodesAndArrowsFromFile(sPajekFile, sgName, fgSize, igNodes, igArrowSource, igArrowTarget, fgArrowWeight, igArrows)
-        CalculateCentralitiesForNetwork(sgName, fgSize, igNodes, igArrowSource, igArrowTarget, fgArrowWeight, igArrows, sCentralityResultsFile)
+        ' These locals are separate from the form's node and arrow fields, so loading a file here
+        ' leaves the drawn diagram untouched; indices run 0 to 10000 for nodes and 0 to 200000 for
+        ' arrows.
+        Dim sNodeName(10000) As String
+        Dim fNodeSize(10000) As Single
+        Dim iNodeCount As Int32
+        Dim iArrowSource(200000) As Int32
+        Dim iArrowTarget(200000) As Int32
+        Dim fArrowWeight(200000) As Single
+        Dim iArrowCount As Int32
+        LoadPajekNetworkNodesAndArrowsFromFile(sPajekFile, sNodeName, fNodeSize, iNodeCount, iArrowSource, iArrowTarget, fArrowWeight, iArrowCount)
+        CalculateCentralitiesForNetwork(sNodeName, fNodeSize, iNodeCount, iArrowSource, iArrowTarget, fArrowWeight, iArrowCount, sCentralityResultsFile)
 
     End Sub
 
     Private Sub CalculateNetworkStatisticsForSavedPajekNetwork(ByRef sPajekFile As String, ByRef swNetworkStatsOut As System.IO.StreamWriter)
-        Dim sgName(10000) As String
-        Dim fgSize(10000) As Single
-        Dim igNodes As Int32
-        Dim igArrowSource(200000) As Int32
-        Dim igArrowTarget(200000) As Int32
-        Dim fgArrowWeight(200000) As Single
-        Dim igArrows As Int32
+        Dim sNodeName(10000) As String
+        Dim fNodeSize(10000) As Single
+        Dim iNodeCount As Int32
+        Dim iArrowSource(200000) As Int32
+        Dim iArrowTarget(200000) As Int32
+        Dim fArrowWeight(200000) As Single
+        Dim iArrowCount As Int32
         Dim fDirectedDensity As Double
         Dim fUndirectedDensity As Double
 
-        LoadPajekNetworkNodesAndArrowsFromFile(sPajekFile, sgName, fgSize, igNodes, igArrowSource, igArrowTarget, fgArrowWeight, igArrows)
+        LoadPajekNetworkNodesAndArrowsFromFile(sPajekFile, sNodeName, fNodeSize, iNodeCount, iArrowSource, iArrowTarget, fArrowWeight, iArrowCount)
 
-        fDirectedDensity = f_DirectedNetworkDensity(igNodes, igArrows)
-        fUndirectedDensity = f_UndirectedNetworkDensity(igArrowSource, igArrowTarget, igNodes, igArrows)
+        fDirectedDensity = f_DirectedNetworkDensity(iNodeCount, iArrowCount)
+        fUndirectedDensity = f_UndirectedNetworkDensity(iArrowSource, iArrowTarget, iNodeCount, iArrowCount)
         ' One tab-separated row per file: name, node count, arrow count, then directed and
         ' undirected density to three decimals, e.g. 0.12345 is written as 0.123.
-        swNetworkStatsOut.WriteLine(sPajekFile & ControlChars.Tab & igNodes & ControlChars.Tab & igArrows & ControlChars.Tab & Format(fDirectedDensity, "0.000") & ControlChars.Tab & Format(fUndirectedDensity, "0.000"))
+        swNetworkStatsOut.WriteLine(sPajekFile & ControlChars.Tab & iNodeCount & ControlChars.Tab & iArrowCount & ControlChars.Tab & Format(fDirectedDensity, "0.000") & ControlChars.Tab & Format(fUndirectedDensity, "0.000"))
 
     End Sub
 
