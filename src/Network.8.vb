@@ -548,14 +548,14 @@ Partial Public Class Network
 
     Private Sub CalculateCentralitiesForSavedPajekNetwork(ByRef sPajekFile As String, ByRef sCentralityResultsFile As String)
         ' These locals are separate from the form's node and arrow fields, so loading a file here
-        ' leaves the drawn diagram untouched; indices run 0 to 10000 for nodes and 0 to 200000 for
-        ' arrows.
-        Dim sNodeName(10000) As String
-        Dim fNodeSize(10000) As Single
+        ' leaves the drawn diagram untouched; indices run 0 to MAX_NODES for nodes and 0 to
+        ' MAX_ARROWS for arrows.
+        Dim sNodeName(MAX_NODES) As String
+        Dim fNodeSize(MAX_NODES) As Single
         Dim iNodeCount As Int32
-        Dim iArrowSource(200000) As Int32
-        Dim iArrowTarget(200000) As Int32
-        Dim fArrowWeight(200000) As Single
+        Dim iArrowSource(MAX_ARROWS) As Int32
+        Dim iArrowTarget(MAX_ARROWS) As Int32
+        Dim fArrowWeight(MAX_ARROWS) As Single
         Dim iArrowCount As Int32
         LoadPajekNetworkNodesAndArrowsFromFile(sPajekFile, sNodeName, fNodeSize, iNodeCount, iArrowSource, iArrowTarget, fArrowWeight, iArrowCount)
         CalculateCentralitiesForNetwork(sNodeName, fNodeSize, iNodeCount, iArrowSource, iArrowTarget, fArrowWeight, iArrowCount, sCentralityResultsFile)
@@ -563,12 +563,12 @@ Partial Public Class Network
     End Sub
 
     Private Sub CalculateNetworkStatisticsForSavedPajekNetwork(ByRef sPajekFile As String, ByRef swNetworkStatsOut As System.IO.StreamWriter)
-        Dim sNodeName(10000) As String
-        Dim fNodeSize(10000) As Single
+        Dim sNodeName(MAX_NODES) As String
+        Dim fNodeSize(MAX_NODES) As Single
         Dim iNodeCount As Int32
-        Dim iArrowSource(200000) As Int32
-        Dim iArrowTarget(200000) As Int32
-        Dim fArrowWeight(200000) As Single
+        Dim iArrowSource(MAX_ARROWS) As Int32
+        Dim iArrowTarget(MAX_ARROWS) As Int32
+        Dim fArrowWeight(MAX_ARROWS) As Single
         Dim iArrowCount As Int32
         Dim fDirectedDensity As Double
         Dim fUndirectedDensity As Double
