@@ -46,11 +46,11 @@ Friend Class GraphStructureAnalysisEnvironment
     ''' </summary>
     Public Sub LoadMatrixFileAndSaveInNewFormat(ByRef ofdOpen As OpenFileDialog, ByRef sfdSave As SaveFileDialog, ByRef sFormCaption As String, ByRef prgProgress As ProgressBar)
         Dim i_Matrix(,) As Integer = Nothing, i_SI() As Integer = Nothing, i_SJ() As Integer = Nothing, i_V() As Integer = Nothing, i_LinkCount As Integer
-        Dim i_Keys() As String = Nothing, i_KeyCount As Integer = Nothing, s_NetworkName As String = Nothing
+        Dim s_Keys() As String = Nothing, i_KeyCount As Integer = Nothing, s_NetworkName As String = Nothing
         prgProgress.Maximum = 3 : prgProgress.Value = 1
-        LoadNetworkFromFile(ofdOpen, i_Matrix, i_SI, i_SJ, i_V, i_LinkCount, i_Keys, i_KeyCount, s_NetworkName, sFormCaption)
+        LoadNetworkFromFile(ofdOpen, i_Matrix, i_SI, i_SJ, i_V, i_LinkCount, s_Keys, i_KeyCount, s_NetworkName, sFormCaption)
         prgProgress.Maximum = 3 : prgProgress.Value = 2
-        SaveNetworkToFile(sfdSave, i_Matrix, i_SI, i_SJ, i_V, i_LinkCount, i_Keys, i_KeyCount, s_NetworkName, sFormCaption, prgProgress)
+        SaveNetworkToFile(sfdSave, i_Matrix, i_SI, i_SJ, i_V, i_LinkCount, s_Keys, i_KeyCount, s_NetworkName, sFormCaption, prgProgress)
         prgProgress.Maximum = 3 : prgProgress.Value = 3
     End Sub
 
@@ -871,14 +871,14 @@ ErrOut:
     ''' </summary>
     Public Sub LoadFileAndSaveAsSymmetricNetwork(ByRef ofdOpen As OpenFileDialog, ByRef sfdSave As SaveFileDialog, ByRef sFormCaption As String, ByRef prgProgress As ProgressBar)
         Dim i_Matrix(,) As Integer = Nothing, i_LinkListI() As Integer = Nothing, i_LinkListJ() As Integer = Nothing, i_LinkListValue() As Integer = Nothing, i_LinkListCount As Integer
-        Dim i_NodeCount As Integer, i_Keys() As String = Nothing, s_NetworkName As String = Nothing
-        LoadNetworkFromFile(ofdOpen, i_Matrix, i_LinkListI, i_LinkListJ, i_LinkListValue, i_LinkListCount, i_Keys, i_NodeCount, s_NetworkName, sFormCaption)
+        Dim i_NodeCount As Integer, s_Keys() As String = Nothing, s_NetworkName As String = Nothing
+        LoadNetworkFromFile(ofdOpen, i_Matrix, i_LinkListI, i_LinkListJ, i_LinkListValue, i_LinkListCount, s_Keys, i_NodeCount, s_NetworkName, sFormCaption)
         If i_LinkListCount > 0 Then
             MakeSymmetricNetwork(i_LinkListI, i_LinkListJ, i_LinkListValue, i_LinkListCount, i_NodeCount)
         Else
             MakeSymmetricMatrix(i_Matrix, i_NodeCount)
         End If
-        SaveNetworkToFile(sfdSave, i_Matrix, i_LinkListI, i_LinkListJ, i_LinkListValue, i_LinkListCount, i_Keys, i_NodeCount, s_NetworkName, sFormCaption, prgProgress)
+        SaveNetworkToFile(sfdSave, i_Matrix, i_LinkListI, i_LinkListJ, i_LinkListValue, i_LinkListCount, s_Keys, i_NodeCount, s_NetworkName, sFormCaption, prgProgress)
     End Sub
 
     ''' <summary>
@@ -886,14 +886,14 @@ ErrOut:
     ''' </summary>
     Public Sub LoadFileThenInvertAndSave(ByRef ofdOpen As OpenFileDialog, ByRef sfdSave As SaveFileDialog, ByRef sFormCaption As String, ByRef prgProgress As ProgressBar)
         Dim i_Matrix(,) As Integer = Nothing, i_LinkListI() As Integer = Nothing, i_LinkListJ() As Integer = Nothing, i_LinkListValue() As Integer = Nothing, i_LinkListCount As Integer
-        Dim i_NodeCount As Integer, i_Keys() As String = Nothing, s_NetworkName As String = Nothing
-        LoadNetworkFromFile(ofdOpen, i_Matrix, i_LinkListI, i_LinkListJ, i_LinkListValue, i_LinkListCount, i_Keys, i_NodeCount, s_NetworkName, sFormCaption)
+        Dim i_NodeCount As Integer, s_Keys() As String = Nothing, s_NetworkName As String = Nothing
+        LoadNetworkFromFile(ofdOpen, i_Matrix, i_LinkListI, i_LinkListJ, i_LinkListValue, i_LinkListCount, s_Keys, i_NodeCount, s_NetworkName, sFormCaption)
         If i_LinkListCount > 0 Then
             InvertLinkList(i_LinkListI, i_LinkListJ, i_LinkListValue, i_LinkListCount)
         Else
             InvertMatrix(i_Matrix, i_NodeCount)
         End If
-        SaveNetworkToFile(sfdSave, i_Matrix, i_LinkListI, i_LinkListJ, i_LinkListValue, i_LinkListCount, i_Keys, i_NodeCount, s_NetworkName, sFormCaption, prgProgress)
+        SaveNetworkToFile(sfdSave, i_Matrix, i_LinkListI, i_LinkListJ, i_LinkListValue, i_LinkListCount, s_Keys, i_NodeCount, s_NetworkName, sFormCaption, prgProgress)
     End Sub
 
     Public Sub InvertLinkList(ByRef iLinkListI() As Integer, ByRef iLinkListJ() As Integer, ByRef iLinkListValue() As Integer, ByRef iLinkListCount As Integer)
@@ -924,14 +924,14 @@ ErrOut:
 
     Public Sub LoadFileAndFindAllCommunities(ByRef ofdOpen As OpenFileDialog, ByRef sfdSave As SaveFileDialog, ByRef sFormCaption As String, ByRef prgProgress As ProgressBar)
         Dim i_Matrix(,) As Integer = Nothing, i_LinkListI() As Integer = Nothing, i_LinkListJ() As Integer = Nothing, i_LinkListValue() As Integer = Nothing, i_LinkListCount As Integer
-        Dim i_NodeCount As Integer, i_Keys() As String = Nothing, s_NetworkName As String = Nothing, i_FlowK As Integer
+        Dim i_NodeCount As Integer, s_Keys() As String = Nothing, s_NetworkName As String = Nothing, i_FlowK As Integer
         Dim i_StartPointers() As Integer = Nothing, i_EndPointers() As Integer = Nothing
         ' Val returns 0 for non-numeric text or a cancelled box, which gives K = 0.
         i_FlowK = Val(InputBox("Enter a value of K for the algorthm", "Community identification parameters", "2"))
         sfdSave.Title = "Please enter a text file name in which to SAVE the communities" : sfdSave.Filter = "Text file (*.txt)|*.txt"
         ' The save dialog comes first, so cancelling it skips loading.
         If sfdSave.ShowDialog = DialogResult.OK AndAlso sfdSave.FileName <> "" Then
-            LoadNetworkFromFile(ofdOpen, i_Matrix, i_LinkListI, i_LinkListJ, i_LinkListValue, i_LinkListCount, i_Keys, i_NodeCount, s_NetworkName, sFormCaption)
+            LoadNetworkFromFile(ofdOpen, i_Matrix, i_LinkListI, i_LinkListJ, i_LinkListValue, i_LinkListCount, s_Keys, i_NodeCount, s_NetworkName, sFormCaption)
             ' Only link-list inputs are accepted, so a Pajek *Matrix file is rejected here.
             If i_LinkListCount = 0 Then
                 MsgBox("Sorry, the input must be a link list/sparse matrix for the GSAE")
