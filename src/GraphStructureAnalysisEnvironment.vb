@@ -745,8 +745,8 @@ Friend Class GraphStructureAnalysisEnvironment
         ' such lines than the highest ID. With no key file name the count stays 0.
         ReDim sNodeLabels(iNodeCount) : iNodeCount = 0
         If sNumAndKeyFileName <> "" Then
-            Dim sNumAndKey As New System.IO.StreamReader(sNumAndKeyFileName) 'now loading the number and key list file - standard read
-            s_FileLine = sNumAndKey.ReadLine()
+            Dim srNumAndKey As New System.IO.StreamReader(sNumAndKeyFileName) 'now loading the number and key list file - standard read
+            s_FileLine = srNumAndKey.ReadLine()
             Do While Not s_FileLine Is Nothing
                 If s_FileLine.IndexOf(vbTab) >= 0 Then 'just get them all - important - as can be repeats and leading zeros, which may already by in the file
                     ' Labels are placed by line order and the number before the tab is not read,
@@ -754,9 +754,9 @@ Friend Class GraphStructureAnalysisEnvironment
                     iNodeCount += 1 : If iNodeCount > UBound(sNodeLabels) Then ReDim Preserve sNodeLabels(iNodeCount)
                     sNodeLabels(iNodeCount) = s_FileLine.Substring(s_FileLine.IndexOf(vbTab) + 1) 'need to get the message after the first tab
                 End If
-                s_FileLine = sNumAndKey.ReadLine()
+                s_FileLine = srNumAndKey.ReadLine()
             Loop
-            sNumAndKey.Close()
+            srNumAndKey.Close()
         End If
         sNetworkName = sSourceFileName
     End Sub
@@ -772,12 +772,12 @@ Friend Class GraphStructureAnalysisEnvironment
         Dim s_PajekLine As String, s_PajekTempArray() As String, s_PajekFileName As String
         Dim i_FirstQuotePosition As Integer, i_LastQuotePosition As Integer
         s_PajekFileName = sFileName
-        Dim sPajekFile As New System.IO.StreamReader(s_PajekFileName) 'load pajek file
+        Dim srPajekFile As New System.IO.StreamReader(s_PajekFileName) 'load pajek file
         'read first line to get first colimn number and the type of matrix info (should be a square matrix)
-        s_PajekLine = sPajekFile.ReadLine
+        s_PajekLine = srPajekFile.ReadLine
         If s_PajekLine Is Nothing Then
             MsgBox("This Pajek Matrix seems to be empty, sorry!")
-            sPajekFile.Close() : Exit Sub
+            srPajekFile.Close() : Exit Sub
         End If
 
         If InStr(s_PajekLine, "*Vertices") > 0 Then
@@ -802,9 +802,9 @@ Friend Class GraphStructureAnalysisEnvironment
                         End If
                     End If
                 End If
-                s_PajekLine = sPajekFile.ReadLine
+                s_PajekLine = srPajekFile.ReadLine
                 ' A missing section closes the file and stops only this load.
-                If s_PajekLine Is Nothing Then MsgBox("Can't find *Edges or *Arcs or *Matrix in Pajek file!" & vbCrLf & s_PajekFileName) : sPajekFile.Close() : Exit Sub
+                If s_PajekLine Is Nothing Then MsgBox("Can't find *Edges or *Arcs or *Matrix in Pajek file!" & vbCrLf & s_PajekFileName) : srPajekFile.Close() : Exit Sub
             Loop
             If InStr(s_PajekLine, "*Arcs") > 0 OrElse InStr(s_PajekLine, "*Edges") > 0 Then
                 ' Initial arc capacity is n² capped at igGsaeDefaultMaxNodes; it doubles when
@@ -812,7 +812,7 @@ Friend Class GraphStructureAnalysisEnvironment
                 i_MaxLinks = iNodeCount ^ 2 : If igGsaeDefaultMaxNodes < i_MaxLinks Then i_MaxLinks = igGsaeDefaultMaxNodes
                 ReDim iLinkListI(i_MaxLinks) : ReDim iLinkListJ(i_MaxLinks) : ReDim iLinkListValue(i_MaxLinks)
                 iLinkListCount = 0
-                s_PajekLine = sPajekFile.ReadLine()
+                s_PajekLine = srPajekFile.ReadLine()
                 Do While Not s_PajekLine Is Nothing
                     ' Splitting on single spaces means a leading space leaves the first field
                     ' empty and shifts the fields by one, which the Else branch handles. Lines
@@ -834,13 +834,13 @@ Friend Class GraphStructureAnalysisEnvironment
                         End If
                         iLinkListI(iLinkListCount) = i_PajekRow : iLinkListJ(iLinkListCount) = i_PajekCol : iLinkListValue(iLinkListCount) = i_Value
                     End If
-                    s_PajekLine = sPajekFile.ReadLine()
+                    s_PajekLine = srPajekFile.ReadLine()
                 Loop
             Else
                 ' Matrix rows are numbered in order of appearance, and lines with a single field
                 ' are skipped. Tab is used as the delimiter when present. Values are not scaled
                 ' here, unlike arc weights.
-                ReDim iMatrix(iNodeCount, iNodeCount) : s_PajekLine = sPajekFile.ReadLine : i_PajekRow = 0
+                ReDim iMatrix(iNodeCount, iNodeCount) : s_PajekLine = srPajekFile.ReadLine : i_PajekRow = 0
                 Do While Not s_PajekLine Is Nothing 'Read matrix data line by line
                     If InStr(s_PajekLine, vbTab) > 0 Then
                         s_PajekTempArray = Split(s_PajekLine, vbTab) 'split line into numbers using tab delimiter
@@ -853,16 +853,16 @@ Friend Class GraphStructureAnalysisEnvironment
                             i_Value = Val(s_PajekTempArray(i_PajekCol)) : iMatrix(i_PajekRow, i_PajekCol + 1) = i_Value
                         Next
                     End If
-                    s_PajekLine = sPajekFile.ReadLine
+                    s_PajekLine = srPajekFile.ReadLine
                 Loop
             End If
         Else
             MsgBox("Cannot process this type of Pajek Matrix or file error, sorry!")
         End If
-        sPajekFile.Close() : Exit Sub
+        srPajekFile.Close() : Exit Sub
 ErrOut:
         MsgBox("[LoadMatrixFromPajekFile]Error in Pajek file? " & s_PajekFileName & vbCrLf & Err.Description)
-        sPajekFile.Close() : Exit Sub
+        srPajekFile.Close() : Exit Sub
     End Sub
 
     ''' <summary>
@@ -1196,8 +1196,8 @@ ErrOut:
         Dim iIsFrom(iLinkStructureLines) As Integer, iIsTo(iLinkStructureLines) As Integer
         Dim iFromNodes(iLinkStructureLines) As Integer 'not kept - just temporary for lines
         iLinkListCount = 0 : iNodeCount = 0
-        Dim sLinks As New System.IO.StreamReader(sLinkStructureFile) 'link structure file
-        s_LinkStructureLine = sLinks.ReadLine
+        Dim srLinks As New System.IO.StreamReader(sLinkStructureFile) 'link structure file
+        s_LinkStructureLine = srLinks.ReadLine
         Do While Not s_LinkStructureLine Is Nothing
             If s_LinkStructureLine <> "" Then
                 If s_LinkStructureLine.Substring(0, 1) = vbTab Then
@@ -1221,9 +1221,9 @@ ErrOut:
                     i_ToNode = 0
                 End If
             End If
-            s_LinkStructureLine = sLinks.ReadLine
+            s_LinkStructureLine = srLinks.ReadLine
         Loop
-        sLinks.Close()
+        srLinks.Close()
         sNetworkName = sLinkStructureFile
     End Sub
 
@@ -1311,13 +1311,13 @@ ErrOut:
     ''' characters, so "links.dat" gives "links".
     ''' </summary>
     Public Sub LoadBinaryFileNotNeeded(ByRef sBinaryInputFileName As String, ByRef sNumAndKeyFileName As String, ByRef iLinkListI() As Integer, ByRef iLinkListJ() As Integer, ByRef iLinkListValue() As Integer, ByRef iLinkListCount As Integer, ByRef sNodeLabels() As String, ByRef iNodeCount As Integer, ByRef sNetworkName As String)
-        Dim sNumAndKey As New System.IO.StreamReader(sNumAndKeyFileName)
+        Dim srNumAndKey As New System.IO.StreamReader(sNumAndKeyFileName)
         Dim s_Data As String, i_Source As Integer, i_Target As Integer, i_Offset As Integer
-        s_Data = sNumAndKey.ReadLine : iNodeCount = 0
+        s_Data = srNumAndKey.ReadLine : iNodeCount = 0
         Do While Not s_Data Is Nothing
-            iNodeCount += 1 : sNodeLabels(iNodeCount) = s_Data : s_Data = sNumAndKey.ReadLine
+            iNodeCount += 1 : sNodeLabels(iNodeCount) = s_Data : s_Data = srNumAndKey.ReadLine
         Loop
-        sNumAndKey.Close() : iLinkListCount = 0 'now load the link data from the binary file
+        srNumAndKey.Close() : iLinkListCount = 0 'now load the link data from the binary file
         FileOpen(1, sBinaryInputFileName, OpenMode.Binary, OpenAccess.Read)
         Do While Not EOF(1)
             FileGet(1, i_Source)
