@@ -18,8 +18,8 @@ Partial Module modBasicFileOperations
         Dim iLinesWritten As Int32
 
         'read lines of File 1 in hashtable
-        Dim sHashTable() As String, iHashIndexSorted() As String, iHashIDs() As Int32, iHashIndex() As Int32, iLinesInHashTable As Int32
-        ReadFileAndIndexColumn(sSourceFile1, iCol1, sHashTable, iHashIndexSorted, iHashIDs, iHashIndex, iLinesInHashTable, True, False)
+        Dim sHashTable() As String, sHashLines() As String, iHashIDs() As Int32, iHashIndex() As Int32, iLinesInHashTable As Int32
+        ReadFileAndIndexColumn(sSourceFile1, iCol1, sHashTable, sHashLines, iHashIDs, iHashIndex, iLinesInHashTable, True, False)
         Dim iHashIndexMatched(iLinesInHashTable + 2) As Boolean
         Dim sHeaderLine1 As String
 
@@ -29,7 +29,7 @@ Partial Module modBasicFileOperations
         ' Entry 1 may be a header, so the tab pattern is taken from entry 2. With fewer lines
         ' sBlankLine stays Nothing, which VB concatenates as an empty string.
         If iLinesInHashTable > 1 Then
-            sBlankLine = s_MakeTextWithSameNumberOfTabs(iHashIndexSorted(2))
+            sBlankLine = s_MakeTextWithSameNumberOfTabs(sHashLines(2))
         End If
 
         Dim sSourceFile2 As String
@@ -74,7 +74,7 @@ Partial Module modBasicFileOperations
                     ' A positive position is a match. Zero or negative means no match.
                     If iMatchHashIndex > 0 Then
                         iHashIndexMatched(iMatchHashIndex) = True
-                        swOut.WriteLine(iHashIndexSorted(iMatchHashIndex) & Chr(9) & sLine)
+                        swOut.WriteLine(sHashLines(iMatchHashIndex) & Chr(9) & sLine)
                         iLinesWritten += 1
                     Else
                         If bPrintLine2AndBlankIfNoMatchingLine1 Then
@@ -92,7 +92,7 @@ Partial Module modBasicFileOperations
             If bPrintLine1AndBlankIfNoMatchingLine2 Then
                 For i = 1 To iLinesInHashTable
                     If Not iHashIndexMatched(i) Then
-                        swOut.WriteLine(iHashIndexSorted(i) & Chr(9) & sBlankLine1)
+                        swOut.WriteLine(sHashLines(i) & Chr(9) & sBlankLine1)
                         iLinesWritten += 1
                     End If
                 Next
@@ -338,8 +338,8 @@ Partial Module modBasicFileOperations
 
         'read lines of File 1 in hashtable
         Dim iHashIndexSorted() As Int32
-        Dim sHashTable() As String, iHashIndex() As String, iHashIDs() As Int32, iHashIDPosition() As Int32, iLinesInHashTable As Int32
-        ReadFileAndIndexColumn(sSourceFile1, iCol1, sHashTable, iHashIndex, iHashIDs, iHashIDPosition, iLinesInHashTable, False, False)
+        Dim sHashTable() As String, sHashLines() As String, iHashIDs() As Int32, iHashIDPosition() As Int32, iLinesInHashTable As Int32
+        ReadFileAndIndexColumn(sSourceFile1, iCol1, sHashTable, sHashLines, iHashIDs, iHashIDPosition, iLinesInHashTable, False, False)
         Dim iHashIndexMatched(iLinesInHashTable + 2) As Boolean
         Dim iHashMatchIndex As Int32
         Dim iLinesWritten As Int32
@@ -359,7 +359,7 @@ Partial Module modBasicFileOperations
             iHashIndexMatched(i) = False
         Next
         If iLinesInHashTable > 1 Then
-            sBlankLine = s_MakeTextWithSameNumberOfTabs(iHashIndex(2))
+            sBlankLine = s_MakeTextWithSameNumberOfTabs(sHashLines(2))
         End If
         'read lines of File 2, print matching lines of file1 and line2 etc
         Dim sElementLine2() As String
@@ -373,7 +373,7 @@ Partial Module modBasicFileOperations
         ' Unlike the multi-file version, the first line of file 2 is treated as data unless the
         ' header flag is set.
         If bFilesContainHeaderLines Then
-            swOut.WriteLine(iHashIndex(1) & Chr(9) & sLine2)
+            swOut.WriteLine(sHashLines(1) & Chr(9) & sLine2)
             iHashIndexMatched(1) = True
             sLine2 = srIn2.ReadLine
         End If
@@ -410,7 +410,7 @@ Partial Module modBasicFileOperations
 
                 If iHashMatchIndex > 0 Then
                     iHashIndexMatched(iHashMatchIndex) = True
-                    swOut.WriteLine(iHashIndex(iHashMatchIndex) & Chr(9) & sLine2)
+                    swOut.WriteLine(sHashLines(iHashMatchIndex) & Chr(9) & sLine2)
                     iLinesWritten += 1
                 Else
                     If bPrintLine2AndBlankIfNoMatchingLine1 Then
@@ -426,7 +426,7 @@ Partial Module modBasicFileOperations
         If bPrintLine1AndBlankIfNoMatchingLine2 Then
             For i = 1 To iLinesInHashTable
                 If Not iHashIndexMatched(i) Then
-                    swOut.WriteLine(iHashIndex(i) & Chr(9) & sHeaderLine2)
+                    swOut.WriteLine(sHashLines(i) & Chr(9) & sHeaderLine2)
                     iLinesWritten += 1
                 End If
             Next
