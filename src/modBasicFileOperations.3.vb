@@ -201,15 +201,15 @@ Partial Module modBasicFileOperations
         ' output reads them through iPointersToSort.
         QuickSortNumbersDescendingViaIndex(iCoCitationCountForSortingData, iPointersToSort, 1, iIndexCitedPairs)
 
-        Dim srOut As New StreamWriter(sSaveFile)
-        srOut.WriteLine("Cited1" & Chr(9) & "Cited2" & Chr(9) & "CocitationCount")
+        Dim swOut As New StreamWriter(sSaveFile)
+        swOut.WriteLine("Cited1" & Chr(9) & "Cited2" & Chr(9) & "CocitationCount")
         For i = 1 To iIndexCitedPairs
             ' Each pair key already holds "item1<tab>item2", so rows match the three-column
             ' header.
-            srOut.WriteLine(sCitedPairs(iPointersToSort(i)) & Chr(9) & iCoCitationCountForSortingData(iPointersToSort(i)))
+            swOut.WriteLine(sCitedPairs(iPointersToSort(i)) & Chr(9) & iCoCitationCountForSortingData(iPointersToSort(i)))
         Next
 
-        srOut.Close()
+        swOut.Close()
 
     End Sub
 
@@ -734,7 +734,7 @@ Partial Module modBasicFileOperations
         Application.DoEvents()
 
         Dim bFirstMatched As Boolean
-        Dim srOut As New StreamWriter(sResultsFile)
+        Dim swOut As New StreamWriter(sResultsFile)
         srIn = New StreamReader(sDomainSpaceNameFile)
         sLine = srIn.ReadLine
         While Not sLine Is Nothing
@@ -746,7 +746,7 @@ Partial Module modBasicFileOperations
                 If sToMatch <> "" Then
                     iTriePosition = i_GetTriePositionForString(sToMatch, sNameArray, iNameIDs, iNamePosition, iTrieNextPosition, True)
                     If iTriePosition > 0 Then
-                        srOut.WriteLine(sLine & Chr(9) & sMatch1(iTriePosition))
+                        swOut.WriteLine(sLine & Chr(9) & sMatch1(iTriePosition))
                         bFirstMatched = True
                     End If
                 End If
@@ -755,18 +755,18 @@ Partial Module modBasicFileOperations
                     If sElement(0) <> "" Then
                         iTriePosition = i_GetTriePositionForString(sElement(0), sDomainNameArray, iDomainIDs, iDomainPosition, iDomainTrieNextPosition, True)
                         If iTriePosition > 0 Then
-                            srOut.WriteLine(sLine & Chr(9) & sMatch2(iTriePosition))
+                            swOut.WriteLine(sLine & Chr(9) & sMatch2(iTriePosition))
                         Else
-                            srOut.WriteLine(sLine & Chr(9))
+                            swOut.WriteLine(sLine & Chr(9))
                         End If
                     Else
-                        srOut.WriteLine(sLine & Chr(9))
+                        swOut.WriteLine(sLine & Chr(9))
                     End If
                 End If
             End If
             sLine = srIn.ReadLine
         End While
-        srOut.Close() : srIn.Close()
+        swOut.Close() : srIn.Close()
     End Sub
     Function s_CapilaliseFirstNonWhitespace(ByRef sText As String) As String
         If sText = "" Then Return ""
