@@ -1034,12 +1034,12 @@ UtilError:
             Return False
         Else
             'Redim and load. Redim here because it would not be good to entirely empty arrays when they are just not relevant for a particular analysis.
-            Dim sWord As StreamReader = New StreamReader(sgRSSDataFolder & sgActiveProject & "vocabulary_items.txt")
+            Dim srVocabItems As StreamReader = New StreamReader(sgRSSDataFolder & sgActiveProject & "vocabulary_items.txt")
             ' Sized one past igVocabTotalWords, so the file must not hold more data lines than
             ' that.
             If igVocabItemCount Is Nothing OrElse UBound(igVocabItemCount) < igVocabTotalWords Then ReDim igVocabItemCount(igVocabTotalWords + 1)
             If igVocabCount Is Nothing Then MsgBox("Technical error, igVocabcount is Nothing. Project may crash", , "b_LoadVocabWithItemCountsFromFile")
-            sVocabLine = sWord.ReadLine
+            sVocabLine = srVocabItems.ReadLine
             While Not sVocabLine Is Nothing
                 If sVocabLine <> "" Then
 
@@ -1063,9 +1063,9 @@ UtilError:
                         End If
                     End If
                 End If
-                sVocabLine = sWord.ReadLine
+                sVocabLine = srVocabItems.ReadLine
             End While
-            sWord.Close()
+            srVocabItems.Close()
             Return True
         End If
     End Function
@@ -1105,13 +1105,13 @@ UtilError:
 
     Public Sub SaveVocabWithItemCountsToFile()
         Dim i As Integer
-        Dim sWord As StreamWriter = New StreamWriter(sgRSSDataFolder & sgActiveProject & "vocabulary_items.txt", False, System.Text.Encoding.UTF8)
+        Dim swVocabItems As StreamWriter = New StreamWriter(sgRSSDataFolder & sgActiveProject & "vocabulary_items.txt", False, System.Text.Encoding.UTF8)
         For i = 1 To igVocabTotalWords
             ' Three tab fields (word, total count, item count): the layout
             ' b_LoadVocabWithItemCountsFromFile reads.
-            sWord.WriteLine(sgVocab(i) & vbTab & igVocabCount(i) & vbTab & igVocabItemCount(i))
+            swVocabItems.WriteLine(sgVocab(i) & vbTab & igVocabCount(i) & vbTab & igVocabItemCount(i))
         Next
-        sWord.Close()
+        swVocabItems.Close()
     End Sub
 
     Public Sub SaveVocabItemCountsForSubproject(ByRef iVocabItemCount() As Integer, ByRef sVocabFileName As String) 'Saving in plain text as subproject may be stored on a readonly web stie.
@@ -1120,13 +1120,13 @@ UtilError:
         If File.Exists(sVocabFileName) Then  'no point repeting a search when we already know the result.
             Exit Sub
         End If
-        Dim sWord As StreamWriter = New StreamWriter(sVocabFileName, False, System.Text.Encoding.UTF8)
+        Dim swVocabItems As StreamWriter = New StreamWriter(sVocabFileName, False, System.Text.Encoding.UTF8)
         For i = 1 To igVocabTotalWords
             ' The empty middle field keeps the item count in the third field, where the loader
             ' reads it.
-            sWord.WriteLine(sgVocab(i) & vbTab & vbTab & iVocabItemCount(i))
+            swVocabItems.WriteLine(sgVocab(i) & vbTab & vbTab & iVocabItemCount(i))
         Next
-        sWord.Close()
+        swVocabItems.Close()
     End Sub
 
 End Module
