@@ -24,12 +24,12 @@ Module modRSSTimeSeries
         'First we need to establish how many files are there...
         Dim bMissingFilesMsgBox As Integer
 
-        Dim ivelcro1 As Integer
-        Dim ivelcro2 As Integer
-        Dim ivelcro3 As Integer
-        Dim ivelcro4 As Integer
-        Dim ivelcro5 As Integer
-        Dim ivelcro6 As Integer
+        Dim iTab1 As Integer
+        Dim iTab2 As Integer
+        Dim iTab3 As Integer
+        Dim iTab4 As Integer
+        Dim iTab5 As Integer
+        Dim iTab6 As Integer
 
         Dim sLineIn As String
         ' Not on an Integer is bitwise, so only -1 switches this test off. Not 1 is -2, which
@@ -74,28 +74,28 @@ Module modRSSTimeSeries
                 ' of the arrays.
                 If sLineIn = "" Then GoTo 9
                 igOrderedTimeSeriesFileCount += 1
-                ivelcro1 = InStr(sLineIn, vbTab) 'end of filename
-                ivelcro2 = InStr(ivelcro1 + 1, sLineIn, vbTab)  'end of date
-                ivelcro3 = InStr(ivelcro2 + 1, sLineIn, vbTab)
-                ivelcro4 = InStr(ivelcro3 + 1, sLineIn, vbTab)
-                ivelcro5 = InStr(ivelcro4 + 1, sLineIn, vbTab)
-                ivelcro6 = InStr(ivelcro5 + 1, sLineIn, vbTab)
-                sgOrderedTimeSeriesFileName(igOrderedTimeSeriesFileCount) = Left(sLineIn, ivelcro1 - 1)
+                iTab1 = InStr(sLineIn, vbTab) 'end of filename
+                iTab2 = InStr(iTab1 + 1, sLineIn, vbTab)  'end of date
+                iTab3 = InStr(iTab2 + 1, sLineIn, vbTab)
+                iTab4 = InStr(iTab3 + 1, sLineIn, vbTab)
+                iTab5 = InStr(iTab4 + 1, sLineIn, vbTab)
+                iTab6 = InStr(iTab5 + 1, sLineIn, vbTab)
+                sgOrderedTimeSeriesFileName(igOrderedTimeSeriesFileCount) = Left(sLineIn, iTab1 - 1)
                 ' Mid's length takes in the closing tab, and Val stops at the first character that
                 ' cannot be part of a number, so the tab is dropped. Example: in "d", tab, "5",
                 ' tab, the tabs are at 2 and 4, so Mid(s, 3, 2) is "5" plus a tab and Val gives 5.
-                fgOrderedTimeSeriesFileDate(igOrderedTimeSeriesFileCount) = Val(Mid(sLineIn, ivelcro1 + 1, ivelcro2 - ivelcro1))
-                igOrderedTimeSeriesItemCount(igOrderedTimeSeriesFileCount) = Val(Mid(sLineIn, ivelcro2 + 1, ivelcro3 - ivelcro2))
-                igOrderedTimeSeriesUniqueWordsInEachFeedCount(igOrderedTimeSeriesFileCount) = Val(Mid(sLineIn, ivelcro3 + 1, ivelcro4 - ivelcro3))
-                igOrderedTimeSeriesLastItemTodayID(igOrderedTimeSeriesFileCount) = Val(Mid(sLineIn, ivelcro4 + 1, ivelcro5 - ivelcro4))
+                fgOrderedTimeSeriesFileDate(igOrderedTimeSeriesFileCount) = Val(Mid(sLineIn, iTab1 + 1, iTab2 - iTab1))
+                igOrderedTimeSeriesItemCount(igOrderedTimeSeriesFileCount) = Val(Mid(sLineIn, iTab2 + 1, iTab3 - iTab2))
+                igOrderedTimeSeriesUniqueWordsInEachFeedCount(igOrderedTimeSeriesFileCount) = Val(Mid(sLineIn, iTab3 + 1, iTab4 - iTab3))
+                igOrderedTimeSeriesLastItemTodayID(igOrderedTimeSeriesFileCount) = Val(Mid(sLineIn, iTab4 + 1, iTab5 - iTab4))
                 'Dec 2011: These columns may not exist because of older formats. Classic case is when Word save put in extra carraige returns in the xml files so it was unreadable.
                 'the fix is to load up in excel and Save As to remove these tabs, changing txt to xml - ie load up the new xml files as txt or excel in notepad...
 
-                If ivelcro6 < 1 Then 'still do the old version:
-                    igOrderedTimeSeriesLastWordTodayID(igOrderedTimeSeriesFileCount) = Val(Mid(sLineIn, ivelcro5 + 1)) 'Mar 2013: so, if there is no igOrderedTimeSeriesActiveFeedCount value, ergo the headings line is old, what do we do?
+                If iTab6 < 1 Then 'still do the old version:
+                    igOrderedTimeSeriesLastWordTodayID(igOrderedTimeSeriesFileCount) = Val(Mid(sLineIn, iTab5 + 1)) 'Mar 2013: so, if there is no igOrderedTimeSeriesActiveFeedCount value, ergo the headings line is old, what do we do?
                 Else
-                    igOrderedTimeSeriesLastWordTodayID(igOrderedTimeSeriesFileCount) = Val(Mid(sLineIn, ivelcro5 + 1, ivelcro6 - ivelcro5))
-                    igOrderedTimeSeriesActiveFeedCount(igOrderedTimeSeriesFileCount) = Val(Mid(sLineIn, ivelcro6 + 1))
+                    igOrderedTimeSeriesLastWordTodayID(igOrderedTimeSeriesFileCount) = Val(Mid(sLineIn, iTab5 + 1, iTab6 - iTab5))
+                    igOrderedTimeSeriesActiveFeedCount(igOrderedTimeSeriesFileCount) = Val(Mid(sLineIn, iTab6 + 1))
                     bMissingFilesMsgBox = True
                 End If
 
@@ -552,7 +552,7 @@ BadFileName:
         Dim sLineIn As String
         Dim iID As Integer
         Dim iOldID As Integer
-        Dim ivelcro As Integer
+        Dim iSpaceAfterID As Integer
         Dim bBadIDsShown As Boolean
         Dim sr As StreamReader
         ' A nonzero iDontUsePlainTextFolder loads TimeSeries.txt and reads "time series\". Zero
@@ -576,11 +576,11 @@ BadFileName:
             sLineIn = sr.ReadLine
             Do Until sLineIn Is Nothing
                 If InStr(sLineIn, "<!--itemstart ") > 0 Then
-                    ivelcro = InStr(16, sLineIn, " ")
+                    iSpaceAfterID = InStr(16, sLineIn, " ")
                     ' The marker "<!--itemstart " is 14 characters, so the ID starts at column 15
                     ' and the search for its closing space starts at 16. Example: "<!--itemstart
                     ' 123 x" has the space at 18, so Mid(s, 15, 3) is "123".
-                    iID = Val(Mid(sLineIn, 15, ivelcro - 15))
+                    iID = Val(Mid(sLineIn, 15, iSpaceAfterID - 15))
                     ' A zero ID ends the whole application.
                     If iID = 0 Then
                         MsgBox("System ID. Feed item ID error! Zero ID at:" & vbNewLine & sLineIn)
