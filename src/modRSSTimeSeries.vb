@@ -22,7 +22,7 @@ Module modRSSTimeSeries
         '...arrays will be zero indexed, so that igOrderedTimeSeriesFileCount=0 means it's just the bare arrays
 
         'First we need to establish how many files are there...
-        Dim bMissingFilesMsgBox As Integer
+        Dim bActiveFeedColumnFound As Integer
 
         Dim iTab1 As Integer
         Dim iTab2 As Integer
@@ -96,7 +96,7 @@ Module modRSSTimeSeries
                 Else
                     igOrderedTimeSeriesLastWordTodayID(igOrderedTimeSeriesFileCount) = Val(Mid(sLineIn, iTab5 + 1, iTab6 - iTab5))
                     igOrderedTimeSeriesActiveFeedCount(igOrderedTimeSeriesFileCount) = Val(Mid(sLineIn, iTab6 + 1))
-                    bMissingFilesMsgBox = True
+                    bActiveFeedColumnFound = True
                 End If
 
 
@@ -110,10 +110,10 @@ Module modRSSTimeSeries
             End If
 
 
-            ' bMissingFilesMsgBox is set only when some line has all seven columns. A file with
-            ' only older six-column lines, or with no data lines, gets its active-feed counts
+            ' bActiveFeedColumnFound is set only when some line has all seven columns. A file
+            ' with only older six-column lines, or with no data lines, gets its active-feed counts
             ' recomputed and TimeSeries.txt rewritten in the seven-column layout.
-            If Not bMissingFilesMsgBox Then 'then there WAS a missing columns in the TimeSeries files to try to refill
+            If Not bActiveFeedColumnFound Then 'then there WAS a missing columns in the TimeSeries files to try to refill
                 'Then we have at least found and fixed the problems what caused it automatically,
                 'IF there were a small timeseries trying to fix, we now have to see whether we need to do the other big time series thing:
                 bgSubProjectSelected = False
