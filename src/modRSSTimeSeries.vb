@@ -214,18 +214,18 @@ LoadBannedListErr:
         End If
         ' Encoding.UTF8 writes a byte order mark. It lands on the heading line, which the loader
         ' reads past without parsing.
-        Dim srTimeSeries As New StreamWriter(sSaveFileName, False, Encoding.UTF8)
+        Dim swTimeSeries As New StreamWriter(sSaveFileName, False, Encoding.UTF8)
         '...arrays are zero indexed, so that igOrderedTimeSeriesFileCount=0 means it's just the bare arrays
         Dim iFileNum As Integer
 
         '...and write back to TimeSeries.txt  
-        srTimeSeries.WriteLine("Day" & vbTab & "FileDate" & vbTab & "ItemCount" & vbTab & "UniqueWords" & vbTab & "LastItemTodayID" & vbTab & "LastWordTodayID" & vbTab & "ActiveFeeds")
+        swTimeSeries.WriteLine("Day" & vbTab & "FileDate" & vbTab & "ItemCount" & vbTab & "UniqueWords" & vbTab & "LastItemTodayID" & vbTab & "LastWordTodayID" & vbTab & "ActiveFeeds")
         For iFileNum = 1 To igOrderedTimeSeriesFileCount
             ' "0.0000" keeps four decimals of a day, about 8.6 seconds (0.0001 x 86400). The
             ' column order must match the parse order in LoadTimeSeriesGlobalArrays.
-            srTimeSeries.WriteLine(sgOrderedTimeSeriesFileName(iFileNum) & vbTab & Format(fgOrderedTimeSeriesFileDate(iFileNum), "0.0000") & vbTab & Format(igOrderedTimeSeriesItemCount(iFileNum), "") & vbTab & Format(igOrderedTimeSeriesUniqueWordsInEachFeedCount(iFileNum), "") & vbTab & Format(igOrderedTimeSeriesLastItemTodayID(iFileNum), "") & vbTab & Format(igOrderedTimeSeriesLastWordTodayID(iFileNum), "") & vbTab & Format(igOrderedTimeSeriesActiveFeedCount(iFileNum), ""))
+            swTimeSeries.WriteLine(sgOrderedTimeSeriesFileName(iFileNum) & vbTab & Format(fgOrderedTimeSeriesFileDate(iFileNum), "0.0000") & vbTab & Format(igOrderedTimeSeriesItemCount(iFileNum), "") & vbTab & Format(igOrderedTimeSeriesUniqueWordsInEachFeedCount(iFileNum), "") & vbTab & Format(igOrderedTimeSeriesLastItemTodayID(iFileNum), "") & vbTab & Format(igOrderedTimeSeriesLastWordTodayID(iFileNum), "") & vbTab & Format(igOrderedTimeSeriesActiveFeedCount(iFileNum), ""))
         Next
-        srTimeSeries.Close()
+        swTimeSeries.Close()
         Application.DoEvents()
 
         'Feb 2014: save the data from single feed analyses
@@ -244,15 +244,15 @@ LoadBannedListErr:
         ' end.
         If UBound(igFeedItemCitations) < igLastFeedItemIDUsed Then Exit Sub
 
-        Dim sCitations As New StreamWriter(sgRSSDataFolder & sgActiveProject & "\Item and Feed IDs\Citations.txt")
-        sCitations.WriteLine("Item" & vbTab & "Citations")
+        Dim swCitations As New StreamWriter(sgRSSDataFolder & sgActiveProject & "\Item and Feed IDs\Citations.txt")
+        swCitations.WriteLine("Item" & vbTab & "Citations")
         For iFeedItemID = 1 To igLastFeedItemIDUsed '
-            sCitations.WriteLine(iFeedItemID & vbTab & igFeedItemCitations(iFeedItemID))
+            swCitations.WriteLine(iFeedItemID & vbTab & igFeedItemCitations(iFeedItemID))
             If igFeedItemCitations(iFeedItemID) > igMaxCitations Then
                 igMaxCitations = igFeedItemCitations(iFeedItemID) 'this will be the global citation maximum, over the entire subproject...
             End If
         Next iFeedItemID
-        sCitations.Close()
+        swCitations.Close()
     End Sub
     Sub LoadGlobalCitationFile()
         If Not File.Exists(sgRSSDataFolder & sgActiveProject & "\Item and Feed IDs\Citations.txt") Then Exit Sub
@@ -266,13 +266,13 @@ LoadBannedListErr:
 
         Dim iFeedItemID As Integer
         Dim sInput As String
-        Dim sCitations As New StreamReader(sgRSSDataFolder & sgActiveProject & "\Item and Feed IDs\Citations.txt")
+        Dim srCitations As New StreamReader(sgRSSDataFolder & sgActiveProject & "\Item and Feed IDs\Citations.txt")
         Dim s() As String
-        sInput = sCitations.ReadLine 'should be the heading line...
+        sInput = srCitations.ReadLine 'should be the heading line...
         If Not sInput Is Nothing Then
             ' The first line is skipped as a heading only if it holds a tab, so a file whose first
             ' line is already an ID-count pair loses that pair.
-            If Not sInput.IndexOf(vbTab) < 0 Then sInput = sCitations.ReadLine
+            If Not sInput.IndexOf(vbTab) < 0 Then sInput = srCitations.ReadLine
         End If
 
         Do Until sInput Is Nothing
@@ -294,9 +294,9 @@ LoadBannedListErr:
                 Catch ex As Exception
                 End Try
             End If
-            sInput = sCitations.ReadLine
+            sInput = srCitations.ReadLine
         Loop
-        sCitations.Close()
+        srCitations.Close()
 
     End Sub
 
