@@ -443,10 +443,10 @@ Module modSiteNameExtractionAndSiteADMs
         End If
 
         '1. Get topsite pages
-        Dim sPage() As Integer
+        Dim iPageIsListed() As Integer
         Dim iMaxPages As Integer
         iPageSlot = 1
-        ReDim sPage(50000)
+        ReDim iPageIsListed(50000)
         iMaxPages = 50000
         FileOpen(1, (sSourceFileNameAndPath), OpenMode.Input)
         Do Until EOF(1)
@@ -454,12 +454,12 @@ Module modSiteNameExtractionAndSiteADMs
             If s_Renamed <> "" Then
                 l_Renamed = InStr(s_Renamed, vbTab)
                 ' A tab after position 1 marks a page line. Only these advance iPageNumber, so
-                ' sPage is indexed by page order.
+                ' iPageIsListed is indexed by page order.
                 If l_Renamed > 1 Then
                     iPageNumber = iPageNumber + 1
                     If iPageNumber > iMaxPages Then
                         iMaxPages = iMaxPages * 2
-                        ReDim Preserve sPage(iMaxPages)
+                        ReDim Preserve iPageIsListed(iMaxPages)
                     End If
 
                     'Added showing matched outlinks in the immediate window
@@ -467,7 +467,7 @@ Module modSiteNameExtractionAndSiteADMs
                     If i_GetTriePositionForString(Left(s_Renamed, l_Renamed - 1), sSite, iLessSitePtr, iMoreSitePtr, iTopTargetCount, True) > 0 Then
                         ' -1 marks a listed page and 0 an unlisted one. Names are matched as
                         ' written, with no lowercasing.
-                        sPage(iPageNumber) = -1
+                        iPageIsListed(iPageNumber) = -1
                         Debug.WriteLine("[" & Left(s_Renamed, l_Renamed - 1) & "] in list of top 50 targets")
                     Else
                         Debug.WriteLine("[" & Left(s_Renamed, l_Renamed - 1) & "] not in list of top 50 targets")
@@ -492,12 +492,12 @@ Module modSiteNameExtractionAndSiteADMs
             If s_Renamed <> "" Then
                 l_Renamed = InStr(s_Renamed, vbTab)
                 If l_Renamed > 1 Then
-                    If sPage(iPageNumber) <> 0 Then
+                    If iPageIsListed(iPageNumber) <> 0 Then
                         PrintLine(2, s_Renamed)
                     End If
                     iPageNumber = iPageNumber + 1
                 Else
-                    If sPage(iPageNumber) <> 0 Then
+                    If iPageIsListed(iPageNumber) <> 0 Then
                         ' A link is kept only when its target is also a listed site.
                         If i_GetTriePositionForString(Mid(s_Renamed, 2), sSite, iLessSitePtr, iMoreSitePtr, iTopTargetCount, True) <> 0 Then
                             PrintLine(2, s_Renamed)
@@ -518,12 +518,12 @@ Module modSiteNameExtractionAndSiteADMs
             If s_Renamed <> "" Then
                 l_Renamed = InStr(s_Renamed, vbTab)
                 If l_Renamed > 1 Then
-                    If sPage(iPageNumber) <> 0 Then
+                    If iPageIsListed(iPageNumber) <> 0 Then
                         PrintLine(2, s_Renamed)
                     End If
                     iPageNumber = iPageNumber + 1
                 Else
-                    If sPage(iPageNumber) <> 0 Then
+                    If iPageIsListed(iPageNumber) <> 0 Then
                         PrintLine(2, s_Renamed)
                     End If
                 End If
