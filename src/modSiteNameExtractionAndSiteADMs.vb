@@ -1271,23 +1271,23 @@ PROBLEM:
     ''' array gives an empty file.
     ''' </summary>
     Public Sub PrintLinkArrayToLinkStructureFile(ByRef sLink() As String, ByVal iLinkCount As Integer, ByVal sTargetLinkStructureFileNameAndPath As String)
-        Dim sSorted() As Integer
-        ReDim sSorted(iLinkCount)
+        Dim iSortIndex() As Integer
+        ReDim iSortIndex(iLinkCount)
         Dim i_Renamed As Integer
         Dim sPagesAndLinks() As String
         Dim sPage As String
         Dim swTargetLinkStructureFile As System.IO.StreamWriter
         For i_Renamed = 1 To iLinkCount
-            sSorted(i_Renamed) = i_Renamed
+            iSortIndex(i_Renamed) = i_Renamed
         Next i_Renamed
-        Sort.QuickSortStringsViaIndex(sLink, sSorted, 1, iLinkCount)
+        Sort.QuickSortStringsViaIndex(sLink, iSortIndex, 1, iLinkCount)
         swTargetLinkStructureFile = New System.IO.StreamWriter(sTargetLinkStructureFileNameAndPath)
         If iLinkCount >= 1 Then
-            sPagesAndLinks = Split(sLink(sSorted(1)), vbTab)
+            sPagesAndLinks = Split(sLink(iSortIndex(1)), vbTab)
             swTargetLinkStructureFile.WriteLine(vbTab & sPagesAndLinks(1))
             sPage = sPagesAndLinks(0)
             For i_Renamed = 2 To iLinkCount
-                sPagesAndLinks = Split(sLink(sSorted(i_Renamed)), vbTab)
+                sPagesAndLinks = Split(sLink(iSortIndex(i_Renamed)), vbTab)
                 ' A new source closes the previous group with its page line.
                 If Not sPagesAndLinks(0) = sPage Then
                     swTargetLinkStructureFile.WriteLine(sPage & vbTab & "1")
