@@ -1310,10 +1310,10 @@ PROBLEM:
         ReDim iLinkMorePtr(iMaxLinks)
         Dim sLink As String
         Dim iPage As Integer
-        Dim swLinkStructureFile As System.IO.StreamReader
-        swLinkStructureFile = New System.IO.StreamReader(sSourceLinkStructureFileNameAndPath)
+        Dim srLinkStructureFile As System.IO.StreamReader
+        srLinkStructureFile = New System.IO.StreamReader(sSourceLinkStructureFileNameAndPath)
 
-        sLink = swLinkStructureFile.ReadLine()
+        sLink = srLinkStructureFile.ReadLine()
         ' Links precede their page line, so the first block belongs to page 1. Each page line
         ' moves on to the next page.
         iPage = 1
@@ -1351,9 +1351,9 @@ PROBLEM:
                     i_GetTriePositionForString(sLink, sLinkArray, iLinkLessPtr, iLinkMorePtr, iLinkCount, False)
                 End If
             End If
-            sLink = swLinkStructureFile.ReadLine()
+            sLink = srLinkStructureFile.ReadLine()
         Loop
-        swLinkStructureFile.Close()
+        srLinkStructureFile.Close()
     End Sub
 
     ''' <summary>
@@ -1363,10 +1363,10 @@ PROBLEM:
     Public Sub LoadPagesIntoArray(ByRef sSourceLinkStructureFileNameAndPath As String, ByVal iADM As Integer, ByVal bConvertToLowerCase As Boolean, ByRef sPageArray() As String, ByRef iPageCount As Integer, ByRef iMaxPages As Integer)
         ReDim sPageArray(iMaxPages)
         Dim sLink As String
-        Dim swLinkStructureFile As System.IO.StreamReader
-        swLinkStructureFile = New System.IO.StreamReader(sSourceLinkStructureFileNameAndPath)
+        Dim srLinkStructureFile As System.IO.StreamReader
+        srLinkStructureFile = New System.IO.StreamReader(sSourceLinkStructureFileNameAndPath)
 
-        sLink = swLinkStructureFile.ReadLine()
+        sLink = srLinkStructureFile.ReadLine()
         Do While Not sLink Is Nothing
             If Not sLink = "" Then
                 If Not sLink.Substring(0, 1) = vbTab Then
@@ -1393,9 +1393,9 @@ PROBLEM:
 
                 End If
             End If
-            sLink = swLinkStructureFile.ReadLine()
+            sLink = srLinkStructureFile.ReadLine()
         Loop
-        swLinkStructureFile.Close()
+        srLinkStructureFile.Close()
     End Sub
 
     ''' <summary>
