@@ -3059,14 +3059,14 @@ NextLine:
 
         'file work
         Dim sLineString As String
-        Dim sReader As StreamReader = New StreamReader(sInputFile)
+        Dim srInput As StreamReader = New StreamReader(sInputFile)
         Dim oOutput As StreamWriter
         If iColData < iColLbl Then
             iMaxColumn = iColLbl
         Else
             iMaxColumn = iColData
         End If
-        sLineString = sReader.ReadLine()
+        sLineString = srInput.ReadLine()
         Do Until sLineString Is Nothing
             If Not sLineString = "" Then
                 sLine = sLineString.Split(vbTab)
@@ -3098,9 +3098,9 @@ NextLine:
                     End If
                 End If
             End If
-            sLineString = sReader.ReadLine()
+            sLineString = srInput.ReadLine()
         Loop
-        sReader.Close()
+        srInput.Close()
 
         ' The binned branch below reads iNewOrder as sorted by label, with each dValue2 kept
         ' alongside its label.
