@@ -1527,7 +1527,7 @@ Module TextProcessing
     ''' iNameCol is zero-based and the first line is skipped as a header. Arrays are allocated only
     ''' when iNameMax &lt; 1, so repeated calls add to the same trie.
     ''' </summary>
-    Public Sub ReadTrieOfColumnValues(ByRef sTabSepDataFile As String, ByRef iNameCol As Integer, ByRef sName() As String, ByRef iNameLessPtr As Integer(), ByRef sNameMorePtr As Integer(), ByRef iNameCount As Integer, ByRef iNameMax As Integer)
+    Public Sub ReadTrieOfColumnValues(ByRef sTabSepDataFile As String, ByRef iNameCol As Integer, ByRef sName() As String, ByRef iNameLessPtr As Integer(), ByRef iNameMorePtr As Integer(), ByRef iNameCount As Integer, ByRef iNameMax As Integer)
         'read the names of each commenter from iNameCol and put them into a trie
         Dim sLine As String
         Dim sLineParts() As String
@@ -1536,7 +1536,7 @@ Module TextProcessing
             iNameMax = 1000
             ReDim sName(iNameMax)
             ReDim iNameLessPtr(iNameMax)
-            ReDim sNameMorePtr(iNameMax)
+            ReDim iNameMorePtr(iNameMax)
             iNameCount = 0
         End If
 
@@ -1558,9 +1558,9 @@ Module TextProcessing
                     iNameMax *= 2
                     ReDim Preserve sName(iNameMax)
                     ReDim Preserve iNameLessPtr(iNameMax)
-                    ReDim Preserve sNameMorePtr(iNameMax)
+                    ReDim Preserve iNameMorePtr(iNameMax)
                 End If
-                Trie.i_GetTriePositionForString(sLineParts(iNameCol), sName, iNameLessPtr, sNameMorePtr, iNameCount, False)
+                Trie.i_GetTriePositionForString(sLineParts(iNameCol), sName, iNameLessPtr, iNameMorePtr, iNameCount, False)
             End If
             sLine = SR.ReadLine
         End While
