@@ -1901,7 +1901,7 @@ Module TextProcessing
         Dim iFilePtr As Integer
         Dim iWordPtr As Integer
         Dim iWordTriePtr As Integer
-        Dim iWordsLocal() As String
+        Dim sWordsLocal() As String
         Dim iFileTriePtr As Integer
         Dim iTextPtr As Integer
         Dim iSeparator As Integer
@@ -1953,8 +1953,8 @@ Module TextProcessing
                                     sLineParts(iTextColList(iTextPtr)) = sLineParts(iTextColList(iTextPtr)).Substring(0, iSeparator)
                                 End If
                                 'only use single spaces
-                                iWordsLocal = sLineParts(iTextColList(iTextPtr)).Split(" ")
-                                For iWordPtr = 0 To UBound(iWordsLocal)
+                                sWordsLocal = sLineParts(iTextColList(iTextPtr)).Split(" ")
+                                For iWordPtr = 0 To UBound(sWordsLocal)
                                     If iTriePhraseCount = iInitialTriePosArraysDimension Then
                                         iInitialTriePosArraysDimension *= 2
                                         ReDim Preserve sTriePhrase(iInitialTriePosArraysDimension)
@@ -1963,8 +1963,8 @@ Module TextProcessing
                                     End If
                                     ' b_MakeWordValidToIndex may rewrite the word in place before
                                     ' it is lowered and stored.
-                                    If b_MakeWordValidToIndex(iWordsLocal(iWordPtr)) Then
-                                        Trie.i_GetTriePositionForString(iWordsLocal(iWordPtr).ToLower, sTriePhrase, iTrieLessPtr, iTrieMorePtr, iTriePhraseCount, False)
+                                    If b_MakeWordValidToIndex(sWordsLocal(iWordPtr)) Then
+                                        Trie.i_GetTriePositionForString(sWordsLocal(iWordPtr).ToLower, sTriePhrase, iTrieLessPtr, iTrieMorePtr, iTriePhraseCount, False)
                                     End If
                                 Next iWordPtr
                             Next
