@@ -1264,7 +1264,7 @@ ErrorHandlerExit:
         Dim i As Integer, k As Integer, j As Integer
         Dim iADM As Integer
         Dim sStore() As Byte
-        Dim sPreviousStore As Integer
+        Dim iStoreSize As Integer
         Dim bGoodToKeep As Boolean
 
         'ASCII Range extended- see http://en.wikipedia.org/wiki/ASCII (but with 127, other control characters, no)
@@ -1296,10 +1296,10 @@ ErrorHandlerExit:
                 j = k - i
             End If
             i = i + j
-            If j <> sPreviousStore Then
+            If j <> iStoreSize Then
                 'The final store may be a different size of the 1st ones
                 ReDim sStore(j - 1)
-                sPreviousStore = j
+                iStoreSize = j
             End If
             FileGet(1, sStore)
             For iADM = 0 To j - 1
