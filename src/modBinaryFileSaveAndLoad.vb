@@ -1341,7 +1341,7 @@ ErrorHandlerExit:
         ' where the page files go with the second part of the file name after the base file name
         ' and are formatted in the way specified by FormatFileNameExt
 
-        Dim i As Integer, j As Integer, k As Integer, iFileDirectiveString As String
+        Dim i As Integer, j As Integer, k As Integer, sDatFileName As String
         Dim sFirstPart As String
         Dim iKey As Integer
 
@@ -1354,15 +1354,15 @@ ErrorHandlerExit:
 
         ' Dir returns names without the folder, so sFirstPart adds it back. The pattern matches
         ' every .dat file whose name starts with the base name.
-        iFileDirectiveString = Dir(sPathAndBaseFileName & "*.dat")
-        Do While iFileDirectiveString <> ""
-            FileOpen(1, sFirstPart & iFileDirectiveString, OpenMode.Binary, OpenAccess.Read)
+        sDatFileName = Dir(sPathAndBaseFileName & "*.dat")
+        Do While sDatFileName <> ""
+            FileOpen(1, sFirstPart & sDatFileName, OpenMode.Binary, OpenAccess.Read)
             Do While Not EOF(1)
                 'Read in the next glyph ID in the file
                 FileGet(1, j) : FileGet(1, k)
                 If j > iArrayDimension Then
                     ' uh-oh, fatal error
-                    MsgBox("Fatal error! Vocabulary word ID" & Str(j) & " too big in " & iFileDirectiveString)
+                    MsgBox("Fatal error! Vocabulary word ID" & Str(j) & " too big in " & sDatFileName)
                     FileClose(1)
                     Exit Sub
                 Else
@@ -1374,7 +1374,7 @@ ErrorHandlerExit:
                 For i = 1 To k : FileGet(1, iKey) : Next
             Loop
             FileClose(1)
-            iFileDirectiveString = Dir()
+            sDatFileName = Dir()
         Loop
 
     End Sub
