@@ -146,7 +146,7 @@ Private sgTimeWord(TOTAL_TIME_WORDS) As String
         Dim iItemEndWordID As Integer
         Dim iDocCount As Integer
         Dim iPos As Integer
-        Dim iWordsFound As Boolean
+        Dim bWordsFound As Boolean
         Dim iMatchedWordID As Integer
         Dim iMatchedWordPos As Integer
         Dim iWordQueue() As Integer
@@ -177,7 +177,7 @@ Private sgTimeWord(TOTAL_TIME_WORDS) As String
             Do While Not EOF(1)
                 FileGet(1, iWordID)
                 FileGet(1, iDocCount)
-                iWordsFound = False
+                bWordsFound = False
 
                 'Loop through the list of words
                 For k = 1 To iDocCount
@@ -214,7 +214,7 @@ Private sgTimeWord(TOTAL_TIME_WORDS) As String
                             For i = 0 To iMaxWordDistance - 1
                                 If iWordQueue(i) <> 0 Then
                                     If iWordQueue(i) <> iWordToMatchPos Then
-                                        iWordsFound = True
+                                        bWordsFound = True
                                         iMatchedWordToWordPos(iWordQueue(i)) = 1
 
                                     End If
@@ -227,7 +227,7 @@ Private sgTimeWord(TOTAL_TIME_WORDS) As String
                             'check if word id match already
                             For i = 0 To iMaxWordDistance - 1
                                 If iWordQueue(i) = iWordToMatchPos Then
-                                    iWordsFound = True
+                                    bWordsFound = True
                                     iMatchedWordToWordPos(iMatchedWordPos) = 1
                                 End If
                             Next i
@@ -246,7 +246,7 @@ Private sgTimeWord(TOTAL_TIME_WORDS) As String
                 End If
 
                 ' Flags rather than counters mean each word counts at most once per record.
-                If iWordsFound = True Then
+                If bWordsFound = True Then
                     For i = 1 To iWordCount
                         If iMatchedWordToWordPos(i) > 0 Then
                             iCoWordCount(i) += 1
