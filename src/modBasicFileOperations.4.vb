@@ -29,16 +29,16 @@ Partial Module modBasicFileOperations
 
     Function f_HoursLeft(ByVal dStartTime As Date, ByVal iDoneSoFar As Integer, ByVal iTotalToDo As Integer) As Double
 
-        Dim dTimeSoFar As Integer = DateDiff(DateInterval.Second, dStartTime, Date.Now)
+        Dim iSecondsSoFar As Integer = DateDiff(DateInterval.Second, dStartTime, Date.Now)
 
         ' A call within the first second still gets a nonzero elapsed time.
-        If dTimeSoFar <= 0 Then dTimeSoFar = 1
+        If iSecondsSoFar <= 0 Then iSecondsSoFar = 1
 
         Try
             ' Seconds per item times items left, in hours: 120 s for 40 of 100 gives 3 × 60 = 180
             ' s, or 0.05.
             If iDoneSoFar = 0 Then Return 0
-            Dim fRateOfDoing As Double = dTimeSoFar / iDoneSoFar
+            Dim fRateOfDoing As Double = iSecondsSoFar / iDoneSoFar
             Return fRateOfDoing * (iTotalToDo - iDoneSoFar) / 3600
         Catch ex As Exception
             Return 0
