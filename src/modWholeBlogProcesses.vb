@@ -476,7 +476,7 @@ LocalErr:
 
         Dim iFileID As Integer
         Dim sActiveTimeSeries() As String
-        Dim sActiveDates() As Double
+        Dim fActiveDates() As Double
 
         Dim sNewProjectFolder As String
         Dim iTotalFiles As Integer
@@ -502,7 +502,7 @@ LocalErr:
 
         'Name the time series in order, removing all tags etc. from the blog dayfiles too
         Call MakeTagFreeFeedSeriesAndRemoveNonAscii(sgRSSDataFolder & sgActiveProject & "\time series\", sgRSSDataFolder & sgActiveProject & "time series plain text\", 0)
-        Call LoadTimeSeriesFilesIntoOrderedList(sgRSSDataFolder & sgActiveProject & "time series plain text\", sActiveTimeSeries, sActiveDates, iTotalFiles)
+        Call LoadTimeSeriesFilesIntoOrderedList(sgRSSDataFolder & sgActiveProject & "time series plain text\", sActiveTimeSeries, fActiveDates, iTotalFiles)
 
         ReDim lNewFeedID(igFeedCount)
         ' lNewFeedID maps each old feed ID to its new consecutive ID, or to 0 when the feed is
