@@ -959,23 +959,23 @@ Module Matrices
         ' Computes the cosine of rows iCol1 and iCol2 of iVectors over columns 1 to iVectorLen.
         ' For example, (1,2,0) and (2,0,1) give 2 / (√5·√5) = 0.4. For non-negative counts the
         ' result lies between 0 and 1.
-        Dim iLen1 As Double
-        Dim iLen2 As Double
-        Dim iInnerProduct As Double
+        Dim fLen1 As Double
+        Dim fLen2 As Double
+        Dim fInnerProduct As Double
         Dim i As Integer
 
         For i = 1 To iVectorLen
-            iLen1 = iLen1 + (iVectors(iCol1, i) ^ 2)
-            iLen2 = iLen2 + (iVectors(iCol2, i) ^ 2)
-            iInnerProduct = iInnerProduct + (iVectors(iCol1, i) * iVectors(iCol2, i))
+            fLen1 = fLen1 + (iVectors(iCol1, i) ^ 2)
+            fLen2 = fLen2 + (iVectors(iCol2, i) ^ 2)
+            fInnerProduct = fInnerProduct + (iVectors(iCol1, i) * iVectors(iCol2, i))
         Next
         ' A zero vector has no direction, so 0 is returned instead of dividing by zero.
-        If iLen1 <= 0 Or iLen2 <= 0 Then Return 0
-        iLen1 = Math.Sqrt(iLen1)
-        iLen2 = Math.Sqrt(iLen2)
+        If fLen1 <= 0 Or fLen2 <= 0 Then Return 0
+        fLen1 = Math.Sqrt(fLen1)
+        fLen2 = Math.Sqrt(fLen2)
 
         ' convert to cos distance
-        Return iInnerProduct / (iLen1 * iLen2)
+        Return fInnerProduct / (fLen1 * fLen2)
     End Function
 
     ''' <summary>

@@ -332,10 +332,10 @@ Partial Public Class Network
 
     Private Sub mnuNewmanThreshold_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuNewmanThreshold.Click
 
-        Dim iMinEigenvalue As Double
+        Dim fMinEigenvalue As Double
 
-        iMinEigenvalue = Val(InputBox("Enter the minimum threshold >0 for community formation (eigenvalue)", , "2"))
-        Call NewmanPartition(igNodeCount, iMinEigenvalue)
+        fMinEigenvalue = Val(InputBox("Enter the minimum threshold >0 for community formation (eigenvalue)", , "2"))
+        Call NewmanPartition(igNodeCount, fMinEigenvalue)
 
     End Sub
 
@@ -562,15 +562,15 @@ Partial Public Class Network
 
     Private Sub mnuChangeSizesOfSelectedNodes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuChangeSizesOfSelectedNodes.Click
 
-        Dim iNewSize As Single
+        Dim fNewSize As Single
         Dim i As Integer
 
         ' Any negative entry cancels, and -1 is offered as the default. A size of 0 is applied.
-        iNewSize = Val(InputBox("Enter new size for ALL selected nodes, or -1 to cancel", , "-1"))
-        If iNewSize >= 0 Then
+        fNewSize = Val(InputBox("Enter new size for ALL selected nodes, or -1 to cancel", , "-1"))
+        If fNewSize >= 0 Then
             For i = 1 To igNodeCount + igInformationalNodes
                 If bgNodeSelected(i) Then
-                    fgNodeSize(i) = iNewSize
+                    fgNodeSize(i) = fNewSize
                 End If
             Next i
             Me.Invalidate()

@@ -284,7 +284,7 @@ Partial Public Class Network
         Dim iMin As Integer 'iteration min value
         Dim iMax As Integer 'iteration max value
         Dim iStep As Integer 'iteration step value
-        Dim iLengthCounter As Double
+        Dim fLengthCounter As Double
         Dim fStress As Double
         Dim fBestStress As Double
         Dim bUseNode(igNodeCount + 1) As Boolean 'whether to insert the node in the calculation
@@ -293,39 +293,39 @@ Partial Public Class Network
             bUseNode(iNodeCounter) = True
         Next
 
-        Dim iTestLength As Double
+        Dim fTestLength As Double
         ' Larger networks scan a shorter range with coarser steps to limit work. Each stress call
         ' loops over every arrow, and the tiers make 59, 39 and 15 calls. Length 5 is scored first
         ' as the starting best.
         If igNodeCount < 25 Then
-            iTestLength = 5
-            fBestStress = f_CalculateNetworkStress(bUseNode, iTestLength, chkUseArrowWidthsInFR.Checked)
+            fTestLength = 5
+            fBestStress = f_CalculateNetworkStress(bUseNode, fTestLength, chkUseArrowWidthsInFR.Checked)
             iBestOptimalLength = 5
             iMin = 10
             iMax = 300
             iStep = 5
         ElseIf igNodeCount < 50 Then
-            iTestLength = 5
-            fBestStress = f_CalculateNetworkStress(bUseNode, iTestLength, chkUseArrowWidthsInFR.Checked)
+            fTestLength = 5
+            fBestStress = f_CalculateNetworkStress(bUseNode, fTestLength, chkUseArrowWidthsInFR.Checked)
             iBestOptimalLength = 5
             iMin = 10
             iMax = 200
             iStep = 5
         Else
-            iTestLength = 5
-            fBestStress = f_CalculateNetworkStress(bUseNode, iTestLength, chkUseArrowWidthsInFR.Checked)
+            fTestLength = 5
+            fBestStress = f_CalculateNetworkStress(bUseNode, fTestLength, chkUseArrowWidthsInFR.Checked)
             iBestOptimalLength = 5
             iMin = 10
             iMax = 150
             iStep = 10
         End If
 
-        For iLengthCounter = iMin To iMax Step iStep
-            fStress = f_CalculateNetworkStress(bUseNode, iLengthCounter, chkUseArrowWidthsInFR.Checked)
+        For fLengthCounter = iMin To iMax Step iStep
+            fStress = f_CalculateNetworkStress(bUseNode, fLengthCounter, chkUseArrowWidthsInFR.Checked)
             ' The strict comparison keeps the shorter length when stresses tie.
             If fStress < fBestStress Then
                 fBestStress = fStress
-                iBestOptimalLength = iLengthCounter
+                iBestOptimalLength = fLengthCounter
             End If
         Next
 

@@ -893,7 +893,7 @@ NextLine:
         '6 = 2
 
 
-        Dim iRankSum As Double
+        Dim fRankSum As Double
         Dim iTieStartsAt As Int32
 
         Dim I As Int32 'pointer for iOrdered
@@ -926,16 +926,16 @@ NextLine:
             ' at the last element is handled after the loop.
             If Not iNumber(iOrdered(I)) = iNumber(iOrdered(iTieStartsAt)) Then 'no tie this time
                 If I - iTieStartsAt > 1 Then 'there was a tie: average all the ranks from iTieStartsAt to previous value of I
-                    iRankSum = fRanks(iOrdered(iTieStartsAt))
+                    fRankSum = fRanks(iOrdered(iTieStartsAt))
                     For J = iTieStartsAt + 1 To I - 1
-                        iRankSum += fRanks(iOrdered(J))
+                        fRankSum += fRanks(iOrdered(J))
                     Next J
                     ' Example: three equal values at sorted positions 3, 4 and 5 each get (3 + 4 +
                     ' 5)/3 = 4.
-                    iRankSum /= (I - iTieStartsAt) 'not (I - iTieStartsAt + 1) because I is no longer a bit of the tie, i.e. is one number higher than the tie number
-                    'and make all the tied numbers equal to iRankSum:
+                    fRankSum /= (I - iTieStartsAt) 'not (I - iTieStartsAt + 1) because I is no longer a bit of the tie, i.e. is one number higher than the tie number
+                    'and make all the tied numbers equal to fRankSum:
                     For J = iTieStartsAt To I - 1
-                        fRanks(iOrdered(J)) = iRankSum
+                        fRanks(iOrdered(J)) = fRankSum
                     Next J
                 End If
                 iTieStartsAt = I
@@ -945,14 +945,14 @@ NextLine:
 
         'do it all again for the last tie if there was one
         If iLastNumber - iTieStartsAt > 0 Then 'there was a tie: average all the ranks from iTieStartsAt to previous value of I
-            iRankSum = fRanks(iOrdered(iTieStartsAt))
+            fRankSum = fRanks(iOrdered(iTieStartsAt))
             For J = iTieStartsAt + 1 To iLastNumber
-                iRankSum += fRanks(iOrdered(J))
+                fRankSum += fRanks(iOrdered(J))
             Next J
-            iRankSum /= (iLastNumber - iTieStartsAt + 1) '(extra +1 to adjust for last value in for loop)
-            'and make all the tied numbers equal to iRankSum:
+            fRankSum /= (iLastNumber - iTieStartsAt + 1) '(extra +1 to adjust for last value in for loop)
+            'and make all the tied numbers equal to fRankSum:
             For J = iTieStartsAt To iLastNumber
-                fRanks(iOrdered(J)) = iRankSum
+                fRanks(iOrdered(J)) = fRankSum
             Next J
         End If
 
@@ -1011,7 +1011,7 @@ NextLine:
         'DOUBLE DIFFERS FROM INTEGER ONLY IN Sort.QuickSortNumbersViaIndex(ByRef iNumber() As Int32, ByRef iOrder() As Int32, ByVal iStart As Int32, ByVal iEnd As Int32) BEING DIFFERENT
 
 
-        Dim iRankSum As Double
+        Dim fRankSum As Double
         Dim iTieStartsAt As Int32
 
         Dim I As Int32 'pointer for iOrdered
@@ -1042,14 +1042,14 @@ NextLine:
         For I = 2 To iLastNumber
             If Not fNumber(iOrdered(I)) = fNumber(iOrdered(iTieStartsAt)) Then 'no tie this time
                 If I - iTieStartsAt > 1 Then 'there was a tie: average all the ranks from iTieStartsAt to previous value of I
-                    iRankSum = fRanks(iOrdered(iTieStartsAt))
+                    fRankSum = fRanks(iOrdered(iTieStartsAt))
                     For J = iTieStartsAt + 1 To I - 1
-                        iRankSum += fRanks(iOrdered(J))
+                        fRankSum += fRanks(iOrdered(J))
                     Next J
-                    iRankSum /= (I - iTieStartsAt) 'not (I - iTieStartsAt + 1) because I is no longer a bit of the tie, i.e. is one number higher than the tie number
-                    'and make all the tied numbers equal to iRankSum:
+                    fRankSum /= (I - iTieStartsAt) 'not (I - iTieStartsAt + 1) because I is no longer a bit of the tie, i.e. is one number higher than the tie number
+                    'and make all the tied numbers equal to fRankSum:
                     For J = iTieStartsAt To I - 1
-                        fRanks(iOrdered(J)) = iRankSum
+                        fRanks(iOrdered(J)) = fRankSum
                     Next J
                 End If
                 iTieStartsAt = I
@@ -1059,15 +1059,15 @@ NextLine:
 
         'do it all again for the last tie if there was one
         If iLastNumber - iTieStartsAt > 0 Then 'there was a tie: average all the ranks from iTieStartsAt to previous value of I
-            iRankSum = fRanks(iOrdered(iTieStartsAt))
+            fRankSum = fRanks(iOrdered(iTieStartsAt))
             For J = iTieStartsAt + 1 To iLastNumber
-                iRankSum += fRanks(iOrdered(J))
+                fRankSum += fRanks(iOrdered(J))
             Next J
-            iRankSum /= (iLastNumber - iTieStartsAt + 1) '(extra +1 to adjust for last value in for loop)
+            fRankSum /= (iLastNumber - iTieStartsAt + 1) '(extra +1 to adjust for last value in for loop)
 
-            'and make all the tied numbers equal to iRankSum:
+            'and make all the tied numbers equal to fRankSum:
             For J = iTieStartsAt To iLastNumber
-                fRanks(iOrdered(J)) = iRankSum
+                fRanks(iOrdered(J)) = fRankSum
             Next J
         End If
 
