@@ -597,7 +597,7 @@ Partial Public Class Network
     ''' </summary>
     Private Sub LoadNodeInfo(ByRef sNodeInfoFile As String)
         If System.IO.File.Exists(sNodeInfoFile) = False Then Exit Sub
-        Dim sw As StreamReader
+        Dim sr As StreamReader
         Dim s, sa() As String
         Dim iNode As Integer
         'First make a trie of the node names
@@ -606,8 +606,8 @@ Partial Public Class Network
         Dim iTrieNextWordPointer() As Integer
         Dim iTrieWords As Integer
         LoadNodeNamesIntoTrie(sNodeNamesAsUnsearchableTerms, iTrieWordPointer, iTrieNextWordPointer, iTrieWords, True)
-        sw = New StreamReader((sNodeInfoFile))
-        s = sw.ReadLine
+        sr = New StreamReader((sNodeInfoFile))
+        s = sr.ReadLine
         Do Until s Is Nothing
             If s <> "" Then
                 If s.IndexOf(vbTab) >= 0 Then
@@ -620,9 +620,9 @@ Partial Public Class Network
                     End If
                 End If
             End If
-            s = sw.ReadLine
+            s = sr.ReadLine
         Loop
-        sw.Close()
+        sr.Close()
     End Sub
 
 End Class

@@ -1794,9 +1794,9 @@ LocalErrorHandler:
         Try
             'Load the text into the file specified, overwriting what was there before
             ' Open the file to read from.
-            Dim sr As New System.IO.StreamWriter(sFileName)
-            sr.Write(sText)
-            sr.Close()
+            Dim sw As New System.IO.StreamWriter(sFileName)
+            sw.Write(sText)
+            sw.Close()
         Catch e As Exception
             MsgBox("Can't write text to file" & vbNewLine & sFileName & vbNewLine & e.Message)
         End Try

@@ -182,7 +182,7 @@ LoadBannedListErr:
 
     Sub SaveBannedList()
         'save the current list of banned feeds:
-        Dim sr As StreamWriter
+        Dim sw As StreamWriter
         Dim iFeedNum As Integer
         Dim sBannedTimeSeries As String = sgRSSDataFolder & sgActiveProject & "Banned TimeSeries.txt"
         Try
@@ -191,14 +191,14 @@ LoadBannedListErr:
             If File.Exists(sBannedTimeSeries) And Not File.Exists(sBannedTimeSeries & ".bak") Then
                 File.Copy(sBannedTimeSeries, sBannedTimeSeries & ".bak")
             End If
-            sr = New StreamWriter(sgRSSDataFolder & sgActiveProject & "Banned TimeSeries.txt", False)
+            sw = New StreamWriter(sgRSSDataFolder & sgActiveProject & "Banned TimeSeries.txt", False)
             For iFeedNum = 1 To igMaxNumberOfFeeds
                 If bgFeedBanned(iFeedNum) Then
                     ' One ID per line, the form RegisterFeedsAsBanned reads back with Val.
-                    sr.WriteLine(iFeedNum)
+                    sw.WriteLine(iFeedNum)
                 End If
             Next iFeedNum
-            sr.Close()
+            sw.Close()
         Catch ex As Exception
             MsgBox("Couldn't save banned list!" & vbNewLine & ex.Message)
         End Try

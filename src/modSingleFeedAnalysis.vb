@@ -903,7 +903,7 @@ Module modSingleFeedAnalysis
             Dim fs As New StreamReader(sSourceFeedDirectory & sItemFileNames(iFileIndex) & ".xml")
             ' The target file is overwritten, not appended to. It is written without a byte order
             ' mark, so that readers using FileOpen and LineInput see the first header as it is.
-            Dim sr As New StreamWriter(sTargetFeedDirectory & sItemFileNames(iFileIndex) & ".xml", False, New System.Text.UTF8Encoding(False))
+            Dim sw As New StreamWriter(sTargetFeedDirectory & sItemFileNames(iFileIndex) & ".xml", False, New System.Text.UTF8Encoding(False))
             sLine = fs.ReadLine
 
             Do Until sLine Is Nothing
@@ -920,8 +920,8 @@ Module modSingleFeedAnalysis
                                     igLastFeedItemIDUsed += 1
                                     ' The header's original date text is kept rather than
                                     ' reformatted.
-                                    sr.WriteLine(s_MakeFeedItemHeading(dItemDate, igLastFeedItemIDUsed, iFeedID, iCitations, sExtraInfo, sItemDateText))
-                                    sr.WriteLine(s_StripTagsFromFeedItem(sItem))
+                                    sw.WriteLine(s_MakeFeedItemHeading(dItemDate, igLastFeedItemIDUsed, iFeedID, iCitations, sExtraInfo, sItemDateText))
+                                    sw.WriteLine(s_StripTagsFromFeedItem(sItem))
                                 End If
                             Else
                                 Debug.WriteLine(sHeaderLine & Str(VB.Len(sItem)))
@@ -949,15 +949,15 @@ Module modSingleFeedAnalysis
                 If VB.Len(sItem) < 100000 And Not bgFeedBanned(iFeedID) Then
                     igLastFeedItemIDUsed += 1
                     ' As for the other items, the header's original date text is kept.
-                    sr.WriteLine(s_MakeFeedItemHeading(dItemDate, igLastFeedItemIDUsed, iFeedID, iCitations, sExtraInfo, sItemDateText))
-                    sr.WriteLine(s_StripTagsFromFeedItem(sItem))
+                    sw.WriteLine(s_MakeFeedItemHeading(dItemDate, igLastFeedItemIDUsed, iFeedID, iCitations, sExtraInfo, sItemDateText))
+                    sw.WriteLine(s_StripTagsFromFeedItem(sItem))
                 Else
                     Debug.WriteLine(sHeaderLine & Str(VB.Len(sItem)))
                 End If
             End If
 
             fs.Close()
-            sr.Close()
+            sw.Close()
 
         Next iFileIndex
 
