@@ -995,7 +995,7 @@ GetFeedStats_Error:
     End Sub
     Public Sub LoadSentimentStrengths(ByRef sSentimentClassificationsFileName As String)
         'read sentiment classifictions from file
-        Dim xm As System.IO.StreamReader
+        Dim srSentiment As System.IO.StreamReader
         Dim sLine As String
         Dim sParts() As String
         Dim iID As Integer
@@ -1006,7 +1006,7 @@ GetFeedStats_Error:
         End If
 
         Try
-            xm = New System.IO.StreamReader(sSentimentClassificationsFileName)
+            srSentiment = New System.IO.StreamReader(sSentimentClassificationsFileName)
             ' The arrays are only replaced after the file opened, so a missing file keeps earlier
             ' scores. Each line after the header is ID, positive and negative, tab separated.
             ReDim igItemPosEmo(igLastFeedItemIDUsed)
@@ -1016,8 +1016,8 @@ GetFeedStats_Error:
             Exit Sub
         End Try
 
-        sLine = xm.ReadLine
-        If sLine IsNot Nothing Then sLine = xm.ReadLine 'skip the wrapper line
+        sLine = srSentiment.ReadLine
+        If sLine IsNot Nothing Then sLine = srSentiment.ReadLine 'skip the wrapper line
 
         Do While sLine IsNot Nothing
             If sLine <> "" Then
@@ -1036,11 +1036,11 @@ GetFeedStats_Error:
                     igItemNegEmo(iID) = CInt(Val(sParts(2)))
                 End If
             End If
-            sLine = xm.ReadLine
+            sLine = srSentiment.ReadLine
         Loop
         ' Set even when the file held only a header, leaving every score 0.
         bgEmoLoaded = True
-        xm.Close()
+        srSentiment.Close()
     End Sub
     Public Sub CheckForHashtagsAndAts(ByRef sText As String)
         'add a little code here to warn user that # and @ characters have been identified and so are removed or bigram random forest generation will not work...
