@@ -913,7 +913,7 @@ Problem:
         Dim iSortKey1(), iSortKey2() As Integer
         Dim iDataRows1, iDataRows2 As Integer
         Dim fTempSortKey1(), fTempSortKey2() As Single
-        Dim itt() As Integer
+        Dim iName2SortIndex() As Integer
         Dim iOutput As Integer
 
         ' sLine?IDNameNumber holds the headings: (0) is the name column, (1) the count column, and
@@ -926,9 +926,9 @@ Problem:
         Call Sort.AssignRanksToListOfNumbers(iCount2, fTempSortKey2, 1, iDataRows2)
         ReDim iSortKey1(iDataRows1)
         ReDim iSortKey2(iDataRows2)
-        ' itt is an index of file 2 that is sorted by name, so names from file 1 can be searched
+        ' iName2SortIndex is an index of file 2 that is sorted by name, so names from file 1 can be searched
         ' in it.
-        ReDim itt(iDataRows2)
+        ReDim iName2SortIndex(iDataRows2)
         For i_Renamed = 1 To iDataRows1
             iSortKey1(i_Renamed) = i_Renamed
             'TOTAL THE FREQUENCIES SO THAT PERCENTAGES CAN BE CALCULATED
@@ -938,7 +938,7 @@ Problem:
             iSortKey2(j_Renamed) = j_Renamed
             'TOTAL THE FREQUENCIES SO THAT PERCENTAGES CAN BE CALCULATED
             iTotalFrequency2 = iTotalFrequency2 + iCount2(j_Renamed)
-            itt(j_Renamed) = j_Renamed
+            iName2SortIndex(j_Renamed) = j_Renamed
         Next j_Renamed
 
         'STEP 2: SORT EACH FILE'S COUNTS VIA INDEX
@@ -948,7 +948,7 @@ Problem:
         Call Sort.QuickSortSingleViaIndex(fTempSortKey2, iSortKey2, 1, iDataRows2)
 
         'STEP 4: FIND DATA POSITION IN FILE 2 OF SITE(Idx1) NAME AND SET ITS COMPARISON POINTER (ITEM2) TO IT
-        QuickSortStringsViaIndex(sName2, itt, 1, iDataRows2)
+        QuickSortStringsViaIndex(sName2, iName2SortIndex, 1, iDataRows2)
 
         'SCAN & OUTPUT RECORDS IN ORDER OF THE 'MORE FREQUENT' FILE (FILE 1)
         'NO VALUES SHOULD EVER COME OUT NEGATIVE EXCEPT THE VARIOUS TOTALS
@@ -964,14 +964,14 @@ Problem:
         End If
         For i_Renamed = 1 To iDataRows1
             ' A return of 0 means the name is not in file 2.
-            j_Renamed = i_FastFindStringInIndexSortedList(sName1(iSortKey1(i_Renamed)), sName2, itt, 1, iDataRows2)
+            j_Renamed = i_FastFindStringInIndexSortedList(sName1(iSortKey1(i_Renamed)), sName2, iName2SortIndex, 1, iDataRows2)
             iOutput = 0
             ' A row is written when either file's count reaches the minimum.
             If iCount1(iSortKey1(i_Renamed)) >= iMinFrequencyToReport Then
                 iOutput = -1
             Else
                 If j_Renamed > 0 Then
-                    If iCount2(itt(j_Renamed)) >= iMinFrequencyToReport Then
+                    If iCount2(iName2SortIndex(j_Renamed)) >= iMinFrequencyToReport Then
                         iOutput = -1
                     End If
                 End If
@@ -991,15 +991,15 @@ Problem:
                     End If
                 Else
                     'item 2 is present
-                    Print(2, Format(fTempSortKey2(itt(j_Renamed)), "#.000") & vbTab & Format(iCount2(itt(j_Renamed)), "") & vbTab & Format(iCount2(itt(j_Renamed)) / iTotalFrequency2, "0.000000"))
+                    Print(2, Format(fTempSortKey2(iName2SortIndex(j_Renamed)), "#.000") & vbTab & Format(iCount2(iName2SortIndex(j_Renamed)), "") & vbTab & Format(iCount2(iName2SortIndex(j_Renamed)) / iTotalFrequency2, "0.000000"))
                     If sLine2IDNameNumber(3) <> "" Then
-                        PrintLine(2, vbTab & Format(fWeightedCount2(itt(j_Renamed)), "#.0"))
+                        PrintLine(2, vbTab & Format(fWeightedCount2(iName2SortIndex(j_Renamed)), "#.0"))
                     Else
                         PrintLine(2)
                     End If
 
                     'STEP 5: FLAG ALL ITEMS figure 2 WHICH HAVE APPEARED WITH IVALUE=-1
-                    iCount2(itt(j_Renamed)) = -1
+                    iCount2(iName2SortIndex(j_Renamed)) = -1
                 End If
             End If
         Next i_Renamed
