@@ -112,15 +112,15 @@ Public Class PagedFile
         'Determine total number of page records (Y values)
 
         igYPagesCount = 0
-        Dim ikk As Integer = 0
+        Dim iPageStart As Integer = 0
         Dim iStartIndex As Integer, iLength As Integer
 
         ' Each page takes n+2 values (Y, n, x1..xn), so the next page header starts n+2 further
-        ' on. For example, values 7,2,10,11,9,0 give page 1 at 0 and page 2 at 4, after which ikk
-        ' = 6 passes the last index 5.
-        While ikk < iLastXIndex
+        ' on. For example, values 7,2,10,11,9,0 give page 1 at 0 and page 2 at 4, after which
+        ' iPageStart = 6 passes the last index 5.
+        While iPageStart < iLastXIndex
             igYPagesCount += 1
-            ikk += igXValues(ikk + 1) + 2
+            iPageStart += igXValues(iPageStart + 1) + 2
         End While
 
         If igYPagesCount < 1 Then
@@ -136,17 +136,17 @@ Public Class PagedFile
         ' The second walk must follow exactly the same steps as the counting walk, or the arrays
         ' sized above would not fit.
         igYPagesCount = 0 'reset to zero and use for counting
-        ikk = 0
-        While ikk < iLastXIndex
+        iPageStart = 0
+        While iPageStart < iLastXIndex
             igYPagesCount += 1
-            igYValues(igYPagesCount) = igXValues(ikk)
-            iStartIndex = ikk + 2
+            igYValues(igYPagesCount) = igXValues(iPageStart)
+            iStartIndex = iPageStart + 2
             igXValuesStart(igYPagesCount) = iStartIndex
-            iLength = igXValues(ikk + 1)
+            iLength = igXValues(iPageStart + 1)
             ' A page with n = 0 gets End = Start - 1, so i_XValuesCount returns 0 and the print
             ' loops skip it.
             igXValuesEnd(igYPagesCount) = iStartIndex + iLength - 1
-            ikk += igXValues(ikk + 1) + 2
+            iPageStart += igXValues(iPageStart + 1) + 2
         End While
 
         If bVerbose = True Then
