@@ -2947,14 +2947,14 @@ NextLine:
         Dim sr As New StreamReader(sFilename)
         Dim s As String
         Dim sb() As String
-        Dim iSS(10000) As Int32
+        Dim iLinesPerTabCount(10000) As Int32
 
         s = sr.ReadLine
         Do Until s Is Nothing
             If Not s = "" Then
                 sb = s.Split(vbTab)
                 If UBound(sb) <= 10000 Then
-                    iSS(UBound(sb)) += 1
+                    iLinesPerTabCount(UBound(sb)) += 1
                 End If
             End If
             s = sr.ReadLine
@@ -2963,9 +2963,9 @@ NextLine:
 
         Dim I, iFreq, iRet As Int32
         For I = 0 To 10000
-            If iSS(I) > iFreq Then
+            If iLinesPerTabCount(I) > iFreq Then
                 iRet = I
-                iFreq = iSS(I)
+                iFreq = iLinesPerTabCount(I)
             End If
         Next I
 
