@@ -1647,15 +1647,15 @@ LocalErrorHandler:
     Public Function b_MergeAndSavePageFiles(ByRef sSourcePagedFiles() As String, iSourcePagedFileCount As Integer, ByRef sTargetPagedFile As String) As Boolean
         'Merge together the source paged word files into the target paged word file
         Dim i As Integer
-        Dim sPagedWordFileNames() As PagedFile
+        Dim pagedWordFiles() As PagedFile
         ' The source list is 1-based and the loaded array 0-based. The last index, not the count,
         ' is passed on.
-        ReDim sPagedWordFileNames(iSourcePagedFileCount - 1)
+        ReDim pagedWordFiles(iSourcePagedFileCount - 1)
         For i = 1 To iSourcePagedFileCount
-            sPagedWordFileNames(i - 1) = New PagedFile
-            sPagedWordFileNames(i - 1).b_LoadAllPageFileData(sSourcePagedFiles(i), False)
+            pagedWordFiles(i - 1) = New PagedFile
+            pagedWordFiles(i - 1).b_LoadAllPageFileData(sSourcePagedFiles(i), False)
         Next i
-        b_MergeAndSaveLoadedPageFiles(sPagedWordFileNames, iSourcePagedFileCount - 1, sTargetPagedFile)
+        b_MergeAndSaveLoadedPageFiles(pagedWordFiles, iSourcePagedFileCount - 1, sTargetPagedFile)
     End Function
 
     Public Function b_MergeAndSaveLoadedPageFiles(ByRef pagedFile() As PagedFile, iLastPagedFile As Integer, ByRef sSaveFile As String) As Boolean
