@@ -20,7 +20,7 @@ Partial Module modBasicFileOperations
         'read lines of File 1 in hashtable
         Dim sHashTable() As String, sHashLines() As String, iHashIDs() As Int32, iHashIndex() As Int32, iLinesInHashTable As Int32
         ReadFileAndIndexColumn(sSourceFile1, iCol1, sHashTable, sHashLines, iHashIDs, iHashIndex, iLinesInHashTable, True, False)
-        Dim iHashIndexMatched(iLinesInHashTable + 2) As Boolean
+        Dim bHashLineMatched(iLinesInHashTable + 2) As Boolean
         Dim sHeaderLine1 As String
 
         'set up blank strin with columns
@@ -37,7 +37,7 @@ Partial Module modBasicFileOperations
 
             'reset hash index for file
             For i1 = 1 To iLinesInHashTable
-                iHashIndexMatched(i1) = False
+                bHashLineMatched(i1) = False
             Next
             'read lines of File 2, print matching lines of file1 and line2 etc
             Dim srIn2 As New StreamReader(sSourceFile2)
@@ -55,7 +55,7 @@ Partial Module modBasicFileOperations
             If bFilesContainHeaderLines Then
                 ' Entry 1 is marked as matched so that it is not written again in the unmatched
                 ' pass.
-                iHashIndexMatched(1) = True
+                bHashLineMatched(1) = True
             End If
 
             While Not sLine Is Nothing
@@ -73,7 +73,7 @@ Partial Module modBasicFileOperations
 
                     ' A positive position is a match. Zero or negative means no match.
                     If iMatchHashIndex > 0 Then
-                        iHashIndexMatched(iMatchHashIndex) = True
+                        bHashLineMatched(iMatchHashIndex) = True
                         swOut.WriteLine(sHashLines(iMatchHashIndex) & Chr(9) & sLine)
                         iLinesWritten += 1
                     Else
@@ -91,7 +91,7 @@ Partial Module modBasicFileOperations
             ' File-1 lines never matched by this file 2 are written with blank file-2 columns.
             If bPrintLine1AndBlankIfNoMatchingLine2 Then
                 For i = 1 To iLinesInHashTable
-                    If Not iHashIndexMatched(i) Then
+                    If Not bHashLineMatched(i) Then
                         swOut.WriteLine(sHashLines(i) & Chr(9) & sBlankLine1)
                         iLinesWritten += 1
                     End If
@@ -340,7 +340,7 @@ Partial Module modBasicFileOperations
         Dim iHashIndexSorted() As Int32
         Dim sHashTable() As String, sHashLines() As String, iHashIDs() As Int32, iHashIDPosition() As Int32, iLinesInHashTable As Int32
         ReadFileAndIndexColumn(sSourceFile1, iCol1, sHashTable, sHashLines, iHashIDs, iHashIDPosition, iLinesInHashTable, False, False)
-        Dim iHashIndexMatched(iLinesInHashTable + 2) As Boolean
+        Dim bHashLineMatched(iLinesInHashTable + 2) As Boolean
         Dim iHashMatchIndex As Int32
         Dim iLinesWritten As Int32
         Dim sBlankLine As String
@@ -356,7 +356,7 @@ Partial Module modBasicFileOperations
         End If
 
         For i As Int32 = 1 To iLinesInHashTable
-            iHashIndexMatched(i) = False
+            bHashLineMatched(i) = False
         Next
         If iLinesInHashTable > 1 Then
             sBlankLine = s_MakeTextWithSameNumberOfTabs(sHashLines(2))
@@ -374,7 +374,7 @@ Partial Module modBasicFileOperations
         ' header flag is set.
         If bFilesContainHeaderLines Then
             swOut.WriteLine(sHashLines(1) & Chr(9) & sLine2)
-            iHashIndexMatched(1) = True
+            bHashLineMatched(1) = True
             sLine2 = srIn2.ReadLine
         End If
 
@@ -409,7 +409,7 @@ Partial Module modBasicFileOperations
                 End If
 
                 If iHashMatchIndex > 0 Then
-                    iHashIndexMatched(iHashMatchIndex) = True
+                    bHashLineMatched(iHashMatchIndex) = True
                     swOut.WriteLine(sHashLines(iHashMatchIndex) & Chr(9) & sLine2)
                     iLinesWritten += 1
                 Else
@@ -425,7 +425,7 @@ Partial Module modBasicFileOperations
 
         If bPrintLine1AndBlankIfNoMatchingLine2 Then
             For i = 1 To iLinesInHashTable
-                If Not iHashIndexMatched(i) Then
+                If Not bHashLineMatched(i) Then
                     swOut.WriteLine(sHashLines(i) & Chr(9) & sHeaderLine2)
                     iLinesWritten += 1
                 End If
