@@ -350,7 +350,7 @@ LocalErr:
 
         Dim iFileCount As Integer
         Dim aTimeSeriesFileDate() As Double
-        Dim sItemSeries(,) As Integer
+        Dim iItemSeries(,) As Integer
 
         Dim e As Exception
 
@@ -365,7 +365,7 @@ LocalErr:
         Try
             ' Rows are feed IDs and columns are day files, both counted from 1, so row and column
             ' 0 stay unused.
-            ReDim sItemSeries(igFeedCount, iFileCount)
+            ReDim iItemSeries(igFeedCount, iFileCount)
         Catch e
             MsgBox("Sorry, not enough memory to calculate these statistics! About " & Format(igFeedCount * iFileCount, "") & " bytes needed")
             Exit Sub
@@ -396,7 +396,7 @@ LocalErr:
 
                         ' The spam flag from ExtractDataFromFeedItemHeading is not consulted, so
                         ' every item is counted.
-                        sItemSeries(lFeedID, iFileIndex) = sItemSeries(lFeedID, iFileIndex) + 1
+                        iItemSeries(lFeedID, iFileIndex) = iItemSeries(lFeedID, iFileIndex) + 1
 
                     End If
 
@@ -424,14 +424,14 @@ LocalErr:
             Print(2, Format(lFeedID, "") & vbTab & sgFeedURL(lFeedID) & vbTab & sgFeedName(lFeedID) & vbTab)
 
             For iFileIndex = 1 To iFileCount - 1
-                Print(2, Format(sItemSeries(lFeedID, iFileIndex), "") & vbTab)
+                Print(2, Format(iItemSeries(lFeedID, iFileIndex), "") & vbTab)
                 ' Here lActiveFeedsForDay sums one feed's items over all days and is written out
                 ' as TotalItems.
-                lActiveFeedsForDay = lActiveFeedsForDay + sItemSeries(lFeedID, iFileIndex)
+                lActiveFeedsForDay = lActiveFeedsForDay + iItemSeries(lFeedID, iFileIndex)
             Next iFileIndex
-            PrintLine(2, Format(sItemSeries(lFeedID, iFileCount), ""))
+            PrintLine(2, Format(iItemSeries(lFeedID, iFileCount), ""))
             ' The last day is printed on its own above, and counts towards the total too.
-            lActiveFeedsForDay = lActiveFeedsForDay + sItemSeries(lFeedID, iFileCount)
+            lActiveFeedsForDay = lActiveFeedsForDay + iItemSeries(lFeedID, iFileCount)
 
             PrintLine(3, Format(lFeedID, "") & vbTab & sgFeedURL(lFeedID) & vbTab & sgFeedName(lFeedID) & vbTab & Format(lActiveFeedsForDay, ""))
         Next lFeedID
@@ -450,9 +450,9 @@ LocalErr:
 
             For lFeedID = 1 To igFeedCount
                 ' A feed counts as active on a day when it has at least one item in that day file.
-                If sItemSeries(lFeedID, iFileIndex) > 0 Then
+                If iItemSeries(lFeedID, iFileIndex) > 0 Then
 
-                    lTotalItemsForDay = lTotalItemsForDay + sItemSeries(lFeedID, iFileIndex)
+                    lTotalItemsForDay = lTotalItemsForDay + iItemSeries(lFeedID, iFileIndex)
                     lActiveFeedsTotal = lActiveFeedsTotal + 1
 
                 End If
