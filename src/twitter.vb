@@ -468,16 +468,16 @@ Module twitter
 
     ''' <summary>
     ''' Looks up the users of the given feeds (sgFeedURL holds each username) with API v2 in batches
-    ''' of 100. Each user found is appended to srOut in the Twitter2UserInfo.txt columns and to
-    ''' srProjectOut as UserName, Country, DisplayName, Location, Description. Returns False when no
+    ''' of 100. Each user found is appended to swOut in the Twitter2UserInfo.txt columns and to
+    ''' swProjectOut as UserName, Country, DisplayName, Location, Description. Returns False when no
     ''' bearer token is given or a request fails.
     ''' </summary>
-    Public Function b_GetTwitterUserInfoFromUsernameList(ByRef iFeeds() As Integer, ByVal iFeedCount As Integer, ByRef srOut As IO.StreamWriter, ByRef srProjectOut As IO.StreamWriter, ByRef frmForm As Form) As Boolean
+    Public Function b_GetTwitterUserInfoFromUsernameList(ByRef iFeeds() As Integer, ByVal iFeedCount As Integer, ByRef swOut As IO.StreamWriter, ByRef swProjectOut As IO.StreamWriter, ByRef frmForm As Form) As Boolean
         Dim sBearer As String = s_TwitterV2BearerAuthorisation()
         Dim iStatus As Integer
         Dim hdrHeaders As Net.WebHeaderCollection = Nothing
         Dim bOK As Boolean = sBearer <> ""
-        srProjectOut.WriteLine("UserName" & vbTab & "Country" & vbTab & "DisplayName" & vbTab & "Location" & vbTab & "Description")
+        swProjectOut.WriteLine("UserName" & vbTab & "Country" & vbTab & "DisplayName" & vbTab & "Location" & vbTab & "Description")
         For iBatch As Integer = 1 To iFeedCount Step 100
             If Not bOK Then Exit For
             Dim sNames As New List(Of String)
@@ -494,12 +494,12 @@ Module twitter
             End If
             For Each oUser As Object In l_JsonList(o_ParseJson(sReply), "data")
                 Dim sLocation As String = s_StripLfCrTab(s_JsonText(oUser, "location"))
-                srOut.WriteLine(s_JsonText(oUser, "id") & vbTab & s_JsonText(oUser, "username") & vbTab & s_StripLfCrTab(s_JsonText(oUser, "name")) & vbTab & sLocation & vbTab & s_StripLfCrTab(s_JsonText(oUser, "description")) & vbTab & s_JsonText(oUser, "public_metrics.followers_count") & vbTab & s_JsonText(oUser, "public_metrics.following_count") & vbTab & s_JsonText(oUser, "public_metrics.tweet_count") & vbTab & s_JsonText(oUser, "created_at"))
-                srProjectOut.WriteLine(s_JsonText(oUser, "username") & vbTab & Countries.s_FindCountryInTwitterLocationField(sLocation) & vbTab & s_StripLfCrTab(s_JsonText(oUser, "name")) & vbTab & sLocation & vbTab & s_StripLfCrTab(s_JsonText(oUser, "description")))
+                swOut.WriteLine(s_JsonText(oUser, "id") & vbTab & s_JsonText(oUser, "username") & vbTab & s_StripLfCrTab(s_JsonText(oUser, "name")) & vbTab & sLocation & vbTab & s_StripLfCrTab(s_JsonText(oUser, "description")) & vbTab & s_JsonText(oUser, "public_metrics.followers_count") & vbTab & s_JsonText(oUser, "public_metrics.following_count") & vbTab & s_JsonText(oUser, "public_metrics.tweet_count") & vbTab & s_JsonText(oUser, "created_at"))
+                swProjectOut.WriteLine(s_JsonText(oUser, "username") & vbTab & Countries.s_FindCountryInTwitterLocationField(sLocation) & vbTab & s_StripLfCrTab(s_JsonText(oUser, "name")) & vbTab & sLocation & vbTab & s_StripLfCrTab(s_JsonText(oUser, "description")))
             Next
         Next
-        srOut.Close()
-        srProjectOut.Close()
+        swOut.Close()
+        swProjectOut.Close()
         Return bOK
     End Function
 
