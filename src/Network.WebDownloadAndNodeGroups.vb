@@ -167,7 +167,6 @@ Partial Public Class Network
 		Dim i As Int32
 		Dim j As Int32
 		Dim iOldURLCount As Int32
-		Dim iNode As Int32
 		Dim iSourceNodeID() As Int32
 		ReDim iSourceNodeID(iURLsMax)
 
@@ -206,18 +205,10 @@ Partial Public Class Network
 
 							iURLsLevel(iURLsCount) = iURLsLevel(i) + 1
 							iSourceNodeID(iURLsCount) = iURLsNodeID(i)
-							Dim sLinkName As String = s_MakeCanonicalURL(zPARSEURL.s_GetPartialURL(WebDownload.sgLink(j)))
-							Call AddLinkedNode(iURLsNodeID(i), sLinkName)
 							' The new trie entry is tied to the node whose name matches the link,
-							' whether AddLinkedNode appended it or it already existed; later links
+							' whether i_AddLinkedNode appended it or it already existed; later links
 							' found on that page become arrows from this node.
-							iURLsNodeID(iURLsCount) = 0
-							For iNode = 1 To igNodeCount
-								If sgNodeName(iNode) = sLinkName Then
-									iURLsNodeID(iURLsCount) = iNode
-									Exit For
-								End If
-							Next iNode
+							iURLsNodeID(iURLsCount) = i_AddLinkedNode(iURLsNodeID(i), s_MakeCanonicalURL(zPARSEURL.s_GetPartialURL(WebDownload.sgLink(j))))
 
 						End If
 					Next j
@@ -239,8 +230,9 @@ Partial Public Class Network
 	''' <summary>
 	''' Looks a node up by exact name and, if it is missing, appends one with size 50; the node and
 	''' arrow arrays must already have room for one more entry, because nothing here resizes them.
+	''' Returns the ID of the node with that name.
 	''' </summary>
-	Private Sub AddLinkedNode(ByVal iSourceNode As Int32, ByRef sNodeName As String)
+	Private Function i_AddLinkedNode(ByVal iSourceNode As Int32, ByRef sNodeName As String) As Int32
 		'Add a node to the network and link it to the source node
 		Dim iNewNodeID As Int32
 		Dim xMin As Int32
@@ -259,7 +251,7 @@ Partial Public Class Network
 				'Check link exists already
 				If iSourceNode = iNewNodeID Then 'No point having an arrow pointing to itself!
 					' A link from a node back to itself adds neither a node nor an arrow.
-					Exit Sub
+					Return iNewNodeID
 				End If
 				bNodeExists = True
 				Exit For
@@ -319,8 +311,8 @@ Partial Public Class Network
 			End If
 		End If
 
-
-	End Sub
+		Return iNewNodeID
+	End Function
 
 	''' <summary>
 	''' Cuts the name at the first default-page marker that matches, so "site/dir/index.html?x"
