@@ -199,11 +199,7 @@ Public Class frmWordFrequencyAnalysis
 
             'compare chi-square for iVocabItemCount and iTempSubprojectContainingWord
 
-            Dim sSafeQuery As String = sQuery
-            For Each cBad As Char In System.IO.Path.GetInvalidFileNameChars()
-                sSafeQuery = sSafeQuery.Replace(cBad, "_"c)
-            Next
-            sReportFileName = sgReportsFolder & "\" & s_ChopFileNameExtension(sSubprojectName) & "_" & sSafeQuery & "_chisquare.txt"
+            sReportFileName = sgReportsFolder & "\" & s_ChopFileNameExtension(sSubprojectName) & "_" & String.Join("_", sQuery.Split(System.IO.Path.GetInvalidFileNameChars())) & "_chisquare.txt"
 
             ' With a query, the baseline is this subproject rather than the whole corpus, and the
             ' matches are the compared subset.
