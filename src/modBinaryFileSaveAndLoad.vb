@@ -814,13 +814,7 @@ ProcError:
         Exit Sub
 
 ErrorHandlerExit:
-        If mFS1 IsNot Nothing Then mFS1.Close()
-        If mFS2 IsNot Nothing Then mFS2.Close()
-        If mFS IsNot Nothing Then mFS.Close()
-        If mFS1 IsNot Nothing AndAlso My.Computer.FileSystem.FileExists(sMainFileNameAndPath & ".temp") Then
-            If My.Computer.FileSystem.FileExists(sMainFileNameAndPath) Then My.Computer.FileSystem.DeleteFile(sMainFileNameAndPath)
-            My.Computer.FileSystem.MoveFile(sMainFileNameAndPath & ".temp", sMainFileNameAndPath)
-        End If
+        CloseMergeFilesAndRestoreMainFile(mFS1, mFS2, mFS, sMainFileNameAndPath)
         MsgBox("Error in CombineTwoBinaryPagedFiles" & vbNewLine & Err.Description)
 
     End Sub
@@ -961,6 +955,16 @@ ErrorHandlerExit:
         Exit Sub
 
 ErrorHandlerExit:
+        CloseMergeFilesAndRestoreMainFile(mFS1, mFS2, mFS, sMainFileNameAndPath)
+        MsgBox("Error in CombineTwoBinaryPagedFiles" & vbNewLine & Err.Description)
+
+    End Sub
+
+    ''' <summary>
+    ''' After a failed merge, closes whichever of the three streams were opened and, when the
+    ''' main file had been moved to .temp, puts it back in place of the half-written file.
+    ''' </summary>
+    Private Sub CloseMergeFilesAndRestoreMainFile(ByVal mFS1 As System.IO.FileStream, ByVal mFS2 As System.IO.FileStream, ByVal mFS As System.IO.FileStream, ByVal sMainFileNameAndPath As String)
         If mFS1 IsNot Nothing Then mFS1.Close()
         If mFS2 IsNot Nothing Then mFS2.Close()
         If mFS IsNot Nothing Then mFS.Close()
@@ -968,8 +972,6 @@ ErrorHandlerExit:
             If My.Computer.FileSystem.FileExists(sMainFileNameAndPath) Then My.Computer.FileSystem.DeleteFile(sMainFileNameAndPath)
             My.Computer.FileSystem.MoveFile(sMainFileNameAndPath & ".temp", sMainFileNameAndPath)
         End If
-        MsgBox("Error in CombineTwoBinaryPagedFiles" & vbNewLine & Err.Description)
-
     End Sub
 
     Public Sub CombineTwoBinaryPagedFiles_B4_March2010(ByRef sMainFileNameAndPath As String, ByRef sSecondFileNameAndPath As String, Optional ByRef bDeleteSecondFile As Boolean = False)
