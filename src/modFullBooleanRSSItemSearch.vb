@@ -73,7 +73,7 @@ Module modFullBooleanRSSItemSearch
 
         If Left(sCurrentSearch, 1) = "(" Then
             'Look for matching )
-            i_ClosingPos = i_FindMatchingBracket(sCurrentSearch)
+            i_ClosingPos = twitterMonitor.i_GetMatchingEndBracket(sCurrentSearch, "(", ")", 0) + 1
             If i_ClosingPos < 1 Then
                 MsgBox("Error! Missing right bracket ) in " & sCurrentSearch & "segment")
                 Exit Sub
@@ -234,19 +234,6 @@ Module modFullBooleanRSSItemSearch
         iItemCount = iUsedDocsCount
 
     End Sub
-    Private Function i_FindMatchingBracket(ByRef sText As String) As Integer
-        Dim iPos As Integer
-        Dim iDepth As Integer = 0
-        For iPos = 1 To Len(sText)
-            If Mid(sText, iPos, 1) = "(" Then
-                iDepth = iDepth + 1
-            ElseIf Mid(sText, iPos, 1) = ")" Then
-                iDepth = iDepth - 1
-                If iDepth = 0 Then Return iPos
-            End If
-        Next
-        Return 0
-    End Function
     Private Function i_GetPositionOfWordInFeedFastForward(ByRef iWordID As Integer, ByRef iItemID As Integer) As Integer
 
         'currently unlikely to be used
