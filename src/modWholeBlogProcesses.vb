@@ -554,7 +554,7 @@ LocalErr:
             End If
         Next iIndex
 
-        If sNewProjectFolder = "" Then
+        If iIndex > 1000 Then
             MsgBox("Fatal error! Can't create a new project folder!")
             Exit Sub
         End If

@@ -316,6 +316,9 @@ Public Class CoreTests
                            f.cmdMakeNewProjectWithoutBlankItems.PerformClick()
                            TestDialogs.Answer("Yes", sOut & "/feeds.txt")
                            f.cmdProduceNewProjectFromFeedList.PerformClick()
+                           ' A named new project, then the same name again, which exists.
+                           CreateNewProjectFromSelectedFeeds(sOut & "/feeds.txt", 0, 0, "p.bob")
+                           CreateNewProjectFromSelectedFeeds(sOut & "/feeds.txt", 0, 0, "p.bob")
                            igOrderedTimeSeriesLastItemTodayID(2) = 0
                            f.cmdFixBadItemIDsInTimeSeriesFile.PerformClick()
                            sLastIDs = String.Join(",", igOrderedTimeSeriesLastItemTodayID.Take(3))
@@ -350,6 +353,7 @@ Public Class CoreTests
         Assert.Contains("cherries today", sBob)
         Assert.Contains("elderberry wine today", sBob)
         Assert.DoesNotContain("apples", sBob)
+        Assert.Contains("Fatal error! Can't create a new project folder!", TestDialogs.Seen)
         ' Fix bad item IDs
         Assert.Equal("0,2,4", sLastIDs)
         ' Count items by feed
