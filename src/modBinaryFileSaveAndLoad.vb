@@ -740,8 +740,7 @@ ProcError:
                             'Add in numbers from both X
                             mBinWrt.Write(iX1)
                             ' The header count is the sum of both lists and is written before
-                            ' merging, so it matches the values written only when the two Y lists
-                            ' share no value.
+                            ' merging: every value of both lists is written, so it matches.
                             mBinWrt.Write(iY1 + iY2)
                             j = mBinRead1.ReadInt32
                             k = mBinRead2.ReadInt32
@@ -749,9 +748,9 @@ ProcError:
                             z = 1
                             ' Each side's Y values must be ascending. When a side runs out its
                             ' value becomes Integer.MaxValue, so the loop ends when both are
-                            ' exhausted. It also stops as soon as both lists hold the same Y,
-                            ' which the count check below reports.
-                            Do While j <> k
+                            ' exhausted. A Y that both lists hold is written from each, as the
+                            ' other page merge keeps duplicates.
+                            Do While j <> Integer.MaxValue Or k <> Integer.MaxValue
                                 If j < k Then
                                     'add in x1
                                     mBinWrt.Write(j)
@@ -894,7 +893,7 @@ ErrorHandlerExit:
                             k = mBinRead2.ReadInt64
                             i = 1
                             z = 1
-                            Do While j <> k
+                            Do While j <> Long.MaxValue Or k <> Long.MaxValue
                                 If j < k Then
                                     'add in x1
                                     mBinWrt.Write(j)
@@ -1043,7 +1042,7 @@ ErrorHandlerExit:
                             FileGet(2, k)
                             i = 1
                             z = 1
-                            Do While j <> k
+                            Do While j <> Integer.MaxValue Or k <> Integer.MaxValue
                                 If j < k Then
                                     'add in x1
                                     FilePut(3, j)

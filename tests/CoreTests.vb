@@ -262,6 +262,17 @@ Public Class CoreTests
                            SaveIndexPages(sDir & "\main1000", {1000}, {7})
                            SaveIndexPages(sDir & "\day1000", {1000}, {8})
                            CombineTwoBinaryPagedFiles32(sDir & "\main1000.page69.dat", sDir & "\day1000.page69.dat")
+                           ' Both hold item 8 for word 1000: every item is kept and word 1001 still follows.
+                           SaveIndexPages(sDir & "\mainS", {1000, 1000}, {7, 8})
+                           SaveIndexPages(sDir & "\dayS", {1000, 1000, 1001}, {8, 9, 3})
+                           CombineTwoBinaryPagedFiles32(sDir & "\mainS.page69.dat", sDir & "\dayS.page69.dat")
+                           SaveIndexPages(sDir & "\mainB", {1000, 1000}, {7, 8})
+                           SaveIndexPages(sDir & "\dayB", {1000, 1000, 1001}, {8, 9, 3})
+                           CombineTwoBinaryPagedFiles_B4_March2010(sDir & "\mainB.page69.dat", sDir & "\dayB.page69.dat")
+                           ' The 64-bit layout: X, count, then the Ys, each a Long.
+                           File.WriteAllBytes(sDir & "/main64.dat", {1000L, 2L, 7L, 8L}.SelectMany(AddressOf BitConverter.GetBytes).ToArray)
+                           File.WriteAllBytes(sDir & "/day64.dat", {1000L, 2L, 8L, 9L, 1001L, 1L, 3L}.SelectMany(AddressOf BitConverter.GetBytes).ToArray)
+                           CombineTwoBinaryPagedFiles64(sDir & "\main64.dat", sDir & "\day64.dat")
                        End Sub)
         Assert.Empty(TestDialogs.Seen)
         Assert.Equal("3:1,2", s_Pages(sDir & "/daily/a/index.rev.page11.dat"))
@@ -270,6 +281,9 @@ Public Class CoreTests
         Assert.Equal("40:2", s_Pages(sDir & "/complete/index.rev.page37.dat"))
         Assert.Equal("3:1,2,5", s_Pages(sDir & "/main.page11.dat"))
         Assert.Equal("1000:7,8", s_Pages(sDir & "/main1000.page69.dat"))
+        Assert.Equal("1000:7,8,8,9 1001:3", s_Pages(sDir & "/mainS.page69.dat"))
+        Assert.Equal("1000:7,8,8,9 1001:3", s_Pages(sDir & "/mainB.page69.dat"))
+        Assert.Equal({1000L, 4L, 7L, 8L, 8L, 9L, 1001L, 1L, 3L}, Enumerable.Range(0, 9).Select(Function(i) BitConverter.ToInt64(File.ReadAllBytes(sDir & "/main64.dat"), i * 8)))
         ' Advanced1 > Test page file loading prints the pages in the reports folder.
         sgReportsFolder = sDir
         TestDialogs.Answer(sDir & "/complete/index.rev.page11.dat")
