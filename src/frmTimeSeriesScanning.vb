@@ -1329,13 +1329,13 @@ CombineError:
         ' An iMaxItemFrequency of 0 means no upper limit. Outside the range the array is neither
         ' resized nor cleared.
         If iMatchingItemIDCount >= iMinItemFrequency And (iMatchingItemIDCount <= iMaxItemFrequency Or iMaxItemFrequency = 0) Then
-            ' The array is sized 0 to igOrderedTimeSeriesFileCount-1. An existing larger array is
-            ' kept and cleared from index 1.
-            If UBound(iItemFrequencyCount) < (igOrderedTimeSeriesFileCount - 1) Then
-                ReDim iItemFrequencyCount(igOrderedTimeSeriesFileCount - 1)
+            ' The array is sized 0 to igOrderedTimeSeriesFileCount, as days are 1-based. An
+            ' existing larger array is kept and cleared from index 1.
+            If UBound(iItemFrequencyCount) < igOrderedTimeSeriesFileCount Then
+                ReDim iItemFrequencyCount(igOrderedTimeSeriesFileCount)
             Else
                 'Blank out counters
-                For I = 1 To igOrderedTimeSeriesFileCount - 1
+                For I = 1 To igOrderedTimeSeriesFileCount
                     iItemFrequencyCount(I) = 0
                 Next I
             End If
@@ -1357,10 +1357,10 @@ CombineError:
             GetItemFrequencyListForWordID(iWID, iItemFrequencyCount, iMaxItemArraySize, iMinItemFrequency, iMaxItemFrequency)
         Else
             'Blank out counters
-            If UBound(iItemFrequencyCount) < (igOrderedTimeSeriesFileCount - 1) Then
-                ReDim iItemFrequencyCount(igOrderedTimeSeriesFileCount - 1)
+            If UBound(iItemFrequencyCount) < igOrderedTimeSeriesFileCount Then
+                ReDim iItemFrequencyCount(igOrderedTimeSeriesFileCount)
             Else
-                For I = 1 To igOrderedTimeSeriesFileCount - 1
+                For I = 1 To igOrderedTimeSeriesFileCount
                     iItemFrequencyCount(I) = 0
                 Next I
             End If

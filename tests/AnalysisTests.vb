@@ -318,6 +318,11 @@ Public Class AnalysisTests
                                SkipWhile(Function(l) Not l.StartsWith("ID" & vbTab)).ToArray
                            Assert.Equal("2023.3.6-2023.3.7", sMerged(0).Split(CChar(vbTab))(11))
                            Assert.Equal("3.000000", sMerged(1).Split(CChar(vbTab))(11))
+
+                           ' Daily counts of a word, "tren", whose posts fall on days 1, 5, 6 and the last day, 10.
+                           Dim iCounts(0) As Integer, iSize As Integer
+                           frm.GetItemFrequencyListForWord("tren", iCounts, iSize, 0, 0)
+                           Assert.Equal({0, 1, 0, 0, 0, 1, 1, 0, 0, 0, 1}, iCounts)
                            frm.Close()
                        End Sub)
     End Sub
