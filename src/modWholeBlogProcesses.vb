@@ -590,9 +590,9 @@ LocalErr:
 
                         sxFileIndexSaved = lNewFeedID(lFeedID)
 
-                        If iConsolidateFeedIDsAndItemIDs Then
-                            ' lNewFeedItemID is never reset, so new item IDs run on from one day
-                            ' file to the next in date-list order.
+                        If iConsolidateFeedIDsAndItemIDs And sxFileIndexSaved > 0 Then
+                            ' lNewFeedItemID is never reset, so new item IDs of the kept items
+                            ' run on from one day file to the next in date-list order.
                             lNewFeedItemID = lNewFeedItemID + 1
                             sLine = s_MakeFeedItemHeading(dDate, lNewFeedItemID, lNewFeedID(lFeedID), iTempFileID, sAllDayDescription, "")
                         End If

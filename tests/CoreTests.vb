@@ -333,6 +333,9 @@ Public Class CoreTests
                            ' A named new project, then the same name again, which exists.
                            CreateNewProjectFromSelectedFeeds(sOut & "/feeds.txt", 0, 0, "p.bob")
                            CreateNewProjectFromSelectedFeeds(sOut & "/feeds.txt", 0, 0, "p.bob")
+                           ' Consolidated, leaving out the feeds listed: bob's posts become 1 and 2.
+                           File.WriteAllText(sOut & "/alice.txt", "1" & vbCrLf)
+                           CreateNewProjectFromSelectedFeeds(sOut & "/alice.txt", -1, -1, "p.bob2")
                            igOrderedTimeSeriesLastItemTodayID(2) = 0
                            f.cmdFixBadItemIDsInTimeSeriesFile.PerformClick()
                            sLastIDs = String.Join(",", igOrderedTimeSeriesLastItemTodayID.Take(3))
@@ -368,6 +371,7 @@ Public Class CoreTests
         Assert.Contains("elderberry wine today", sBob)
         Assert.DoesNotContain("apples", sBob)
         Assert.Contains("Fatal error! Can't create a new project folder!", TestDialogs.Seen)
+        Assert.StartsWith("<!--itemstart 2 1 31/05/2013 ", File.ReadAllText(sData & "/p.bob2/time series plain text/2013.5.31.xml"))
         ' Fix bad item IDs
         Assert.Equal("0,2,4", sLastIDs)
         ' Count items by feed
