@@ -1322,7 +1322,7 @@ CombineError:
         'If iMatchingItemCount is 0 then counts ALL items. 
         Dim iDay As Integer
         Dim I As Integer
-        Dim iSubSetItemID() As Integer  'array of item ids IN CORPUS whose posts are chosen
+        Dim iSubSetItemID(iMaxItemArraySize) As Integer  'array of item ids IN CORPUS whose posts are chosen
         Dim iMatchingItemIDCount As Integer
 
         GetArrayOfRSSItemsInSubprojectContainingWordForwardFastAccessLeaveFileOpen(iWordID, iSubSetItemID, iMatchingItemIDCount, iMaxItemArraySize, 0)

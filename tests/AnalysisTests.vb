@@ -323,6 +323,9 @@ Public Class AnalysisTests
                            Dim iCounts(0) As Integer, iSize As Integer
                            frm.GetItemFrequencyListForWord("tren", iCounts, iSize, 0, 0)
                            Assert.Equal({0, 1, 0, 0, 0, 1, 1, 0, 0, 0, 1}, iCounts)
+                           ' Again with the item array size that the first call handed back.
+                           frm.GetItemFrequencyListForWord("tren", iCounts, iSize, 0, 0)
+                           Assert.Equal({0, 1, 0, 0, 0, 1, 1, 0, 0, 0, 1}, iCounts)
                            frm.Close()
                        End Sub)
     End Sub
