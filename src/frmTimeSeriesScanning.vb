@@ -42,7 +42,7 @@ Partial Friend Class frmTimeSeriesScanning
     Const ABS_SPIKE_COL As Short = 4
     Const PEAK_DAY As Short = 6
     Const WORD_COL As Short = 8
-    Const LAST_NON_NUMBER_COL As Short = 8
+    Const LAST_NON_NUMBER_COL As Short = 7
     ''' <summary>
     ''' These are columns of the .clusters.log rows: word ID at 2 and peak day number at 3, as
     ''' printed by SelectTheTopResultsInFileAndClusterByItemMembership.
@@ -404,9 +404,9 @@ Partial Friend Class frmTimeSeriesScanning
             Print(2, sDayData(I) & vbTab)
         Next I
 
-        ' The loops always leave at least one column for the last-column step. With last index 15
-        ' and 3 days, groups 9-11 and 12-14 are written and column 15 is copied alone. With last
-        ' index 16, columns 15 and 16 are averaged over 2.
+        ' The loops always leave at least one column for the last-column step. From day 1, at
+        ' column 8, with last index 14 and 3 days, groups 8-10 and 11-13 are written and column 14
+        ' is copied alone. With last index 15, columns 14 and 15 are averaged over 2.
         iColumn = LAST_NON_NUMBER_COL + iFirstDayToUse
 
         'Write out the column headers - each day being the sum of daysToJoinTogether days.

@@ -316,8 +316,8 @@ Public Class AnalysisTests
                            Invoke(frm, "cmdEditTimeSeriesFile_Click", frm, EventArgs.Empty)
                            Dim sMerged() As String = File.ReadAllLines(sFile.Substring(0, sFile.Length - 3) & "merged.txt").
                                SkipWhile(Function(l) Not l.StartsWith("ID" & vbTab)).ToArray
-                           Assert.Equal("2023.3.6-2023.3.7", sMerged(0).Split(CChar(vbTab))(11))
-                           Assert.Equal("3.000000", sMerged(1).Split(CChar(vbTab))(11))
+                           Assert.Equal("2023.3.5-2023.3.6", sMerged(0).Split(CChar(vbTab))(10))
+                           Assert.Equal("3.000000", sMerged(1).Split(CChar(vbTab))(10))
 
                            ' Daily counts of a word, "tren", whose posts fall on days 1, 5, 6 and the last day, 10.
                            Dim iCounts(0) As Integer, iSize As Integer
