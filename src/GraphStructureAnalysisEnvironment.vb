@@ -820,12 +820,11 @@ Friend Class GraphStructureAnalysisEnvironment
                     s_PajekTempArray = Split(s_PajekLine, " ")
                     If UBound(s_PajekTempArray) > 1 Then
                         If s_PajekTempArray(0) <> "" Then
-                            ' Weights are scaled by 10 and stored as Integer, which rounds to the
-                            ' nearest whole number (halves to even): 0.5 gives 5 and 1.25 gives
-                            ' 12.
-                            i_PajekRow = Val(s_PajekTempArray(0)) : i_PajekCol = Val(s_PajekTempArray(1)) : i_Value = Val(s_PajekTempArray(2)) * 10
+                            ' Weights are stored as Integer, which rounds to the nearest whole
+                            ' number (halves to even): 2.5 gives 2 and 1.75 gives 2.
+                            i_PajekRow = Val(s_PajekTempArray(0)) : i_PajekCol = Val(s_PajekTempArray(1)) : i_Value = Val(s_PajekTempArray(2))
                         Else
-                            i_PajekRow = Val(s_PajekTempArray(1)) : i_PajekCol = Val(s_PajekTempArray(2)) : i_Value = Val(s_PajekTempArray(3)) * 10
+                            i_PajekRow = Val(s_PajekTempArray(1)) : i_PajekCol = Val(s_PajekTempArray(2)) : i_Value = Val(s_PajekTempArray(3))
                         End If
                         iLinkListCount += 1
                         If iLinkListCount = i_MaxLinks Then
@@ -838,8 +837,8 @@ Friend Class GraphStructureAnalysisEnvironment
                 Loop
             Else
                 ' Matrix rows are numbered in order of appearance, and lines with a single field
-                ' are skipped. Tab is used as the delimiter when present. Values are not scaled
-                ' here, unlike arc weights.
+                ' are skipped. Tab is used as the delimiter when present. Values are not scaled,
+                ' as with arc weights.
                 ReDim iMatrix(iNodeCount, iNodeCount) : s_PajekLine = srPajekFile.ReadLine : i_PajekRow = 0
                 Do While Not s_PajekLine Is Nothing 'Read matrix data line by line
                     If InStr(s_PajekLine, vbTab) > 0 Then

@@ -211,6 +211,15 @@ Public Class NetworkTests
                                Assert.Equal(8, f2.igNodeCount)
                                Assert.Equal(13, f2.igArrowCount)
                                Assert.False(f2.mnuDrawArrowsOnLines.Checked)
+
+                               ' The analysis environment saves an *Arcs file with the weights it read
+                               Dim GSAE As New GraphStructureAnalysisEnvironment
+                               Dim iM(,) As Integer = Nothing, iI() As Integer = Nothing, iJ() As Integer = Nothing, iV() As Integer = Nothing, iLinks, iNodes As Integer
+                               Dim sLabels() As String = Nothing, sName As String = "", sCaption As String = "", sOut2 As String = Path.Combine(sFolder, "out2.net")
+                               GSAE.LoadNetworkFromFile(Nothing, iM, iI, iJ, iV, iLinks, sLabels, iNodes, sName, sCaption, sNet)
+                               TestDialogs.Answer("Yes")
+                               GSAE.SaveNetworkToFile(New SaveFileDialog, iM, iI, iJ, iV, iLinks, sLabels, iNodes, sName, sCaption, Nothing, sOut2)
+                               Assert.Contains(" 3 1 7", File.ReadAllLines(sOut2))
                            Finally
                                f.Dispose()
                                If f2 IsNot Nothing Then f2.Dispose()
