@@ -593,8 +593,9 @@ LocalErr:
                         If iConsolidateFeedIDsAndItemIDs And sxFileIndexSaved > 0 Then
                             ' lNewFeedItemID is never reset, so new item IDs of the kept items
                             ' run on from one day file to the next in date-list order.
+                            ' sSpamText holds the heading's own date text, so the time of day is kept.
                             lNewFeedItemID = lNewFeedItemID + 1
-                            sLine = s_MakeFeedItemHeading(dDate, lNewFeedItemID, lNewFeedID(lFeedID), iTempFileID, sAllDayDescription, "")
+                            sLine = s_MakeFeedItemHeading(dDate, lNewFeedItemID, lNewFeedID(lFeedID), iTempFileID, sAllDayDescription, sSpamText)
                         End If
 
                     End If

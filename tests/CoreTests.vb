@@ -371,7 +371,7 @@ Public Class CoreTests
         Assert.Contains("elderberry wine today", sBob)
         Assert.DoesNotContain("apples", sBob)
         Assert.Contains("Fatal error! Can't create a new project folder!", TestDialogs.Seen)
-        Assert.StartsWith("<!--itemstart 2 1 31/05/2013 ", File.ReadAllText(sData & "/p.bob2/time series plain text/2013.5.31.xml"))
+        Assert.StartsWith("<!--itemstart 2 1 31/05/2013 12:30:00", File.ReadAllText(sData & "/p.bob2/time series plain text/2013.5.31.xml"))
         ' Fix bad item IDs
         Assert.Equal("0,2,4", sLastIDs)
         ' Count items by feed
