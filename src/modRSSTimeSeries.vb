@@ -123,9 +123,12 @@ Module modRSSTimeSeries
 
             If igLastFeedItemIDUsed = 0 Then
                 ' FixBadItemIDsInTimeSeriesFile updates only the in-memory LastItemTodayID values,
-                ' and the reload gets the same override value.
+                ' so the last day's is taken as the last ID used and the fix is saved before the
+                ' reload, which gets the same override value.
                 If MsgBox("System error in LoadTimeSeriesGlobalArrays? igLastFeedItemIDUsed = 0. Shall I automatically fix this?", MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then
                     FixBadItemIDsInTimeSeriesFile("")
+                    igLastFeedItemIDUsed = igOrderedTimeSeriesLastItemTodayID(igOrderedTimeSeriesFileCount)
+                    SaveTimeSeriesGlobalArrays("")
                     LoadTimeSeriesGlobalArrays(iOverrideCurrentlyLoadedInformation)
                 End If
             End If

@@ -483,6 +483,13 @@ Public Class CoreTests
         Assert.Equal("True False", sOptions)
         Assert.Equal("robert -1,1 2,2 -41425 -1,3,-1,-1", sReloaded)
         Assert.Equal("True sub 0,-1,0,0,-1 1,1", sSubproject)
+        ' TimeSeries.txt with its last item IDs lost: the automatic fix takes them from the day files and saves them.
+        Dim sTimeSeries As String = sData & "/p/TimeSeries.txt"
+        File.WriteAllLines(sTimeSeries, File.ReadAllLines(sTimeSeries).Select(Function(l, i) If(i = 0, l, String.Join(vbTab, l.Split(CChar(vbTab)).Select(Function(f, c) If(c = 4, "0", f))))))
+        TestDialogs.Answer("Yes")
+        TestDialogs.Ui(Sub() OpenProject(sData))
+        Assert.Equal(4, igLastFeedItemIDUsed)
+        Assert.Equal("4", File.ReadAllLines(sTimeSeries)(2).Split(CChar(vbTab))(4))
     End Sub
 
     <Fact>
