@@ -461,10 +461,9 @@ Public Class frmMozdehConversionOptions
                         ' "abc" and sBits(4) = "123", field 5 becomes "abc-123".
                         sBits(4) = sBits(1) & "-" & sBits(4) 'combine username and url 
 
-                        ' Puts the first character of field 3 in front of field 2, so sBits(2) needs
-                        ' at least one character on every row that reaches here. With sBits(2) = "x"
-                        ' and sBits(1) = "abc", field 2 becomes "xabc".
-                        sBits(1) = sBits(2).Substring(0, 1) & sBits(1) 'add rt or tweet letter in from of ~
+                        ' Puts the first character of field 3, if any, in front of field 2. With
+                        ' sBits(2) = "x" and sBits(1) = "abc", field 2 becomes "xabc".
+                        sBits(1) = Mid(sBits(2), 1, 1) & sBits(1) 'add rt or tweet letter in from of ~
 
                         NewTextStrea.WriteLine(s_ConvertArrayToList(sBits, 0, UBound(sBits), vbTab))
                     End If

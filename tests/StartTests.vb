@@ -568,8 +568,12 @@ Public Class StartTests
     Public Sub ConversionOptionsWindowTakesPresetsAndCalendarDates_AndOkSetsWhatTheImportReads()
         s_Start()
         Dim o As New frmMozdehConversionOptions
+        ' JK files in the input folder: a tweet row whose third field is empty.
+        WriteFiles(sRoot & "jk", "a.txt", "h/na|b||d|e|f|tweet/n")
+        o.sgInputDataFolder = sRoot & "jk"
         Run(Sub()
                 o.Show()
+                CallOn(o, "ReformatJkDataFilesIfNecessary")
                 CallOn(o, "cmdTripAdvisorSettings_Click", Nothing, EventArgs.Empty)
                 CallOn(o, "txtFirstDate_Click", Nothing, EventArgs.Empty)
                 o.mcdCalendarPick.SetDate(New Date(2023, 1, 5))
@@ -581,6 +585,7 @@ Public Class StartTests
                 o.chkFilterByYear.Checked = False
                 Click(o, "cmdOK_Click")
             End Sub)
+        Assert.Equal({"h", "a" & vbTab & "b" & vbTab & vbTab & "d" & vbTab & "b-e" & vbTab & "f" & vbTab & "tweet"}, File.ReadAllLines(sRoot & "jk/a.txt"))
         Assert.Equal({"9", "14", "20", "16", "13", "17"}, {o.txtTweetLabelCol.Text, o.txtTweetDateCol.Text, o.txtTweetTextCol.Text, o.txtExtraInfoCol1.Text, o.txtExtraInfoCol2.Text, o.txtTweetRetweetCol.Text})
         Assert.True(o.optFilterIdenticalTweetsFromSameTweeter.Checked)
         Assert.Equal(New Date(2023, 1, 5), o.dgStartDate)
