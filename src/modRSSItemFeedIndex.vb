@@ -416,6 +416,7 @@ LoadFeedIDsOfAllItemsFromFile_Error:
         End Try
 
         sFilename = sgRSSDataFolder + sgActiveProject + "Item and Feed IDs\ListOfItemIDsOfAllFeeds.dat"
+        If Not System.IO.File.Exists(sFilename) Then Exit Sub 'index not built, e.g. the offer to build it was declined
         FileOpen(1, sFilename, OpenMode.Binary, OpenAccess.Read)
         FileGet(1, iTemp)
         If iTemp <> igLastFeedItemIDUsed Then

@@ -158,6 +158,10 @@ Public Class CoreTests
                            ' Delete entire index
                            DeleteVocabularyAndAllIndex()
                            DeleteItemFeedIndex()
+                           ' Declining to build the missing index loads nothing.
+                           igFeedOfItem = Nothing : igFeedIndexItemList = Nothing
+                           TestDialogs.Answer("No")
+                           LoadAllItemFeedIndexes()
                            bDeleted = Not File.Exists(sData & "/p/vocabulary.txt") AndAlso Not File.Exists(sData & "/p/TimeSeries.txt") AndAlso
                                Directory.GetFiles(sData & "/p", "*.dat", SearchOption.AllDirectories).Length = 0
                            ' The next start indexes the project again.
