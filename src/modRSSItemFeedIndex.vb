@@ -57,6 +57,7 @@ Module modRSSItemFeedIndex
                 If igFeedOfItem(igFeedIndexItemList(iItemPos)) <> iFeedID Then
                     ' Cancel stops at this mismatch; OK goes on checking.
                     If MsgBox("CheckSavedIndex Feed/Item error! igFeedOfItem(igFeedIndexItemList(iItemPos)) <> iFeedID" & vbCrLf & Str(igFeedOfItem(igFeedIndexItemList(iItemPos))) & " <>" & Str(iFeedID) & vbCrLf & "Itempos=" & Str(iItemPos) & " igfeedindexitemlist(itempos)=" & Str(igFeedIndexItemList(iItemPos)) & vbCrLf & "FeedID=" & Str(iFeedID) & vbCrLf & "FeedItemPosStart=" & Str(igFeedIndexEndPosOfFeedItemIDs(iFeedID - 1) + 1) & vbCrLf & "FeedItemPosEnd=" & Str(igFeedIndexEndPosOfFeedItemIDs(iFeedID)) & vbCrLf & "TotalChecksSoFar=" & Str(icount), MsgBoxStyle.OkCancel) = MsgBoxResult.Cancel Then
+                        FileClose(1)
                         Exit Sub
                     End If
                 End If

@@ -149,6 +149,14 @@ Public Class CoreTests
                            LoadAllItemFeedIndexes()
                            sList = String.Join(",", igFeedIndexItemList)
                            sEnds = String.Join(",", igFeedIndexEndPosOfFeedItemIDs.Take(3))
+                           ' Check saved feed index, cancelled at a feed/item mismatch, twice. Its
+                           ' listing C:\feedcheck.txt is, under Mono, in a folder "C:" of the current one.
+                           Directory.CreateDirectory(Path.Combine(Environment.CurrentDirectory, "C:"))
+                           igFeedOfItem(1) = 2
+                           TestDialogs.Answer("Cancel", "Cancel")
+                           CheckSavedIndex()
+                           CheckSavedIndex()
+                           igFeedOfItem(1) = 1
                            ' Rename all index file extensions, and back
                            RenameVocabularyAndAllIndexFileExtensions("dat", "bin")
                            sAfterRename = File.Exists(sData & "/p/vocabulary.left.bin") & " " &
