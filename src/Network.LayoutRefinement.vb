@@ -13,9 +13,8 @@ Partial Public Class Network
     Private Sub mnuSetAllArrowStrengthsConstant_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSetAllArrowStrengthsConstant.Click
         Dim fNewStrength As Single 'new arrow strength
         Try
-            ' Val returns 0 for cancelled or non-numeric input without throwing, so cancelling
-            ' sets every arrow to width 0.
-            fNewStrength = Val(InputBox("Enter constant value for all arrows", , "2"))
+            ' CSng throws for cancelled (empty) or non-numeric input, so no width is changed.
+            fNewStrength = CSng(InputBox("Enter constant value for all arrows", , "2"))
         Catch exError As Exception
             MsgBox("A valid number is needed" & vbCrLf & exError.Message)
             Exit Sub

@@ -424,6 +424,10 @@ Public Class NetworkTests
                                TestDialogs.Answer("2")
                                Click(f, "mnuMultiplyArrowWidths_Click")
                                Assert.Equal(24.0F, CType(o_Field(f, "fgArrowWidth"), Single()).Skip(1).Take(10).Sum)
+                               ' A cancelled constant width leaves the widths as they are
+                               TestDialogs.Answer("", "OK")
+                               Click(f, "mnuSetAllArrowStrengthsConstant_Click")
+                               Assert.Equal(24.0F, CType(o_Field(f, "fgArrowWidth"), Single()).Skip(1).Take(10).Sum)
 
                                ' Title, then a key of the fill colours, drawn with a box round it
                                bmp_Paint(f).Dispose()
