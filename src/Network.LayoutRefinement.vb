@@ -452,8 +452,9 @@ Partial Public Class Network
         'ask for the multiplier value
         Try
             ' Called with length mode on, so the entry is the gap in pixels between node edges,
-            ' not a multiplier. Val returns 0 for text that is not a number instead of throwing.
-            fMult = Val(InputBox("How would you like to shrink the lines? e.g., 0: down to zero; 10: to 10 pixels", , "30"))
+            ' not a multiplier. CSng throws for a cancelled (empty) entry or for text that is not
+            ' a number.
+            fMult = CSng(InputBox("How would you like to shrink the lines? e.g., 0: down to zero; 10: to 10 pixels", , "30"))
             ShrinkLinesConnectingOtherwiseIsolatedNodes(fMult, True, mnuFRVerbose.Checked)
             Invalidate()
         Catch exError As Exception

@@ -283,6 +283,11 @@ Public Class NetworkTests
                                Click(f, "mnuShrinkLinesConnectingOthewiseIsolatedNodes_Click")
                                Dim fRadius As Single = CSng(o_Call(f, "f_NodeRadiusDrawn", 1))
                                Assert.InRange(fDistance(1, iLeaf), 2 * fRadius + 9, 2 * fRadius + 11)
+                               ' A cancelled shrink moves nothing
+                               TestDialogs.Answer("")
+                               Click(f, "mnuShrinkLinesConnectingOthewiseIsolatedNodes_Click")
+                               Assert.InRange(fDistance(1, iLeaf), 2 * fRadius + 9, 2 * fRadius + 11)
+                               Assert.Equal("Operation cancelled. No change made.", TestDialogs.Seen.Last)
                            Finally
                                f.Dispose()
                            End Try
