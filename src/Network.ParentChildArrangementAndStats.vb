@@ -147,11 +147,12 @@ Partial Public Class Network
             If bConnectedNodeListIsChild(i) Then
                 bUnique = False
                 ' Moves the start on by one step while it lies within one step of any fixed parent
-                ' angle. The 6 * PI cap ends the search even if no free slot is found.
+                ' angle, measured round the circle, so a start past PI also meets a parent near
+                ' -PI. The 6 * PI cap ends the search even if no free slot is found.
                 Do While Not bUnique And fAngleStart < 6 * PI
                     bUnique = True
                     For j = 1 To iParentCount
-                        If Abs(fAngleOfNode(j) - fAngleStart) < fAngleNext Then
+                        If Abs(IEEERemainder(fAngleOfNode(j) - fAngleStart, 2 * PI)) < fAngleNext Then
                             fAngleStart += fAngleNext
                             bUnique = False
                         End If

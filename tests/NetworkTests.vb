@@ -288,6 +288,22 @@ Public Class NetworkTests
                                Click(f, "mnuShrinkLinesConnectingOthewiseIsolatedNodes_Click")
                                Assert.InRange(fDistance(1, iLeaf), 2 * fRadius + 9, 2 * fRadius + 11)
                                Assert.Equal("Operation cancelled. No change made.", TestDialogs.Seen.Last)
+
+                               ' Children round a parent keep clear of its other parents, also across straight down
+                               TestDialogs.Answer(s_Write(sFolder, "star.net", "*Vertices 9" & vbLf & String.Join(vbLf, Enumerable.Range(1, 9).Select(Function(i) i & " ""N" & i & """")) & vbLf &
+                                   "*Edges" & vbLf & "1 2" & vbLf & "1 3" & vbLf & "1 4" & vbLf & "1 5" & vbLf & "1 6" & vbLf & "1 7" & vbLf & "2 8" & vbLf & "3 9" & vbLf))
+                               Click(f, "mnuLoadPajekOrWebNetwork_Click")
+                               iX = CType(o_Field(f, "igNodeX"), Integer()) : iY = CType(o_Field(f, "igNodeY"), Integer())
+                               Dim iStar() As Integer = {0, 300, 348, 270, 450, 450, 450, 450, 398, 220, 300, 212, 396, 310, 320, 330, 340, 212, 396}
+                               For i As Integer = 1 To 9
+                                   iX(i) = iStar(i) : iY(i) = iStar(i + 9)
+                               Next
+                               Click(f, "mnuArrangeChildNodesEquallyAroundParentNodes_Click")
+                               Dim fAngle As Func(Of Integer, Double) = Function(i) Math.Atan2(iX(i) - iX(1), iY(1) - iY(i))
+                               For Each iChild As Integer In {4, 5, 6, 7}
+                                   Assert.InRange(Math.Abs(Math.IEEERemainder(fAngle(iChild) - fAngle(2), 2 * Math.PI)), 0.9, Math.PI)
+                                   Assert.InRange(Math.Abs(Math.IEEERemainder(fAngle(iChild) - fAngle(3), 2 * Math.PI)), 0.9, Math.PI)
+                               Next
                            Finally
                                f.Dispose()
                            End Try
