@@ -478,6 +478,8 @@ Module modSubProject
             CountItemsInCurrentSubProjectPerDay()
             SaveCountOfItemsInCurrentSubProjectPerDay(sFileName)
         End If
+        ' With no subproject selected nothing is counted or saved.
+        If Not File.Exists(sFileName) Then Exit Sub
 
         FileOpen(1, sFileName, OpenMode.Binary, OpenAccess.Read)
         FileGet(1, iDayCount)
@@ -641,6 +643,8 @@ ErrorHandler:
             CountActiveFeedsInSubprojectPerDay(igSubProjectDailyFeedCount)
             SaveCountOfFeedsInCurrentSubProjectPerDay(sFileName)
         End If
+        ' With no subproject selected nothing is counted or saved.
+        If Not File.Exists(sFileName) Then Exit Sub
 
         FileOpen(1, sFileName, OpenMode.Binary, OpenAccess.Read)
         FileGet(1, iDayCount)

@@ -489,6 +489,12 @@ Public Class StartTests
         Assert.Equal({"Feed ID" & vbTab & "Feed URL", "1" & vbTab & "alice"}, File.ReadAllLines(sData & "garden/reports/alice urls.txt"))
         Assert.Equal(sRoot & "other", sgSubprojectFolder)
         Assert.True(Directory.Exists(sRoot & "other/feedlists"))
+        ' A feed list kept apart from the items, with no subproject selected and no per-day counts.
+        WriteIds(sSub & "feedlists/bob.dat", 2)
+        bgSubProjectSelected = False
+        Run(Sub() LoadSelectedSubprojectFeedIDsFromFile(sSub & "feedlists/bob.dat", -1))
+        Assert.Contains("Error - no subproject selected", TestDialogs.Seen)
+        Assert.False(File.Exists(sSub & "feedlists/bob.dat.perday.da1"))
     End Sub
 
     <Fact>
