@@ -507,7 +507,7 @@ LoadFeedIDsOfAllItemsFromFile_Error:
                     ExtractDataFromFeedItemHeading(sLine, dtPublicationDateUTC, iItemID, iFeedID, iItemLength, False, DatePart, "")
                     If iItemID > igLastFeedItemIDUsed Then
                         MsgBox("LoadFeedIDsOfAllItems fatal error! Item ID" & Str(iItemID) & " in file" & sPlainText & sgOrderedTimeSeriesFileName(iFileNum) & ".xml is bigger than the assumed max value from time series file: " & Str(igLastFeedItemIDUsed))
-                        FileClose(1)
+                        FileClose(1, 2)
                         Exit Sub
                     Else
                         PrintLine(2, Str(iItemID) & vbTab & Str(iFeedID))
@@ -525,6 +525,7 @@ LoadFeedIDsOfAllItemsFromFile_Error:
 
 CheckSavedIndex_Error:
         MsgBox("CheckSavedIndex fatal error! Perhaps can't find or open " & sPlainText & sgOrderedTimeSeriesFileName(iFileNum) & ".xml" & vbCrLf & Err.Description)
+        FileClose(1, 2)
     End Sub
     Public Sub BuildNewItemFeedIndex()
         'this is the main item label index builder

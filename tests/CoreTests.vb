@@ -157,6 +157,11 @@ Public Class CoreTests
                            CheckSavedIndex()
                            CheckSavedIndex()
                            igFeedOfItem(1) = 1
+                           ' The plain text check, stopped at an item ID above the last one, twice.
+                           igLastFeedItemIDUsed = 3
+                           CheckSavedFeedIDsForItemIDsInPlainTextFile()
+                           CheckSavedFeedIDsForItemIDsInPlainTextFile()
+                           igLastFeedItemIDUsed = 4
                            ' Rename all index file extensions, and back
                            RenameVocabularyAndAllIndexFileExtensions("dat", "bin")
                            sAfterRename = File.Exists(sData & "/p/vocabulary.left.bin") & " " &
@@ -178,6 +183,7 @@ Public Class CoreTests
                        End Sub)
         Assert.Equal("0,1,3,2,4", sList)
         Assert.Equal("0,2,4", sEnds)
+        Assert.DoesNotContain(TestDialogs.Seen, Function(m) m.Contains("already open"))
         Assert.Equal("True 0 0", sAfterRename)
         Assert.True(bDeleted)
         Assert.Equal("3 1,2,4", sAfterRebuild)
