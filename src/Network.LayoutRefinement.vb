@@ -151,8 +151,8 @@ Partial Public Class Network
         iKeyRowHeight = igNodeY(iFirstKeyNode + 1) - igNodeY(iFirstKeyNode) 'row height must be the same
         iKeyColWidth = igKeyMaxX - igKeyMinX + 10 'col width can be just enough to avoid overlap
         ' With 8 key nodes in 2 columns there are 4 per column, and key node 5 lands in row 1,
-        ' column 1.
-        Dim iKeyNodesPerCol As Integer = Int(iTotalKeyNodes / igKeyCols)
+        ' column 1. The count is rounded up, so 7 key nodes in 2 columns also give 4 per column.
+        Dim iKeyNodesPerCol As Integer = Math.Ceiling(iTotalKeyNodes / igKeyCols)
 
         For iNodeCounter = iFirstKeyNode To iLastKeyNode
             iNodeInInfo = iNodeCounter - iFirstKeyNode

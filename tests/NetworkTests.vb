@@ -469,6 +469,15 @@ Public Class NetworkTests
                                TestDialogs.Answer("Yes")
                                Click(f, "mnuAddKey_Click")
                                Assert.Equal(3, CInt(o_Field(f, "igInformationalNodes")))
+                               ' A key of five entries arranged in two columns takes two columns
+                               CType(o_Field(f, "cgNodeFill"), Color())(3) = Color.Orange
+                               CType(o_Field(f, "cgNodeFill"), Color())(4) = Color.Green
+                               CType(o_Field(f, "cgNodeFill"), Color())(5) = Color.Yellow
+                               TestDialogs.Answer("Yes", "2")
+                               Click(f, "mnuAddKey_Click")
+                               bmp_Paint(f).Dispose()
+                               Click(f, "mnuArrangeKeyInTwoColumns_Click")
+                               Assert.Equal(2, CType(o_Field(f, "igNodeX"), Integer()).Skip(7).Take(5).Distinct.Count)
                                TestDialogs.Answer("Yes")
                                Click(f, "mnuRemoveKey_Click")
                                Assert.Equal(1, CInt(o_Field(f, "igInformationalNodes")))
