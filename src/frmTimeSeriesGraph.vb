@@ -905,7 +905,7 @@ Friend Class frmTimeSeriesGraph
                 MsgBox("Did not save - could not find Neg" & sgEmotionTypeLoaded & vbTab & "1")
             End If
         Catch ex As Exception
-
+            MsgBox("Did not save - could not write " & sNegFile & " or " & sPosFile & vbNewLine & ex.Message)
         End Try
 
     End Sub

@@ -272,6 +272,11 @@ Public Class AnalysisTests
                            Invoke(frm, "frmTimeSeriesGraph_Click", frm, EventArgs.Empty)
                            Assert.Equal(5, frmSearch.DefInstance.cboFirstDate.SelectedIndex)
                            Assert.Equal("earthquake", frmSearch.DefInstance.txtSearch.Text)
+
+                           ' A query that cannot name a file: the failed save is reported.
+                           frm.txtSearch.Text = "earthquake/day"
+                           Invoke(frm, "cmdSaveEmoDataToFiles_Click", frm, EventArgs.Empty)
+                           Assert.Contains(TestDialogs.Seen, Function(s) s.StartsWith("Did not save") AndAlso s.Contains("earthquake/day.neg.txt"))
                            frm.Close()
                        End Sub)
     End Sub
