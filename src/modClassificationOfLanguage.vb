@@ -189,7 +189,7 @@ Module modClassificationOfLanguage
         'Computes the bigram frequency array's vector length
         'for use as a divider in the previous function
         'Used only internally
-        Dim iCharCount1, iCharCount2, iVectorLengthSquared As Integer
+        Dim iCharCount1, iCharCount2 As Integer, iVectorLengthSquared As Double
         For iCharCount1 = 0 To MAX_VALID_LETTER_CODE
             For iCharCount2 = 0 To MAX_VALID_LETTER_CODE
                 iVectorLengthSquared = iVectorLengthSquared + iBigramArray(iCharCount1, iCharCount2) ^ 2

@@ -213,6 +213,11 @@ Public Class AnalysisTests
         ' Accented letters are letters: "ñá" is one bigram.
         modClassificationOfLanguage.CountTextBigrams("ñá", iBigrams, iCount)
         Assert.Equal(1, iCount)
+        ' Training text where one bigram comes 50,000 times: its square is beyond a 32-bit integer.
+        modClassificationOfLanguage.InitialiseBigramArray(iBigrams)
+        modClassificationOfLanguage.CountTextBigrams(New String("a"c, 50001), iBigrams)
+        modClassificationOfLanguage.CopyBigramArrayToClassificationArrayAndResetArray(iBigrams, iClasses, fLengths, 1)
+        Assert.Equal(50000.0, fLengths(1))
     End Sub
 
     <Fact>
