@@ -1236,7 +1236,7 @@ Module modSingleFeedAnalysis
                             iMonth = Val(sDateField.Substring(iFirstDashPosition + 1, iSecondDashPosition - iFirstDashPosition - 1))
                             If iFirstDashPosition = 4 Then
                                 iYear = Val(sDateField.Substring(0, iFirstDashPosition))
-                                iDay = Val(sDateField.Substring(iSecondDashPosition + 1, 3))
+                                iDay = Val(VB.Mid(sDateField, iSecondDashPosition + 2, 2))
                             Else
                                 iDay = Val(sDateField.Substring(0, iFirstDashPosition))
                                 iYear = Val(sDateField.Substring(iSecondDashPosition + 1, 4))
