@@ -582,6 +582,8 @@ Public Class CoreTests
         Assert.Equal(New Date(2013, 5, 31), d_ConvertDateFieldToDate("2013-05-31", Date.FromOADate(0)))
         ' A one-digit day followed by a time: the day is not read on into the hour.
         Assert.Equal(New Date(2013, 5, 3), d_ConvertDateFieldToDate("2013-5-3 10:00:00", Date.FromOADate(0)))
+        ' A day-monthname-year date.
+        Assert.Equal(New Date(2012, 2, 12), d_ConvertDateFieldToDate("12-Feb-2012", Date.FromOADate(0)))
         ' The heading written back reads the same.
         Assert.Equal("<!--itemstart 31057 700 31/05/2013 00:49:02--><--Cites 56--><!--Info 1.0 GBP-->",
                      s_MakeFeedItemHeading(New Date(2013, 5, 31, 0, 49, 2), 31057, 700, 56, "1.0 GBP"))
