@@ -664,8 +664,9 @@ Module Reddit
 
         Catch ex As System.Exception
             ' On any request failure sJson becomes empty, which ends the paging loop in
-            ' GetSubRedditListingForURL without a message.
+            ' GetSubRedditListingForURL after this message.
             sJson = ""
+            MessageBox.Show("Unable to get results" & vbCrLf & sURL & vbCrLf & ex.Message)
         End Try
 
 

@@ -300,6 +300,13 @@ Public Class DataCollTests
                            sw.Close()
                        End Sub)
         Assert.Equal({"c3", "c2", "c1"}, File.ReadAllLines(sProject & "listing.txt").Select(Function(s) s.Split(ControlChars.Tab)(7)).ToArray)
+        ' A listing request that fails is reported.
+        TestDialogs.Ui(Sub()
+                           Dim sw As New StreamWriter(sProject & "missing.txt")
+                           Reddit.GetSubRedditListingForURL(twitter.s_WebRoot("https://www.reddit.com/") & "r/nosuchsub/new/.json?limit=1", True, "", sw, "c", New Form)
+                           sw.Close()
+                       End Sub)
+        Assert.Contains(TestDialogs.Seen, Function(s) s.StartsWith("Unable to get results"))
         ' A quotation mark in a comment does not end its text.
         Dim sAfter As String = ""
         Dim swQuoted As New StreamWriter(sProject & "quoted.txt")
