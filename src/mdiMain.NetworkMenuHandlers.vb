@@ -80,9 +80,10 @@ Partial Friend Class mdiMain
             ' the output can have fewer rows than the input.
             If UBound(sEachLineArray) >= 11 Then
                 iPos = sEachLineArray(11).IndexOf("/")
-                If iPos >= 0 Then
-                    ' Only the text after the first slash is kept, so "America/Argentina/Salta"
-                    ' becomes "Argentina/Salta", and a zone with no slash is matched as it stands.
+                If iPos >= 0 AndAlso Array.IndexOf(sUTC, sEachLineArray(11)) < 0 Then
+                    ' A zone that is not in the list as it stands keeps only the text after the
+                    ' first slash, so "Asia/Chongqing" becomes "Chongqing", and a zone with no
+                    ' slash is matched as it stands.
                     sEachLineArray(11) = sEachLineArray(11).Substring(iPos + 1)
                 End If
                 For iCount = 0 To UBound(sUTC)

@@ -297,11 +297,11 @@ Public Class MenusTests
         s_NewProject()
         Dim sFile As String = sData & "tz.txt"
         Dim sRow As String = "q	1	d	text	x	x	x	a	a	1	1	"
-        File.WriteAllText(sFile, "header" & vbLf & sRow & "London" & vbLf & sRow & "Europe/Paris" & vbLf & sRow & "Atlantis" & vbLf & "too	short" & vbLf)
+        File.WriteAllText(sFile, "header" & vbLf & sRow & "London" & vbLf & sRow & "Europe/Paris" & vbLf & sRow & "Atlantis" & vbLf & sRow & "America/New_York" & vbLf & "too	short" & vbLf)
         TestDialogs.Answer(sFile, sData & "tzc.txt")
         Click(Function(m) m.mnuAddCountryCodeToRawDataTweetFile)
-        ' Region/City zones are matched by their city; unknown zones are kept; short rows dropped.
-        Assert.Equal({"TimeZoneCountry", "United Kingdom", "France", "Atlantis"}, Lines(sData & "tzc.txt").Select(Function(s) s.Split(ControlChars.Tab).Last))
+        ' Region/City zones are matched whole or by their city; unknown zones are kept; short rows dropped.
+        Assert.Equal({"TimeZoneCountry", "United Kingdom", "France", "Atlantis", "United States"}, Lines(sData & "tzc.txt").Select(Function(s) s.Split(ControlChars.Tab).Last))
     End Sub
 
     <Fact>
