@@ -133,6 +133,9 @@ Partial Friend Class frmSearch
         iFeedItemIDForSQLDB = igDisplayedListRSSItemID(lstFeedItems.SelectedIndex)
 
         If chkSearchByVideo.Checked = True Then
+            ' The video's user is the feed of the first item that belongs to the video.
+            LoadAllItemFeedIndexes()
+            iFeed = igFeedOfItem(Array.IndexOf(YouTubeV3.igYouTubeCommentVideoID, iFeedItemIDForSQLDB))
             ShowVideoInfoInSnippet(iFeedItemIDForSQLDB, modRSSData.sgFeedTopic(iFeed))
         Else
             Dim sItem As String

@@ -174,6 +174,19 @@ Public Class SearchTests
         Assert.Contains("Alice Smith From: UK", frm.txtSnippet.Text)
         Assert.Contains("Tweet #9", frm.txtSnippet.Text)
         Assert.Contains("apple crumble and custard for tea", frm.txtSnippet.Text)
+        ' In video mode a short-video link names the user (feed topic) of the video's own post (5, feed 2).
+        TestDialogs.Ui(Sub()
+                           twitter.sgDataSource = "TikTok videos"
+                           YouTubeV3.sgYouTubeV3IdList = {"", "v1"}
+                           YouTubeV3.sgYouTubeV3IdTitle = {"", "t"}
+                           YouTubeV3.igYouTubeCommentVideoID = New Integer(15) {}
+                           YouTubeV3.igYouTubeCommentVideoID(5) = 1
+                           frm.chkSearchByVideo.Checked = True
+                           frm.igDisplayedListRSSItemID(1) = 1
+                           frm.lstFeedItems.SelectedIndex = 0
+                           frm.lstFeedItems.SelectedIndex = 1
+                       End Sub)
+        Assert.StartsWith("https://www.tiktok.com/@veg/video/v1?lang=en", frm.txtSnippet.Text)
     End Sub
 
     <Fact>
