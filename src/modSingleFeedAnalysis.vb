@@ -1235,7 +1235,7 @@ Module modSingleFeedAnalysis
                         If iSecondDashPosition > 0 Then
                             iMonth = Val(sDateField.Substring(iFirstDashPosition + 1, iSecondDashPosition - iFirstDashPosition - 1))
                             ' A month name, as in "12-Feb-2012", gives Val 0 and is looked up instead.
-                            If iMonth = 0 Then iMonth = Array.IndexOf(Split("|jan|feb|mar|apr|may|jun|jul|aug|sep|oct|nov|dec", "|"), LCase(VB.Left(sDateField.Substring(iFirstDashPosition + 1, iSecondDashPosition - iFirstDashPosition - 1), 3)))
+                            If iMonth = 0 Then iMonth = twitterMonitor.i_ConvertMonthNameToNumber(VB.Left(sDateField.Substring(iFirstDashPosition + 1, iSecondDashPosition - iFirstDashPosition - 1), 3))
                             If iFirstDashPosition = 4 Then
                                 iYear = Val(sDateField.Substring(0, iFirstDashPosition))
                                 iDay = Val(VB.Mid(sDateField, iSecondDashPosition + 2, 2))
