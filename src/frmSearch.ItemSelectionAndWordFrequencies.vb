@@ -131,17 +131,16 @@ Partial Friend Class frmSearch
         Application.DoEvents()
         ' In video mode this value is used as a video position, not an item ID.
         iFeedItemIDForSQLDB = igDisplayedListRSSItemID(lstFeedItems.SelectedIndex)
+        LoadAllItemFeedIndexes()
 
         If chkSearchByVideo.Checked = True Then
             ' The video's user is the feed of the first item that belongs to the video.
-            LoadAllItemFeedIndexes()
             iFeed = igFeedOfItem(Array.IndexOf(YouTubeV3.igYouTubeCommentVideoID, iFeedItemIDForSQLDB))
             ShowVideoInfoInSnippet(iFeedItemIDForSQLDB, modRSSData.sgFeedTopic(iFeed))
         Else
             Dim sItem As String
             Dim sVideoTitle As String
 
-            LoadAllItemFeedIndexes()
             iFeed = igFeedOfItem(iFeedItemIDForSQLDB)
 
             If chkShowRawFeed.Checked = True Then
